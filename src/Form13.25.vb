@@ -11,7 +11,7 @@ Imports mshtml
 Imports LorveRio.ChartPageBuilder
 Imports LorveRio.My.Resources
 Imports MetaStock
-Imports MetaStock.TradingTools
+Imports TradingTools
 Imports MetaStock.Api
 Imports MetaStock.NativeApi
 Imports System.Windows.Forms.DataVisualization.Charting
