@@ -179,18 +179,18 @@ Partial Public Class Form13
 
                         ' This local shadows the form's yahooresponse only inside this Else block.
                         ' The check after the loop reads the form's value.
-                        Dim yahooresponse = YahooPartner(sym, "5d", "1d")
+                        Dim yahooresponse = ichart.YahooPartner(sym, "5d", "1d")
 
 
                         If yahooresponse = 200 Then
                             ' The last bar of the series is the latest close.
-                            Dim position = countlist(0) - 1
-                            Dim i As DateTime = datelst(position)
+                            Dim position = ichart.countlist(0) - 1
+                            Dim i As DateTime = ichart.datelst(position)
                             Dim checking1, j, chgpct, percent1, dollar1
                             Try
                                 checking1 = i.ToOADate - formatdate.ToOADate + 1
-                                j = closelst(position)
-                                chgpct = percentchange()
+                                j = ichart.closelst(position)
+                                chgpct = ichart.percentchange()
                                 If chgpct Is Nothing Then
 
                                     chgpct = "N/A"

@@ -189,7 +189,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub DataGridView1_RowHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+    Private Sub DataGridView1_RowHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.RowHeaderMouseClick
         ' Enables item 1 of the context menu before the delete handler runs; any cell click
         ' disables it again.
         ContextMenuStrip2.Items(1).Enabled = True

@@ -626,9 +626,9 @@ Partial Public Class Form1
                     ' below.
                     If ti = 1 Then
                         DataArray(nn, 6) = dat
-                        DataArray(nn, 7) = TradingSimulator.wmadata(be + emax)
+                        DataArray(nn, 7) = TradingSimulator.wmadata(be + yy)
                         DataArray(nn, 8) = dat
-                        DataArray(nn, 9) = TradingSimulator.wmaemadata(be + emax)
+                        DataArray(nn, 9) = TradingSimulator.wmaemadata(be + yy)
                         If TradingSimulator.wmadata(be + emax) = 1.79E+308 Then
                             ss = ti
                         End If

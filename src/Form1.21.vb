@@ -108,7 +108,7 @@ Partial Public Class Form1
                 If yahooresponse = True And buylist.Count < 6 Then
                     marketvalueN = Onemonth(symbol)
                 Else
-                    marketvalueN = YahooPartner(symbol, "5d", "1d")
+                    marketvalueN = ichart.YahooPartner(symbol, "5d", "1d")
                 End If
 
 
@@ -116,8 +116,8 @@ Partial Public Class Form1
                     '200 is ok and include nodata from yahoo
                     Dim count
                     ' The index of the last entry in the quote lists filled by the fetch above.
-                    count = countlist(0) - 1
-                    Dim tempdatelst As Date = datelst(count)
+                    count = ichart.countlist(0) - 1
+                    Dim tempdatelst As Date = ichart.datelst(count)
                     Dim temtimelst As Date
                     ' If timelst has no entry at that index, the date of the last quote is shown
                     ' instead.
@@ -136,14 +136,14 @@ Partial Public Class Form1
                         t1a_days = 0
                     End Try
 
-                    Dim close As Object = closelst(count)
+                    Dim close As Object = ichart.closelst(count)
 
-                    Dim lastopen As Object = previousopen()
+                    Dim lastopen As Object = ichart.previousopen()
                     If Object.Equals(lastopen, "N/A") Then lastopen = Nothing
 
-                    Dim high As Object = highlst(count)
-                    Dim low As Object = lowlst(count)
-                    Dim changepercent As Object = percentchange()
+                    Dim high As Object = ichart.highlst(count)
+                    Dim low As Object = ichart.lowlst(count)
+                    Dim changepercent As Object = ichart.percentchange()
                     Dim change As Object
 
                     ' On the day of purchase the change is measured against the previous open

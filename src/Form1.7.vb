@@ -236,7 +236,7 @@ Partial Public Class Form1
     ''' Any drawing exception is swallowed, for example when e.Index is -1 on an empty list. In that
     ''' case the item is simply not drawn.
     ''' </summary>
-    Private Sub ListBox2_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub ListBox2_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox2.DrawItem
         Try
             e.DrawBackground()
             Dim myBrush As Brush = System.Drawing.SystemBrushes.ControlText
@@ -257,7 +257,7 @@ Partial Public Class Form1
     ''' Sell-list entries that also appear in the portfolio or the watch list are drawn in red.
     ''' Otherwise they keep the ControlText brush.
     ''' </summary>
-    Private Sub ListBox3_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub ListBox3_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox3.DrawItem
         Dim n As Integer = 0
         Try
             e.DrawBackground()
@@ -274,7 +274,7 @@ Partial Public Class Form1
                     For Each p In portsymbol
                         ' The sell symbol is used as a case-insensitive regex pattern. Any held
                         ' symbol that contains it counts as a match.
-                        m = Text.RegularExpressions.Regex.Match(p, matchString, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                        m = System.Text.RegularExpressions.Regex.Match(p, matchString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         If m.Success Then
                             Try
                                 Dim i As Integer = 0
@@ -290,7 +290,7 @@ Partial Public Class Form1
                         End If
                     Next
                     For Each w In watchsymbol
-                        m = Text.RegularExpressions.Regex.Match(w, matchString, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                        m = System.Text.RegularExpressions.Regex.Match(w, matchString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         If m.Success Then
                             Try
                                 Dim i As Integer = 0
@@ -316,7 +316,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub ListBox1_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub ListBox1_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox1.DrawItem
         Try
             e.DrawBackground()
             Dim myBrush As Brush = System.Drawing.SystemBrushes.ControlText
@@ -399,7 +399,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Index 0 only clears every stock list. Any other index opens Form5 for that database.
     ''' </summary>
-    Private Sub ListBox4_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ListBox4_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox4.SelectedIndexChanged
         Try
             If ListBox4.SelectedIndex = 0 Then
                 ListBox1.ClearSelected()
@@ -427,7 +427,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub ListBox5_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ListBox5_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox5.SelectedIndexChanged
         Try
             If ListBox5.SelectedIndex >= 0 Then
                 ListBox1.ClearSelected()

@@ -62,7 +62,7 @@ Partial Public Class Form1
                         MsgBox("Unable to contact data server. Exiting scanner.", MsgBoxStyle.Exclamation)
                         Exit For
                     End If
-                    Dim cont As Object = YahooPartner(stock, "6mo", "1d", "quote")
+                    Dim cont As Object = MarketDataService.YahooPartner(stock, "6mo", "1d", "quote")
                     If cont = 200 Then
                         analyze_old()
                         ' Fetches again and runs analyze only when the last franklin value from
@@ -82,8 +82,8 @@ Partial Public Class Form1
                             buyname.Add(stockname(hit))
                             ' All four buy lists are appended together so they stay parallel. The
                             ' save loop reads them by one shared index.
-                            buydate.Add(datelst)
-                            buyprice.Add(closelst)
+                            buydate.Add(MarketDataService.datelst)
+                            buyprice.Add(MarketDataService.closelst)
                             ListBox2.Items.Add(stockname(hit))
                         ElseIf res = 2 Then
                             selllist.Add(stock)
@@ -220,7 +220,7 @@ Partial Public Class Form1
         Form3.Show()
 
     End Sub
-    Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
 
         Try
             stocker()
@@ -380,7 +380,7 @@ Partial Public Class Form1
     ''' intra = 1 redraws the intraday chart with nodintra, otherwise the daily chart. Each
     ''' indicator menu item passes its own number, 1 to 8, to either path.
     ''' </summary>
-    Private Sub WMAToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WMAToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WMAToolStripMenuItem.Click
 
         Try
             If intra = 1 Then
@@ -395,7 +395,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub FranklinOscillatorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FranklinOscillatorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FranklinOscillatorToolStripMenuItem.Click
         Try
             If intra = 1 Then
                 plotintraday(2, nodintra, 1, 0)
@@ -409,7 +409,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub StochasticToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub StochasticToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StochasticToolStripMenuItem.Click
         Try
             If intra = 1 Then
                 plotintraday(3, nodintra, 1, 0)
@@ -421,7 +421,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub RelativeStrengthIndexToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RelativeStrengthIndexToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RelativeStrengthIndexToolStripMenuItem.Click
 
         Try
             If intra = 1 Then
@@ -434,7 +434,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub AroonOscillatorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AroonOscillatorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AroonOscillatorToolStripMenuItem.Click
 
         Try
             If intra = 1 Then
@@ -447,7 +447,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub MovingAverageConvergenceDivergenceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MovingAverageConvergenceDivergenceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MovingAverageConvergenceDivergenceToolStripMenuItem.Click
         Try
             If intra = 1 Then
                 plotintraday(6, nodintra, 1, 0)
@@ -460,7 +460,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub MoneyFlowIndexToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MoneyFlowIndexToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MoneyFlowIndexToolStripMenuItem.Click
 
         Try
             If intra = 1 Then
@@ -473,7 +473,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub PriceRateOfChangeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PriceRateOfChangeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PriceRateOfChangeToolStripMenuItem.Click
 
         Try
             If intra = 1 Then

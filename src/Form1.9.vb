@@ -5,7 +5,7 @@ Partial Public Class Form1
     Inherits Form
 
 #Region " Technical Indicators Menu Items "
-    Private Sub ChaikinMoneyFlowToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ChaikinMoneyFlowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ChaikinMoneyFlowToolStripMenuItem.Click
         Try
             ' The intra flag picks intraday or daily plotting for the same indicator index. Any
             ' plotting error is caught and ignored, so the click never raises.
@@ -19,7 +19,7 @@ Partial Public Class Form1
 #End Region
 #Region " Add, Edit and Delete stocks from Portfolio "
     'add stock to portfolio
-    Private Sub AddToPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub AddToPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AddToPortfolioToolStripMenuItem.Click
         Dim ct As Integer = 0
         Dim words, portfolioentry As String
         Dim purchasedprice As Date
@@ -123,7 +123,7 @@ Partial Public Class Form1
         End Try
     End Sub
     'delete stock from portfolio
-    Private Sub DeleteFromPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DeleteFromPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteFromPortfolioToolStripMenuItem.Click
         Dim words, tradeentry, purchasedpriceraw As String
         Dim purchasedqty, purchasedprice
         Dim currentdate As Date

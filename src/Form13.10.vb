@@ -466,6 +466,23 @@ Partial Public Class Form13
         Catch ex As Exception
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Re-lays the side panels and redraws the chart as a moved splitter does; an open status
+    ''' chart is rebuilt at the new size from the data already read.
+    ''' </summary>
+    Private Sub Form13_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+        Try
+            ' Resizes while InitializeComponent scales the form come before the panels are laid out.
+            If Not IsHandleCreated Then Exit Sub
+            SplitContainer6_SplitterMoved(Me, Nothing)
+            If charttop = 1 Then
+                GetTradeData(1)
+                WebBrowser3.DocumentText = ChartPageBuilder.statuschart(WebBrowser3.Width - 35, WebBrowser3.Height - 75, 0, 1)
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
 #End Region
 
 #Region "Scroll Charts"

@@ -34,7 +34,7 @@ Partial Public Class Form13
     Public Function SetDragTrendLineData(ByVal str As String)
         Try
             If str = "" Then Exit Function
-            dragtrendlinedata = Convert.ToString(str)
+            dragtrendlinedata = System.Convert.ToString(str)
         Catch ex As Exception
         End Try
     End Function
@@ -139,8 +139,8 @@ Partial Public Class Form13
             discpoint = str.Split(",")
             low = discpoint(0)
             high = discpoint(1)
-            brushlow = Convert.ToDouble(low)
-            brushhigh = Convert.ToDouble(high)
+            brushlow = System.Convert.ToDouble(low)
+            brushhigh = System.Convert.ToDouble(high)
         Catch ex As Exception
         End Try
 

@@ -225,7 +225,7 @@ Partial Public Class Form13
     ''' Resets the overlay flags, then either redraws the charts or gives up if the first chart
     ''' failed.
     ''' </summary>
-    Private Sub BackgroundWorker4_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker4_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker4.RunWorkerCompleted
         Try
             ' With these flags back at 0, Timer7_Tick no longer skips its refresh.
             loader = 0
@@ -305,6 +305,28 @@ Partial Public Class Form13
             Else
                 Timer7.Enabled = False
             End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens the multiple-charts view with the current symbol in the first slot (ncharts = 1);
+    ''' BackgroundWorker4 loads it and its completion handler draws the page. Reached from the
+    ''' ALERTS tab and ToolStripButton39.
+    ''' </summary>
+    Private Sub Button12_Click(sender As Object, e As EventArgs) Handles Button12.Click
+        Try
+            If BackgroundWorker4.IsBusy Then Exit Sub
+            Timer2.Enabled = False
+            Timer3.Enabled = False
+            Timer4.Enabled = False
+            Timer5.Enabled = False
+            Timer8.Enabled = False
+            splitTimeroff()
+            tabControl(2, 1)
+            Button12.Image = My.Resources.multiplecharts_outline
+            ncharts = 1
+            BackgroundWorker4.RunWorkerAsync()
         Catch ex As Exception
         End Try
     End Sub

@@ -197,7 +197,7 @@ Partial Public Class Form13
     ''' When splitchart is 1, this resets view state and redraws all charts. Otherwise it refreshes
     ''' JSON for each loaded chart and rechecks alerts. Exceptions are discarded.
     ''' </summary>
-    Private Sub BackgroundWorker5_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker5_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker5.RunWorkerCompleted
 
         Try
             If splitchart = 1 Then

@@ -39,7 +39,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs)
+    Private Sub DataGridView1_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseClick
         ' Clicking that corner cell starts the export.
         If e.ColumnIndex = -1 And e.RowIndex = -1 Then
             OpenInExcel()

@@ -159,16 +159,16 @@ Partial Public Class Form13
                             Else
 
                                 Dim check As Object
-                                check = YahooPartner(sym, "5d", "1d")
+                                check = ichart.YahooPartner(sym, "5d", "1d")
                                 If check = 200 Then
                                     ' The last row of the returned series gives the sell date and
                                     ' the closing price.
-                                    Dim lastindex As Object = countlist(0) - 1
-                                    Dim selldate2 As Date = datelst(lastindex)
+                                    Dim lastindex As Object = ichart.countlist(0) - 1
+                                    Dim selldate2 As Date = ichart.datelst(lastindex)
                                     buyprice = node("price").InnerText
                                     Try
                                         qty = selldate2.ToOADate - buydate.ToOADate + 1
-                                        sellprice = closelst(lastindex)
+                                        sellprice = ichart.closelst(lastindex)
                                         diff = Math.Round(((sellprice - buyprice) / buyprice) * 100, 1)
                                         namelist.Add(node("name").InnerText)
                                         datearr.Add(qty)

@@ -55,7 +55,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub ToolStripButton18_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton18_Click(sender As Object, e As EventArgs) Handles ToolStripButton18.Click
         Try
             clearselect()
             ToolStripComboBox2.Items.Clear()
@@ -454,7 +454,7 @@ Partial Public Class Form13
         ToolStripProgressBar2.Visible = False
     End Sub
 
-    Private Sub ToolStripButton23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton23.Click
         Try
             If news = 1 Then
                 WebBrowser1.Stop()
@@ -477,7 +477,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub ToolStripButton19_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton19_Click(sender As Object, e As EventArgs) Handles ToolStripButton19.Click
         ToolStripButton23_Click(Me, e)
     End Sub
 

@@ -68,7 +68,7 @@ Partial Public Class Form13
     ''' Process.Start with a web address opens it in the default browser; a failure to launch is
     ''' swallowed and nothing is shown.
     ''' </summary>
-    Private Sub ToolStripButton20_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton20_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton20.Click
         Try
             System.Diagnostics.Process.Start("http://www.tradingsuite.example")
         Catch ex As Exception
@@ -84,7 +84,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub ToolStripButton16_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton16_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton16.Click
         Try
             System.Diagnostics.Process.Start("https://www.x.com/exampletrader")
         Catch ex As Exception
@@ -92,7 +92,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub ToolStripMenuItem41_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem41_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem41.Click
         Try
             System.Diagnostics.Process.Start("https://youtu.be/EXAMPLEVID1")
         Catch ex As Exception
@@ -100,7 +100,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-	Private Sub ToolStripMenuItem4_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.tradingsuite.example/Support.html")
 		Catch ex As Exception
@@ -108,7 +108,7 @@ Partial Public Class Form13
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem5.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/university/technical/")
 		Catch ex As Exception
@@ -116,14 +116,14 @@ Partial Public Class Form13
 
 	End Sub
 
-	Private Sub ToolStripMenuItem7_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem7_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem7.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/s/sma.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ExplainBuyStopLossAndHoldValuesToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ExplainBuyStopLossAndHoldValuesToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExplainBuyStopLossAndHoldValuesToolStripMenuItem.Click
 		Dim myDialog As MsgBoxResult
 
 		myDialog = MsgBox("Franklin Oscillator Indicator moves in a wave like cycle, so by simulating future stock prices it is possible to estimate the next possible peak or valley of Franklin Oscillator." & vbCrLf & vbCrLf & "Based on these the trailing stop-loss and trailing target levels are estimated. The signal line forms a straight line at that level where the next buy or sell signal is estimated to happen. So this is an advanced predictive tool that leads the price change." & vbCrLf & vbCrLf & "When price is between signal level and target, it is HOLD. When price is between signal level and stop-loss it is WATCH and when price move above stop-loss it will give EXIT signal." & vbCrLf & vbCrLf & "Would you like to run the backtesting tool to plot these levels on the price chart?", MsgBoxStyle.YesNo, "Explanation of target and stop loss levels")
@@ -151,70 +151,70 @@ Partial Public Class Form13
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem8_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem8_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem8.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/e/ema.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem9_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem9_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem9.Click
 		Try
 			System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=EXAMPLEVID2")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem10.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/s/stochasticoscillator.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem11_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem11.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/r/rsi.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem12_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem12_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem12.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/a/aroonoscillator.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem13_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem13_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem13.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/m/macd.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem14_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem14_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem14.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/m/mfi.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem15_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem15_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem15.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/p/pricerateofchange.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem16_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem16_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem16.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/terms/c/chaikinoscillator.asp")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem17_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem17_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem17.Click
 		Try
 			System.Diagnostics.Process.Start("https://www.investopedia.com/stock-trading-4689660")
 		Catch ex As Exception
@@ -232,21 +232,21 @@ Partial Public Class Form13
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem18_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem18_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem18.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/university/futures/")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem19_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem19_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem19.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/university/options/")
 		Catch ex As Exception
 		End Try
 	End Sub
 
-	Private Sub ToolStripMenuItem20_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripMenuItem20_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem20.Click
 		Try
 			System.Diagnostics.Process.Start("http://www.investopedia.com/university/commodities/")
 		Catch ex As Exception
@@ -302,7 +302,7 @@ Partial Public Class Form13
 		End Try
 	End Sub
 
-	Private Sub ToolStripButton22_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub ToolStripButton22_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton22.Click
 		Dim i As Integer = 0
 		Dim selected As Integer = 0
 		Dim selectlist

@@ -231,7 +231,7 @@ Partial Public Class Form13
     ''' <summary>
     ''' Opens Form2 on the tab at zero-based index 3.
     ''' </summary>
-    Private Sub ToolStripButton11_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton11_Click(sender As Object, e As EventArgs) Handles ToolStripButton11.Click
         Try
             Form2.Show()
             Form2.TabControl1.SelectTab(3)
@@ -241,7 +241,7 @@ Partial Public Class Form13
     ''' <summary>
     ''' Opens Form2 on the tab at zero-based index 2.
     ''' </summary>
-    Private Sub ToolStripButton12_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton12_Click(sender As Object, e As EventArgs) Handles ToolStripButton12.Click
         Try
             Form2.Show()
             Form2.TabControl1.SelectTab(2)
@@ -251,7 +251,7 @@ Partial Public Class Form13
     ''' <summary>
     ''' Opens Form2 on the tab at zero-based index 4.
     ''' </summary>
-    Private Sub ToolStripButton13_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton13_Click(sender As Object, e As EventArgs) Handles ToolStripButton13.Click
         Try
             Form2.Show()
             Form2.TabControl1.SelectTab(4)
@@ -263,7 +263,7 @@ Partial Public Class Form13
     ''' Opens Form8 on the database entry at position numbase and removes three of its tabs. A
     ''' fourth tab is removed only when numbase is 0.
     ''' </summary>
-    Private Sub ToolStripButton10_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton10_Click(sender As Object, e As EventArgs) Handles ToolStripButton10.Click
         Try
             Form8.Show()
             ' numbase is an index into database, so it must lie within the list's range, or the
@@ -279,7 +279,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub ToolStripButton15_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton15_Click(sender As Object, e As EventArgs) Handles ToolStripButton15.Click
         Form18.Show()
     End Sub
 End Class

@@ -82,7 +82,7 @@ Partial Public Class Form13
         Dim rawlist As New ArrayList
         Dim rawnames As New ArrayList
         Try
-            checkme.scantype = scantype
+            checkme.scantype = scantype : checkme.tradetype = tradetype
             If scanlist = 0 Then
                 If verify.active = 0 And numbase = 0 Then
                     ' GetRange throws when there are fewer than 100 symbols; the outer Catch then

@@ -2,7 +2,7 @@ Imports System.Xml
 Partial Public Class Form13
     Inherits System.Windows.Forms.Form
 
-    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
 
         Try
 
@@ -224,7 +224,7 @@ Partial Public Class Form13
     End Function
 
 
-    Private Sub ToolStripButton14_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripButton14_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton14.Click
         Try
             ' Tells the completion handler this scan was stopped by the user.
             pstop = 1
@@ -248,6 +248,13 @@ Partial Public Class Form13
         Catch ex As Exception
 
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The side-panel scanner button stops a running scan, otherwise it starts one.
+    ''' </summary>
+    Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
+        If BackgroundWorker1.IsBusy Then ToolStripButton14_Click(sender, e) Else ToolStripButton15_Click(sender, e)
     End Sub
 
     Private Sub ToolStripButton41_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton41.Click

@@ -122,6 +122,11 @@ Partial Public Class Form13
         TextBox5.ForeColor = Color.Black
     End Sub
 
+    Private Sub TextBox1_GotFocus(sender As Object, e As EventArgs) Handles TextBox1.GotFocus
+        TextBox1.ForeColor = Color.Black
+        TextBox1.Text = Nothing
+    End Sub
+
     ''' <summary>
     ''' Applies the palette chosen by chartcolor to the form's panels, labels and lists. It is
     ''' declared as a Function with no return type, so it returns Nothing.
@@ -301,7 +306,7 @@ Partial Public Class Form13
         End Try
     End Function
 
-    Private Sub WebBrowser2_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs)
+    Private Sub WebBrowser2_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles WebBrowser2.DocumentCompleted
         Try
             ' A blank dark page is placed in WebBrowser3 only in the dark theme, and only when
             ' neither the fundamental nor the compare view is active.
@@ -516,7 +521,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub BackgroundWorker7_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker7_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker7.RunWorkerCompleted
         Try
             ' The worker sets errorcall to 1 only when a local reader returns code 100, and that
             ' selects display mode 3 instead of 0.

@@ -59,7 +59,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub BackgroundWorker8_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
+    Private Sub BackgroundWorker8_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker8.RunWorkerCompleted
         Try
             shownormalchart(3)
             ' Only intraday charts refresh. Timer8 re-runs ToolStripButton62_Click on each tick.

@@ -415,7 +415,7 @@ Partial Public Class Form13
     ''' targets, stops Timer5 and opens Form17. Otherwise it stops Timer10 and resumes Timer5 for
     ''' intraday data.
     ''' </summary>
-    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label4.Click
         Try
 
 
@@ -496,7 +496,7 @@ Partial Public Class Form13
 
 
     End Sub
-    Private Sub TextBox2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox2.KeyDown
 
         Try
 
@@ -551,7 +551,7 @@ Partial Public Class Form13
 
         End Try
     End Sub
-    Private Sub TextBox3_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox3_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox3.KeyDown
 
         Try
 
@@ -603,7 +603,7 @@ Partial Public Class Form13
 
         End Try
     End Sub
-    Private Sub TextBox4_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox4_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox4.KeyDown
 
         Try
 

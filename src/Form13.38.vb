@@ -18,7 +18,7 @@ Partial Public Class Form13
         Public wBottom As Integer
     End Structure
 
-    Public indicators As Object()
+    'Public indicators As Object()
 
     'flatline
 
@@ -97,7 +97,7 @@ Partial Public Class Form13
 
         End Try
     End Sub
-    Private Sub WebBrowser3_HandleCreated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub WebBrowser3_HandleCreated(ByVal sender As Object, ByVal e As EventArgs) Handles WebBrowser3.HandleCreated
         Try
             If chartcolor = 1 Then
                 WebBrowser3.DocumentText = "<html><body bgcolor='#292929'></body></html>"
@@ -125,7 +125,7 @@ Partial Public Class Form13
 
     End Sub
 
-    Private Sub TextBox5_ForeColorChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TextBox5_ForeColorChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextBox5.ForeColorChanged
         TextBox5.ForeColor = Color.Black
 
     End Sub

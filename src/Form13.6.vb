@@ -323,7 +323,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub BackgroundWorker10_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs)
+    Private Sub BackgroundWorker10_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker10.ProgressChanged
         Try
 
             With ToolStripStatusLabel1

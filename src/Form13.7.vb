@@ -229,7 +229,7 @@ Partial Public Class Form13
         End Try
     End Sub
 
-    Private Sub BackgroundWorker3_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs)
+    Private Sub BackgroundWorker3_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker3.ProgressChanged
         Try
             With ToolStripStatusLabel1
                 If ToolStripProgressBar1.Visible Then

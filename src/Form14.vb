@@ -207,14 +207,14 @@ Public Class Form14
                         End If
                     Next
                     ' The trade book gets a record only when the lot covers the sale. buyquantity
-                    ' is the whole lot and sellquantity is the part sold.
+                    ' and sellquantity are both the part sold.
                     If bquantity >= quantity Then
                         Dim dt2 As String = DateTimePicker1.Value.Month & "/" & DateTimePicker1.Value.Day & "/" & DateTimePicker1.Value.Year
                         Dim writeout2 As Object = "<" & dbase & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol.Replace("&", "&amp;") & "</symbol>" & vbNewLine & vbTab & _
                         "<name>" & currentname.Replace("&", "&amp;") & "</name>" & vbNewLine & vbTab & _
                         "<buydate>" & dt & "</buydate>" & vbNewLine & vbTab & _
                         "<buyprice>" & bprice & "</buyprice>" & vbNewLine & vbTab & _
-                        "<buyquantity>" & bquantity & "</buyquantity>" & vbNewLine & _
+                        "<buyquantity>" & quantity & "</buyquantity>" & vbNewLine & _
                         "<selldate>" & dt2 & "</selldate>" & vbNewLine & vbTab & _
                         "<sellprice>" & price & "</sellprice>" & vbNewLine & vbTab & _
                         "<sellquantity>" & quantity & "</sellquantity>" & vbNewLine & _

@@ -331,7 +331,7 @@ Public Class Form2
                     Dim exc As String
                     Dim datatype As String
                     Dim p As Integer = 0
-                    While p < nodeListarray.Count - 1
+                    While p < nodeListarray.Count
                         For Each node As Xml.XmlNode In nodeListarray.Item(p)
                             Try
                                 If node.Name = "symbol" Then symbol = node.InnerText

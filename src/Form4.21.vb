@@ -647,9 +647,9 @@ Partial Public Class Form4
 
                     If ti = 1 Then
                         DataArray(j, 6) = dt
-                        DataArray(j, 7) = TradingSimulator.wmadata(e + emax)
+                        DataArray(j, 7) = TradingSimulator.wmadata(e + dtend)
                         DataArray(j, 8) = dt
-                        DataArray(j, 9) = TradingSimulator.wmaemadata(e + emax)
+                        DataArray(j, 9) = TradingSimulator.wmaemadata(e + dtend)
                         ' Any 1.79E+308 in the indicator data sets pctr, which shows the
                         ' missing-data notice below.
                         If TradingSimulator.wmadata(e + emax) = 1.79E+308 Then

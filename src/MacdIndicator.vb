@@ -14,7 +14,7 @@ Module MacdIndicator
             signal9.Clear()
             Dim i As Integer = 0
             Dim j As Integer = 0
-            Dim sam As Integer = 0
+            Dim sam As Double = 0
             While i < ichart.countlist(0)
 
                 Dim a As Object = MovingAverage.GetEmaValue(12, i) - MovingAverage.GetEmaValue(26, i)
@@ -32,14 +32,14 @@ Module MacdIndicator
             Next
             Dim siggg = sam / 9
 
-            While j < 34
+            While j < 33
                 ' 1.79E+308 marks points that have no signal yet.
                 signal9.Add(1.79E+308)
                 j += 1
             End While
-            ' The seed sits at index 34, so smoothing starts at 35 and each signal index matches
+            ' The seed sits at index 33, so smoothing starts at 34 and each signal index matches
             ' its MACD index.
-            signal9.Insert(34, siggg)
+            signal9.Insert(33, siggg)
             j = j + 1
 
 

@@ -15,13 +15,13 @@ Module MovingAverage
     ''' </summary>
     Function create(ByVal m As Integer)
         Try
-            Dim i As Integer = 0
+            Dim i As Double = 0
             Dim j As Integer = 0
             ' Smoothing factor 2/(m+1); for m = 12 it is 2/13, about 0.154.
             Dim n As Object = 2 / (m + 1)
             If m = 5 Then
                 ema5.Clear()
-                For Each l As Object In endlists(0, 5)
+                For Each l As Object In ichart.endlists(0, 5)
                     i += l
                 Next
                 Dim avg As Object = i / 5
@@ -35,8 +35,8 @@ Module MovingAverage
                 ' the first five values) lands on bar 4.
                 ema5.Insert(4, avg)
                 j += 1
-                While j < countlist(0)
-                    Dim closeprice As Object = closelst(j)
+                While j < ichart.countlist(0)
+                    Dim closeprice As Object = ichart.closelst(j)
 
                     ' Each value reads the entry for the previous bar, so the list must be filled
                     ' contiguously from index 0.
@@ -46,7 +46,7 @@ Module MovingAverage
                 End While
                 Return ema5.Count
             ElseIf m = 12 Then
-                For Each l As Object In endlists(0, 12)
+                For Each l As Object In ichart.endlists(0, 12)
                     i += l
                 Next
                 Dim avg As Object = i / 12
@@ -56,8 +56,8 @@ Module MovingAverage
                 End While
                 Ema12Values.Insert(11, avg)
                 j += 1
-                While j < countlist(0)
-                    Dim closeprice As Object = closelst(j)
+                While j < ichart.countlist(0)
+                    Dim closeprice As Object = ichart.closelst(j)
                     Dim ema As Object = (closeprice * n) + (Ema12Values(j - 1) * (1 - n))
                     Ema12Values.Add(ema)
                     j += 1
@@ -65,7 +65,7 @@ Module MovingAverage
                 Return Ema12Values.Count
             ElseIf m = 26 Then
                 ema26.Clear()
-                For Each l As Object In endlists(0, 26)
+                For Each l As Object In ichart.endlists(0, 26)
                     i += l
                 Next
                 Dim avg As Object = i / 26
@@ -75,8 +75,8 @@ Module MovingAverage
                 End While
                 ema26.Insert(25, avg)
                 j += 1
-                While j < countlist(0)
-                    Dim closeprice As Object = closelst(j)
+                While j < ichart.countlist(0)
+                    Dim closeprice As Object = ichart.closelst(j)
                     Dim ema As Object = (closeprice * n) + (ema26(j - 1) * (1 - n))
                     ema26.Add(ema)
                     j += 1
@@ -84,7 +84,7 @@ Module MovingAverage
                 Return ema26.Count
             ElseIf m = 50 Then
                 ema50.Clear()
-                For Each l As Object In endlists(0, 50)
+                For Each l As Object In ichart.endlists(0, 50)
                     i += l
                 Next
                 Dim avg As Object = i / 50
@@ -94,8 +94,8 @@ Module MovingAverage
                 End While
                 ema50.Insert(49, avg)
                 j += 1
-                While j < countlist(0)
-                    Dim closeprice As Object = closelst(j)
+                While j < ichart.countlist(0)
+                    Dim closeprice As Object = ichart.closelst(j)
                     Dim ema As Object = (closeprice * n) + (ema50(j - 1) * (1 - n))
                     ema50.Add(ema)
                     j += 1
@@ -103,7 +103,7 @@ Module MovingAverage
                 Return ema50.Count
             ElseIf m = 100 Then
                 ema100.Clear()
-                For Each l As Object In endlists(0, 100)
+                For Each l As Object In ichart.endlists(0, 100)
                     i += l
                 Next
                 Dim avg As Object = i / 100
@@ -113,8 +113,8 @@ Module MovingAverage
                 End While
                 ema100.Insert(99, avg)
                 j += 1
-                While j < countlist(0)
-                    Dim closeprice As Object = closelst(j)
+                While j < ichart.countlist(0)
+                    Dim closeprice As Object = ichart.closelst(j)
                     Dim ema As Object = (closeprice * n) + (ema100(j - 1) * (1 - n))
                     ema100.Add(ema)
                     j += 1
@@ -136,9 +136,9 @@ Module MovingAverage
             Dim x As Integer = 0
             Dim i = n + id
             Dim avg
-            Dim y As Integer = 0
+            Dim y As Double = 0
             Dim k As Object = 2 / (m + 1)
-            For Each l As Object In endlists(0, m)
+            For Each l As Object In ichart.endlists(0, m)
                 y += l
             Next
             avg = y / m
@@ -150,8 +150,8 @@ Module MovingAverage
             emalist.Insert(m - 1 + n, avg)
             x += 1
             i += 1
-            While x < countlist(0)
-                Dim closeprice As Object = closelst(x)
+            While x < ichart.countlist(0)
+                Dim closeprice As Object = ichart.closelst(x)
                 ' The previous value comes from the same block, at offset n.
                 Dim ema As Object = (closeprice * k) + (emalist(n + x - 1) * (1 - k))
                 emalist.Insert(i, ema)
@@ -222,8 +222,8 @@ Module MovingAverage
             While v < m
                 ' countlist(0) is used as the block offset, so this reads the second block of
                 ' emalist on the assumption that each block holds countlist(0) entries.
-                If GetEmaListValue(countlist(0), n + v) < 500000 Then
-                    r.Add(GetEmaListValue(countlist(0), n + v))
+                If GetEmaListValue(ichart.countlist(0), n + v) < 500000 Then
+                    r.Add(GetEmaListValue(ichart.countlist(0), n + v))
                 Else
                     r.Add(0)
                 End If

@@ -26,10 +26,10 @@ Module MovingAverage2
                 Loop
                 ' na runs from 0 to count−m inclusive. For example, 30 closes at m=5 give 4
                 ' markers plus 26 averages, 30 in all.
-                Do Until na > (countlist(0) - m)
+                Do Until na > (ichart.countlist(0) - m)
 
                     Dim total As Decimal = 0
-                    For Each i In endlists(na, m)
+                    For Each i In ichart.endlists(na, m)
                         total += i
                     Next
                     Dim result = total / m
@@ -46,10 +46,10 @@ Module MovingAverage2
                     Period10Averages.Add(1.79e+308)
                     count += 1
                 Loop
-                Do Until na > (countlist(0) - m)
+                Do Until na > (ichart.countlist(0) - m)
 
                     Dim total As Decimal = 0
-                    For Each i In endlists(na, m)
+                    For Each i In ichart.endlists(na, m)
                         total += i
                     Next
                     Dim result = total / m
@@ -64,10 +64,10 @@ Module MovingAverage2
                     Period25Averages.Add(1.79e+308)
                     count += 1
                 Loop
-                Do Until na > (countlist(0) - m)
+                Do Until na > (ichart.countlist(0) - m)
 
                     Dim total As Decimal = 0
-                    For Each i In endlists(na, m)
+                    For Each i In ichart.endlists(na, m)
                         total += i
                     Next
                     Dim result = total / m
@@ -98,10 +98,10 @@ Module MovingAverage2
                 smalist.Add(1.79e+308)
                 count += 1
             Loop
-            Do Until na > (countlist(0) - m)
+            Do Until na > (ichart.countlist(0) - m)
 
                 Dim total As Decimal = 0
-                For Each i In endlists(na, m)
+                For Each i In ichart.endlists(na, m)
                     total += i
                 Next
                 Dim result = total / m
@@ -165,8 +165,8 @@ Module MovingAverage2
             Dim templist As New ArrayList
             Do Until count >= m
                 ' The offset countlist(0) skips the first createall run and reads the second.
-                If GetAverage(countlist(0), n + count) < 500000 Then
-                    templist.Add(GetAverage(countlist(0), n + count))
+                If GetAverage(ichart.countlist(0), n + count) < 500000 Then
+                    templist.Add(GetAverage(ichart.countlist(0), n + count))
                 Else
                     templist.Add(0)
                 End If

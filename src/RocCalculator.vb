@@ -9,17 +9,17 @@ Module RocCalculator
             Dim ndex As Integer = 0
             RocValues.Clear()
             momentum.Clear()
-            ' The first m-1 bars have no base close, so they hold the 1.79E+308 placeholder.
-            While ndex < m - 1
+            ' The first m bars have no base close, so they hold the 1.79E+308 placeholder.
+            While ndex < m
                 RocValues.Add(1.79E+308)
                 momentum.Add(1.79E+308)
                 ndex += 1
             End While
-            While ndex < countlist(0)
-                Dim d As Double = closelst(ndex)
-                ' The base is m-1 bars back: with m=10, closes 100 then 110 give momentum 10 and
+            While ndex < ichart.countlist(0)
+                Dim d As Double = ichart.closelst(ndex)
+                ' The base is m bars back: with m=10, closes 100 then 110 give momentum 10 and
                 ' ROC 10.
-                Dim b As Double = closelst(ndex - m + 1)
+                Dim b As Double = ichart.closelst(ndex - m)
                 Dim r As Double = ((d - b) / b) * 100
                 momentum.Add(d - b)
                 RocValues.Add(r)

@@ -31,10 +31,10 @@ Module RsiCalculator
                 tempplus.Add(0)
                 tempminus.Add(0)
                 plus += 1
-                Do Until plus >= countlist(0)
+                Do Until plus >= ichart.countlist(0)
 
 
-                    Dim x = (closelst(plus) - closelst(plus - 1))
+                    Dim x = (ichart.closelst(plus) - ichart.closelst(plus - 1))
 
                     If x > 0 Then
                         tempplus.Add(x)
@@ -55,7 +55,7 @@ Module RsiCalculator
                     minus += 1
                 Loop
 
-                Do Until minus >= countlist(0)
+                Do Until minus >= ichart.countlist(0)
 
                     ' Wilder smoothing is (previous × 13 + current) / 14 when m is 14. For
                     ' example, previous 2 and current 4 give 30/14 ≈ 2.14.
@@ -65,16 +65,16 @@ Module RsiCalculator
                     smaplus.Add(p)
                     smaminus.Add(m1)
                     ' Losses are stored as negatives, hence Abs. With no loss the ratio is set to
-                    ' 0, which makes the index 0, not 100.
+                    ' 1.79E+308, which makes the index 100.
                     If m1 <> 0 Then
                         Dim r = Abs(p / m1)
                         rs.Add(r)
                     Else
-                        rs.Add(0)
+                        rs.Add(1.79E+308)
                     End If
                     minus += 1
                 Loop
-                Do Until count >= countlist(0)
+                Do Until count >= ichart.countlist(0)
                     ' For example, rs 2 gives 100 − 100/3 ≈ 66.67.
                     Dim x = 100 - (100 / (1 + rs.Item(count)))
                     index.Add(x)
@@ -91,12 +91,12 @@ Module RsiCalculator
                     tempminus.Add(0)
                     plus += 1
                 Loop
-                Do Until plus >= countlist(0)
+                Do Until plus >= ichart.countlist(0)
                     Dim x
-                    For Each x In closelists(lpp, 14)
+                    For Each x In ichart.closelists(lpp, 14)
                         addna += x
                     Next
-                    Dim xz = (closelst(plus) - (addna / 14))
+                    Dim xz = (ichart.closelst(plus) - (addna / 14))
                     If xz > 0 Then
                         tempplus.Add(xz)
                         tempminus.Add(0)
@@ -115,7 +115,7 @@ Module RsiCalculator
                     minus += 1
                 Loop
 
-                Do Until minus >= countlist(0)
+                Do Until minus >= ichart.countlist(0)
                     Dim p = (((smaplus(minus - 1) * 13) + tempplus(minus)) / 14)
                     Dim m1 = (((smaminus(minus - 1) * 13) + tempminus(minus)) / 14)
 
@@ -125,11 +125,11 @@ Module RsiCalculator
                         Dim r = Abs(p / m1)
                         rs.Add(r)
                     Else
-                        rs.Add(0)
+                        rs.Add(1.79E+308)
                     End If
                     minus += 1
                 Loop
-                Do Until count >= countlist(0)
+                Do Until count >= ichart.countlist(0)
                     Dim x = 100 - (100 / (1 + rs.Item(count)))
                     index.Add(x)
                     count += 1

@@ -292,10 +292,10 @@ Public Class Splashscreen
             Dim cookieread = getCookies()
             ' A result of 200 means success. On failure the partner source is tried for two years
             ' of daily data.
-            Dim index1 As Object = YahooAPI(indsym(0), 75, 1)
+            Dim index1 As Object = ichart.YahooAPI(indsym(0), 75, 1)
             If index1 <> 200 Then
                 yahooresponse = False
-                index1 = YahooPartner(indsym(0), "2y", "1d")
+                index1 = ichart.YahooPartner(indsym(0), "2y", "1d")
             End If
             If index1 = 200 Then
                 k = 1
@@ -321,16 +321,16 @@ Public Class Splashscreen
                         ' fresh.
                         MovingAverage.emalist.Clear()
                         MovingAverage.createall(CInt(mnode.Item("ema1").InnerText), 0)
-                        MovingAverage.createall(CInt(mnode.Item("ema2").InnerText), countlist(0))
+                        MovingAverage.createall(CInt(mnode.Item("ema2").InnerText), ichart.countlist(0))
                     Else
                         MovingAverage.emalist.Clear()
                         MovingAverage.createall(12, 0)
-                        MovingAverage.createall(26, countlist(0))
+                        MovingAverage.createall(26, ichart.countlist(0))
                     End If
                 Catch ex As Exception
                     MovingAverage.emalist.Clear()
                     MovingAverage.createall(12, 0)
-                    MovingAverage.createall(26, countlist(0))
+                    MovingAverage.createall(26, ichart.countlist(0))
                 End Try
                 MovingAverage.create(26)
                 TradingSimulator.create(50, 25, 5)

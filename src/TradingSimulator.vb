@@ -63,14 +63,14 @@ Module TradingSimulator
         Dim j As Integer = 1
         Dim itr = 1
         Dim total = 0
-        Dim product = 0
+        Dim product = 0.0
         Dim ema
-        Dim emasum = 0
+        Dim emasum = 0.0
         Dim alpha
         Dim emalist As New ArrayList
         Dim ppp = 0
         Dim pppp = 0
-        Dim frankemasum = 0
+        Dim frankemasum = 0.0
         Try
             wmalist.Clear()
             wmaema.Clear()
@@ -132,7 +132,7 @@ Module TradingSimulator
                 ppp = ppp + 1
             End While
             frankarray.AddRange(emalist)
-            While pppp < m - 1 + (n - 1) + (p - 1)
+            While pppp < m + (n - 1) + (p - 1)
                 frankema.Add(1.79E+308)
                 pppp = pppp + 1
             End While
@@ -487,7 +487,7 @@ Module TradingSimulator
     End Function
     ''' <summary>
     ''' Seeds smalllist with the last 79 closes, oldest first, and starts one level search.
-    ''' simulateFranklin needs at least 75 entries, counting the close it appends, to seed its
+    ''' simulateFranklin needs at least 74 entries, counting the close it appends, to seed its
     ''' 25-value EMA; 79 plus the first simulated close gives 80. iteration is reset here, and
     ''' simulate calls back here after every recorded sample, so max_eod_iterations caps the steps
     ''' of one sample path, not the whole search.
@@ -885,7 +885,7 @@ Module TradingSimulator
         Dim Numerator As Double = 0
 
         Dim ppi As Integer = 0
-        Dim plaw_ema As Integer = 0
+        Dim plaw_ema As Double = 0
 
         Dim WMA_FirstEMA As Object
         Dim WMA_EMAAlpha As Object
@@ -924,11 +924,11 @@ Module TradingSimulator
             End While
 
             'Compute the WMA List
-            While pi < smalllist.Count - 1
+            While pi < smalllist.Count
                 ' Each window starts at pj and holds 50 closes weighted 1 to 50 in order, so the
-                ' last close of a window weighs most. The loop stops at smalllist.Count - 1: with
-                ' 80 entries it fills indexes 49 to 78, 30 values.
-                For Each close In smalllist.GetRange(pj, WMAPeriod)
+                ' last close of a window weighs most. With 80 entries it fills indexes 49 to 79,
+                ' 31 values.
+                For Each close As Object In smalllist.GetRange(pj, WMAPeriod)
                     If IsNumeric(close) Then
                         ' Format rounds the running sum to one decimal at every step and the text
                         ' is converted back to Double. A non-numeric entry adds nothing but still

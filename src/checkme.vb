@@ -37,16 +37,16 @@ Module checkme
         Dim v = 1
         Dim w = 1
         Dim y = 0
-        Dim x = 0
+        Dim x = 0.0
         Dim aa = 0
-        Dim ab = 0
+        Dim ab = 0.0
         Dim ac As Object
         Dim ad As Object
         Dim ae As Object
         Dim af As Object
         Dim ag = New ArrayList
         Dim ah = 0
-        Dim ai = 0
+        Dim ai = 0.0
 
         Try
             ' These are module-level lists shared by every scan, so a run must finish before the
@@ -123,14 +123,14 @@ Module checkme
                 ag.Add(ae - af)
                 ' syvanix is the gap between the wma and its ema, in percent of the wma. Example:
                 ' wma 110, ema 100 gives (110 - 100) / 110 * 100 = 9.09. The ratio does not change
-                ' under the qq scaling; ag and frankema do.
+                ' under the qq scaling; ag does.
                 Dim fv As Object = ((ae - af) / ae) * 100
                 syvanix.Add(fv)
                 aa = aa + 1
             Loop
 
-            ' frankema padding is 49 + 24 + 4 = 78 slots, so its first value sits at index 78.
-            Do While ah < p - 1 + (q - 1) + (r - 1)
+            ' frankema padding is 50 + 24 + 4 = 78 slots, so its first value sits at index 78.
+            Do While ah < p + (q - 1) + (r - 1)
                 frankema.Add(1.79 * (10 ^ 308))
                 ah = ah + 1
             Loop
@@ -147,9 +147,8 @@ Module checkme
             Dim fc = 2 / (r + 1)
             Do While ah < syvanix.Count
                 Dim fe As Object
-                ' Each step here smooths ag, the raw wma minus ema difference, with weight 1/3 (fc
-                ' = 2 / 6), while the seed above is built from syvanix percents.
-                fe = ag.Item(ah) * fc + frankema.Item(ah - 1) * (1 - fc)
+                ' Each step smooths syvanix with weight 1/3 (fc = 2 / 6).
+                fe = syvanix.Item(ah) * fc + frankema.Item(ah - 1) * (1 - fc)
                 frankema.Add(fe)
                 ah = ah + 1
             Loop
@@ -294,7 +293,7 @@ Module checkme
             syvanix2 = syvanix.Item(i - 1)
             syvanix3 = syvanix.Item(i - 2)
 
-            If scantype = 1 Then GoTo depth
+            If scantype = 0 Then GoTo depth
             If trend = 0 Then
                 If syvanix1 > syvanix2 Then
                     If syvanix1 < highcut And syvanix1 > lowcut Then
@@ -943,7 +942,7 @@ depth:
             If tradetype = 0 Then
                 Dim stdev = 51
                 Dim dev As New ArrayList
-                dev.AddRange(stdevline(80, ichart.countlist(0) - 80))
+                dev.AddRange(stdevline(80, n))
                 t.Clear()
                 Dim red = 0
                 ' The loop starts at 51 because dev(stdev - 50) and q(stdev - 1) must exist. An
@@ -1123,12 +1122,12 @@ depth:
             Dim ftemp As New ArrayList
             Dim va As Integer = 0
             Do While va < m
-                ' dev(k) is 0 for k below 140. Otherwise it is the spread of frankema(k - 50) to
-                ' frankema(k - 1), independent of n.
+                ' dev(k) is 0 for k below 140. Otherwise it is the spread of frankema(n + k - 50)
+                ' to frankema(n + k - 1).
                 If va < 140 Then
                     ftemp.Add(0)
                 Else
-                    ftemp.Add(StdDeviation(syvanixemalists(va - 50, 50)))
+                    ftemp.Add(StdDeviation(syvanixemalists(n + va - 50, 50)))
                 End If
 
                 va = va + 1

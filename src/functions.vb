@@ -252,7 +252,7 @@ Module functions
                     crosshair = "svg.append('g').attr('class', 'crosshair').call(crosshair);"
                 End If
 
-            ElseIf Form13.buysell = 1 And countlist(0) > 90 Then
+            ElseIf Form13.buysell = 1 And ichart.countlist(0) > 90 Then
                 Dim actn As String = "Buy"
 
                 If Form13.pdata = "Daily" Then

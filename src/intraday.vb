@@ -216,8 +216,8 @@ Module intraday
                 Dim closeNodes = xmlObj.GetElementsByTagName("close")
                 For Each node As Xml.XmlNode In closeNodes
                     If node.InnerText IsNot "" Then
-                        closeList.Add(node.InnerText)
-                        endList.Add(node.InnerText)
+                        closeList.Add(Val(node.InnerText))
+                        endList.Add(Val(node.InnerText))
                     Else
                         closeList.Add(closeList(closeList.Count - 1))
                         endList.Add(closeList(closeList.Count - 1))

@@ -459,10 +459,9 @@ Module splitchart1
                     .LabelColor = Color.Black
                     .TicksColor = Color.Black
                     .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.ManualRange
-                    ' Removing the first `lastdate` entries leaves as many entries as the first
-                    ' day held. These are the last day's bars only when every day has the same
-                    ' number of bars. openList, highList, lowList, volList and d3dateList are not
-                    ' trimmed and keep their full length.
+                    ' Removing the first `lastdate` entries leaves the last day's bars. openList,
+                    ' highList, lowList, volList and d3dateList are not trimmed and keep their
+                    ' full length.
                     endList.RemoveRange(0, lastdate)
                     dateList.RemoveRange(0, lastdate)
                     timeList.RemoveRange(0, lastdate)
@@ -489,23 +488,21 @@ Module splitchart1
     End Function
 
     ''' <summary>
-    ''' Counts the bars from the first date change to the end of the list. Example: three days of
-    ''' 390 bars (1170 in total) first change date at index 389, giving 1170 − 389 − 1 = 780. With
-    ''' no date change the result is 0.
+    ''' Counts the bars before the last date change. Example: days of 390, 390 and 50 bars (830 in
+    ''' total) last change date after index 779, giving 780. With no date change the result is 0.
     ''' </summary>
     Public Function findLastday()
         Dim day1 As Integer = 0
         Dim lastday As Integer = 0
         Dim difference = countlist() - 1
         Try
-            While day1 < difference - 1
+            While day1 < difference
                 ' dateList text in yyyy-MM-dd form is converted to DateTime here, so the entries
                 ' must stay parseable as dates.
                 Dim day3 As DateTime = dateList(day1)
                 Dim day4 As DateTime = dateList(day1 + 1)
                 If day3.ToOADate < day4.ToOADate Then
-                    lastday = CInt(countlist() - day1 - 1)
-                    Exit While
+                    lastday = day1 + 1
                 End If
                 day1 += 1
             End While
@@ -1283,9 +1280,9 @@ Module splitchart1
         Dim loop2 As Integer = 1
         Dim loop1 As Integer = 1
         Dim emasum As Integer = 0
-        Dim sum As Integer = 0
-        Dim sum2 As Integer = 0
-        Dim sum3 As Integer = 0
+        Dim sum As Double = 0
+        Dim sum2 As Double = 0
+        Dim sum3 As Double = 0
         Dim constant2, constant3 As Object
         Dim counter3 As Integer = 0
         Dim counter4 As Integer = 0
@@ -1316,10 +1313,8 @@ Module splitchart1
             End If
             Do While counter < (countlist())
                 For Each stkend In closelists(counter2, period)
-                    ' sum is an Integer, so each partial sum is rounded to a whole number. The ×10
-                    ' multiplier gives closes under 100 a resolution of 0.1 instead of 1. Example:
-                    ' for period 3, closes 10, 11 and 12 give (10·1 + 11·2 + 12·3)·10 = 680, and
-                    ' 680 / 6 = 113.33.
+                    ' Closes under 100 are scaled by 10. Example: for period 3, closes 10, 11 and
+                    ' 12 give (10·1 + 11·2 + 12·3)·10 = 680, and 680 / 6 = 113.33.
                     sum = sum + stkend * loop2 * multiplier
                     loop2 += 1
                 Next
@@ -1336,8 +1331,7 @@ Module splitchart1
                 newList1.Add(1.79E+308)
                 counter3 += 1
             Loop
-            ' The seed is the simple mean of the first period2 real WMA values. sum2 is an
-            ' Integer, so the running sum is rounded at each step.
+            ' The seed is the simple mean of the first period2 real WMA values.
             For Each stkend In wmalist.GetRange(period - 1, period2)
                 sum2 = sum2 + stkend
             Next
@@ -1361,14 +1355,13 @@ Module splitchart1
             frankarray.AddRange(newList1)
 
             ' Padding for frankema adds period3-1 more slots, so its seed sits at index
-            ' period+period2+period3-3.
-            Do While counter4 < (period - 1 + period2 - 1 + period3 - 1)
+            ' period+period2+period3-2.
+            Do While counter4 < (period + period2 - 1 + period3 - 1)
                 frankema.Add(1.79E+308)
                 counter4 += 1
             Loop
             ' The seed averages period3 values starting at the first real gap value, index
-            ' period+period2-1. sum3 is an Integer, so each partial sum of these percentages is
-            ' rounded.
+            ' period+period2-1.
             For Each stkend In newList1.GetRange(period + period2 - 1, period3)
                 sum3 = sum3 + stkend
             Next

@@ -375,8 +375,8 @@ Module splitchart2
         Dim titleFont As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim ltp = findLastday()
-            Form1.XyChartNETCtl1.ClearChartData()
-            With Form1.XyChartNETCtl1
+            Form1.XyChartNETCtl2.ClearChartData()
+            With Form1.XyChartNETCtl2
                 .LogEvent.DisplayErrorMsg = False
                 With .Title
                     .Font = titleFont
@@ -478,19 +478,18 @@ Module splitchart2
 
     End Function
     ''' <summary>
-    ''' Returns count - a - 1 for the first index a whose date is earlier than the next one, and 0
-    ''' when no such pair is found. Example: dates d1, d1, d2, d2, d2 give a = 1 and 5 - 1 - 1 = 3.
-    ''' The last pair is never compared, since a stops below count - 2.
+    ''' Returns a + 1 for the last index a whose date is earlier than the next one, the number of
+    ''' bars before the last day, and 0 when no such pair is found. Example: dates d1, d1, d2, d2,
+    ''' d2 give a = 1 and 2.
     ''' </summary>
     Public Function findLastday()
         Dim a As Integer = 0
         Dim b As Integer = 0
         Dim lastindex As Object = countlist() - 1
         Try
-            While a < lastindex - 1
+            While a < lastindex
                 If CDate(dateList(a)).ToOADate < CDate(dateList(a + 1)).ToOADate Then
-                    b = countlist() - a - 1
-                    Exit While
+                    b = a + 1
                 End If
                 a += 1
             End While
@@ -527,8 +526,8 @@ Module splitchart2
                 i += 1
                 j += 1
             End While
-            Form1.XyChartNETCtl1.ChartData = JBData
-            Form1.XyChartNETCtl1.Refresh()
+            Form1.XyChartNETCtl2.ChartData = JBData
+            Form1.XyChartNETCtl2.Refresh()
         Catch ex As Exception
         End Try
     End Function
@@ -539,8 +538,8 @@ Module splitchart2
         Dim titleFont As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim ltp = findLastday()
-            Form4.XyChartNETCtl1.ClearChartData()
-            With Form4.XyChartNETCtl1
+            Form4.XyChartNETCtl2.ClearChartData()
+            With Form4.XyChartNETCtl2
                 .LogEvent.DisplayErrorMsg = False
                 With .Title
                     .Font = titleFont
@@ -663,9 +662,9 @@ Module splitchart2
                 i += 1
                 j += 1
             End While
-            Form4.XyChartNETCtl1.ChartData = JBData
+            Form4.XyChartNETCtl2.ChartData = JBData
 
-            Form4.XyChartNETCtl1.Refresh()
+            Form4.XyChartNETCtl2.Refresh()
         Catch ex As Exception
         End Try
     End Function
@@ -1272,14 +1271,14 @@ Module splitchart2
         Dim wmaquarter1 As Integer = 1
         Dim wmaema11 As Integer = 1
         Dim wmaquarter2 As Integer = 0
-        Dim weightedsum As Integer = 0
+        Dim weightedsum As Double = 0
         Dim wmaema12 As Integer = 0
-        Dim wmaquarter3 As Integer = 0
+        Dim wmaquarter3 As Double = 0
         Dim wmamulti As Object
         Dim wmaemavalue As Object
 
         Dim zero As New ArrayList
-        Dim wmaquarter4 As Integer = 0
+        Dim wmaquarter4 As Double = 0
         Dim wmaema4 As Integer = 0
         Try
             wmalist.Clear()
@@ -1353,9 +1352,9 @@ Module splitchart2
             End While
             frankarray.AddRange(zero)
 
-            ' frankema gets (m - 1) + (n - 1) + (p - 1) fillers, then a seed equal to the mean of
+            ' frankema gets m + (n - 1) + (p - 1) fillers, then a seed equal to the mean of
             ' zero(m + n - 1) through zero(m + n + p - 2).
-            While wmaema4 < (m - 1) + (n - 1) + (p - 1)
+            While wmaema4 < m + (n - 1) + (p - 1)
                 frankema.Add(1.79E+308)
                 wmaema4 += 1
             End While

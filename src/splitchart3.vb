@@ -415,9 +415,9 @@ Module splitchart3
         Dim allday_font As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim lastdayposition = findLastday()
-            Form1.XyChartNETCtl1.ClearChartData()
+            Form1.XyChartNETCtl3.ClearChartData()
 
-            With Form1.XyChartNETCtl1
+            With Form1.XyChartNETCtl3
                 .LogEvent.DisplayErrorMsg = False
                 .Title.Font = allday_font
                 .Title.Color = Color.Blue
@@ -526,8 +526,8 @@ Module splitchart3
     End Function
 
     ''' <summary>
-    ''' Returns countlist() - 1 minus the index of the first bar whose next bar has a later date, or
-    ''' 0 with no change. Dates A, A, A, B, B give 2. The final pair of bars is not compared.
+    ''' Returns 1 plus the index of the last bar whose next bar has a later date, the number of bars
+    ''' before the last day, or 0 with no change. Dates A, A, A, B, B give 3.
     ''' </summary>
     Public Function findLastday()
         Dim serialstockprice As Integer = 0
@@ -535,14 +535,13 @@ Module splitchart3
         Dim y As Integer = countlist() - 1
 
         Try
-            While serialstockprice < (y - 1)
+            While serialstockprice < y
 
                 Dim olddate1 As Date = dateList(serialstockprice)
                 Dim newdate1 As Date = dateList(serialstockprice + 1)
 
                 If olddate1.ToOADate < newdate1.ToOADate Then
-                    lastdayposition = countlist() - serialstockprice - 1
-                    Exit While
+                    lastdayposition = serialstockprice + 1
                 End If
 
                 serialstockprice = serialstockprice + 1
@@ -580,8 +579,8 @@ Module splitchart3
                 index2 = index2 + 1
             End While
 
-            Form1.XyChartNETCtl1.ChartData = OneD_series
-            Form1.XyChartNETCtl1.Refresh()
+            Form1.XyChartNETCtl3.ChartData = OneD_series
+            Form1.XyChartNETCtl3.Refresh()
         Catch ex As Exception
 
         End Try
@@ -595,9 +594,9 @@ Module splitchart3
         Dim allday_font As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim lastdayposition = findLastday()
-            Form4.XyChartNETCtl1.ClearChartData()
+            Form4.XyChartNETCtl3.ClearChartData()
 
-            With Form4.XyChartNETCtl1
+            With Form4.XyChartNETCtl3
                 .LogEvent.DisplayErrorMsg = False
                 .Title.Font = allday_font
                 .Title.Color = Color.Blue
@@ -727,8 +726,8 @@ Module splitchart3
                 index2 = index2 + 1
             End While
 
-            Form4.XyChartNETCtl1.ChartData = OneD_series
-            Form4.XyChartNETCtl1.Refresh()
+            Form4.XyChartNETCtl3.ChartData = OneD_series
+            Form4.XyChartNETCtl3.Refresh()
         Catch ex As Exception
 
         End Try
@@ -1396,12 +1395,12 @@ Module splitchart3
         Dim valuecount As Integer = 1
         Dim nvalue As Integer = 1
         Dim nsum As Integer = 0
-        Dim incarray As Integer = 0
-        Dim piid As Integer = 0
+        Dim incarray As Double = 0
+        Dim piid As Double = 0
         Dim pivalue As Double = 0
         Dim newfrankarray As New ArrayList
         Dim frankcount As Integer = 0
-        Dim franksum As Integer = 0
+        Dim franksum As Double = 0
 
         Try
             wmalist.Clear()
@@ -1431,8 +1430,7 @@ Module splitchart3
             wmax = 1
 
             ' When the last close is under 100, every close is scaled by 10 before summing.
-            ' incarray is an Integer, so each running sum is rounded to a whole number. The
-            ' percent gap computed below does not depend on the scale.
+            ' The percent gap computed below does not depend on the scale.
             If closeList(countlist() - 1) < 100 Then
                 wmax = 10
             End If
@@ -1461,8 +1459,7 @@ Module splitchart3
 
             Dim wmaema1, frank1, frank2 As Double
 
-            ' The EMA is seeded with the plain mean of the first n real WMA values. piid is an
-            ' Integer, so that sum is rounded as it grows.
+            ' The EMA is seeded with the plain mean of the first n real WMA values.
             For Each wmalist1 In wmalist.GetRange(m - 1, n)
                 piid = piid + wmalist1
             Next
@@ -1486,9 +1483,8 @@ Module splitchart3
 
             frankarray.AddRange(newfrankarray)
 
-            ' The signal line starts p - 1 slots after the first oscillator value. franksum is an
-            ' Integer, so its seed mean comes from a rounded sum.
-            While (frankcount < (m - 1 + (n - 1) + (p - 1)))
+            ' The signal line starts p - 1 slots after the first oscillator value.
+            While (frankcount < (m + (n - 1) + (p - 1)))
                 frankema.Add(1.79E+308)
                 frankcount = frankcount + 1
             End While

@@ -346,8 +346,8 @@ Module splitchart4
         Dim fonttitle As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim dayminute = findLastday()
-            Form1.XyChartNETCtl1.ClearChartData()
-            With Form1.XyChartNETCtl1
+            Form1.XyChartNETCtl4.ClearChartData()
+            With Form1.XyChartNETCtl4
                 .LogEvent.DisplayErrorMsg = False 'suppress chart error messages
                 .Title.Font = fonttitle
                 .Title.Color = System.Drawing.Color.Blue
@@ -436,19 +436,18 @@ Module splitchart4
     End Function
 
     ''' <summary>
-    ''' Returns how many leading rows to drop: the rows after the last row of the first date. Three
-    ''' days of 390 rows change date after row 389, giving 1170 - 389 - 1 = 780, which leaves the
-    ''' last 390. With no date change it returns 0 and nothing is dropped.
+    ''' Returns how many leading rows to drop: the rows before the last date. Days of 390, 390 and
+    ''' 50 rows last change date after row 779, giving 780, which leaves the last 50. With no date
+    ''' change it returns 0 and nothing is dropped.
     ''' </summary>
     Public Function findLastday()
         Dim count As Integer = 0
         Dim actual As Integer = 0
         Dim tmpValue = countlist() - 1 ' -1 keeps the last data point since you will always have an open and close
         Try
-            While count < tmpValue - 1 ' cycle through each data point
+            While count < tmpValue ' cycle through each data point
                 If CDate(dateList.Item(count)).ToOADate < CDate(dateList(count + 1)).ToOADate Then ' checks to see if the data is from 1 day to the next
-                    actual = countlist() - count - 1 ' sets the actual value for use when trimming data above.
-                    Exit While
+                    actual = count + 1 ' sets the actual value for use when trimming data above.
                 End If
                 count += 1
             End While
@@ -482,8 +481,8 @@ Module splitchart4
                 indexdate += 1
                 indexplot += 1
             End While
-            Form1.XyChartNETCtl1.ChartData = pricearray
-            Form1.XyChartNETCtl1.Refresh()
+            Form1.XyChartNETCtl4.ChartData = pricearray
+            Form1.XyChartNETCtl4.Refresh()
         Catch ex As Exception
         End Try
     End Function
@@ -495,8 +494,8 @@ Module splitchart4
         Dim fonttitle As New Font("Arial", 16, FontStyle.Bold Or FontStyle.Italic)
         Try
             Dim dayminute = findLastday()
-            Form4.XyChartNETCtl1.ClearChartData()
-            With Form4.XyChartNETCtl1
+            Form4.XyChartNETCtl4.ClearChartData()
+            With Form4.XyChartNETCtl4
                 .LogEvent.DisplayErrorMsg = False 'suppress chart error messages
                 .Title.Font = fonttitle
                 .Title.Color = System.Drawing.Color.Blue
@@ -599,8 +598,8 @@ Module splitchart4
                 indexdate += 1
                 indexplot += 1
             End While
-            Form4.XyChartNETCtl1.ChartData = pricearray
-            Form4.XyChartNETCtl1.Refresh()
+            Form4.XyChartNETCtl4.ChartData = pricearray
+            Form4.XyChartNETCtl4.Refresh()
         Catch ex As Exception
         End Try
     End Function
@@ -1147,16 +1146,16 @@ Module splitchart4
         Dim poppercount As Integer = 1
         Dim popcount As Integer = 1
         Dim poptot As Integer = 0
-        Dim poptotcount As Integer = 0
+        Dim poptotcount As Double = 0
         Dim popperfinal As Integer = 0
-        Dim wmatot As Integer = 0
+        Dim wmatot As Double = 0
         Dim emaval As Object
         Dim wmaPer As Object
         Dim wmapercent As Object
         Dim empty As Object
         Dim poplist As New ArrayList
         Dim frankcount As Integer = 0
-        Dim franktot As Integer = 0
+        Dim franktot As Double = 0
         Dim frankval As Object
         Dim frank2Per As Object
         Dim frankquick As Object
@@ -1182,9 +1181,7 @@ Module splitchart4
             End While
             Dim multiplier As Integer = 1
             ' The factor is chosen from the final close only and then applied to every row.
-            ' poptotcount is an Integer, so the running sum is rounded on each addition, and the
-            ' factor of 10 keeps one more digit for prices under 100. The percentage in poplist
-            ' divides by wmalist itself, so the factor cancels there.
+            ' The percentage in poplist divides by wmalist itself, so the factor cancels there.
             If closeList(countlist() - 1) < 100 Then
                 multiplier = 10
             End If
@@ -1226,7 +1223,7 @@ Module splitchart4
                 popperfinal += 1
             End While
             frankarray.AddRange(poplist)
-            While (frankcount < wma - 1 + (ma - 1) + (pop - 1))
+            While (frankcount < wma + (ma - 1) + (pop - 1))
                 frankema.Add(1.79E+308)
                 frankcount += 1
             End While

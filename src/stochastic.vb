@@ -24,7 +24,7 @@ Module stochastic
         Dim y As Integer = 0
         Dim k As Integer = 0
         Dim select1 As Integer = 0
-        Dim select2 As Integer = 0
+        Dim select2 As Double = 0
         Dim fastk1 As New ArrayList
         Dim fastk2 As New ArrayList
         ' The minimum starts at 100000000 and the maximum at 0, so closes must lie between these
@@ -79,8 +79,6 @@ Module stochastic
 
                     For Each numb As Object In fasto143.GetRange(add, n)
 
-                        ' select2 is an Integer, so each running sum is rounded to a whole number
-                        ' before the division.
                         select2 = select2 + numb
                     Next
                     slosto143.Add(select2 / n)

@@ -1,0 +1,93 @@
+Imports System.Windows.Forms
+Imports LorveRio.My
+
+''' <summary>
+''' The local MetaStock database: the sample folders (stubs/TradingTools/data) are copied beside the
+''' program as MetaStock\eod and MetaStock\intraday, and database.xml names them for LOCAL.
+''' </summary>
+Public Class LocalDatabaseTests
+    Private Shared ReadOnly Eod As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "eod")
+    Private Shared ReadOnly Intraday As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "intraday")
+
+    ''' <summary>
+    ''' Clicks OK in the message boxes that open while action runs.
+    ''' </summary>
+    Private Shared Sub AnswerOk(action As Action)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       For Each b In f.Controls.OfType(Of Button).Where(Function(x) x.Text = "OK")
+                                           b.PerformClick()
+                                       Next
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+    End Sub
+
+    ''' <summary>Needs Form4 (Form10 refreshes an open Form4 after deleting).</summary>
+    <Fact>
+    Public Sub Form10ListsAndDeletesASecurityOfACopyOfTheSampleFolder()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "lorverio-eod-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each f In Directory.GetFiles(Eod)
+            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+        Next
+        Try
+            Dim form As New LorveRio.Form10 With {.eoddirectory = dir, .intradaydirectory = Intraday}
+            form.TabControl1.SelectTab(1)
+            form.Show()
+            Dim rows = form.DataGridView2.Rows.Cast(Of DataGridViewRow).ToList
+            Assert.Equal({"RELIANCE", "TCS", "INFY", "HDFCBANK"}, rows.Select(Function(r) CStr(r.Cells(1).Value)))
+            rows(1).Cells(0).Value = True
+            AnswerOk(Sub() form.Button4.PerformClick())
+
+            Dim folder As New TradingTools.MetaLib
+            folder.OpenDirectory(dir, FileAccess.Read)
+            Assert.Equal({"RELIANCE", "INFY", "HDFCBANK"}, folder.Securities.Select(Function(s) s.Symbol))
+            folder.CloseDirectory()
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ''' <summary>Needs ichart (the Yahooeod table shows the bars loaded there).</summary>
+    <Fact>
+    Public Sub Form11ShowsAStocksBarsFromTheSampleFolderAndFromIchart()
+        Dim daily As New LorveRio.Form11 With {.symbol = "TCS", .mydir = Eod}
+        daily.Show()
+        Assert.Equal(262, daily.DataGridView1.RowCount)
+        Assert.Equal("2024-01-01", daily.DataGridView1.Rows(0).Cells(0).Value)
+        Dim intra As New LorveRio.Form11 With {.symbol = "TCS", .mydir = Intraday}
+        intra.Show()
+        Assert.Equal(75, intra.DataGridView1.RowCount)
+        ' The last daily bar is the sum of that day's intraday bars, so both end on the same close.
+        Assert.Equal(daily.DataGridView1.Rows(261).Cells(4).Value, intra.DataGridView1.Rows(74).Cells(4).Value)
+
+        Assert.Equal(200, CInt(LorveRio.ichart.getarray("TCS", Eod)))
+        Dim loaded As New LorveRio.Form11 With {.symbol = "Tata Consultancy Services", .mydir = "Yahooeod"}
+        loaded.Show()
+        Assert.Equal(LorveRio.ichart.countlist(0), loaded.DataGridView1.RowCount)
+        Assert.Equal(daily.DataGridView1.Rows(261).Cells(4).Value, loaded.DataGridView1.Rows(loaded.DataGridView1.RowCount - 1).Cells(4).Value)
+        daily.Close()
+        intra.Close()
+        loaded.Close()
+    End Sub
+
+    ''' <summary>Needs Form4 and Form1.</summary>
+    <Fact>
+    Public Sub Form5OpensForm4OnTheLocalDatabase()
+        MyProject.Forms.Form5.dbase = "LOCAL"
+        MyProject.Forms.Form5.ndbase = 1
+        MyProject.Forms.Form5.Show()
+        MyProject.Forms.Form5.Button1.PerformClick()
+        Dim main As LorveRio.Form4 = MyProject.Forms.Form4
+        Assert.True(main.Visible)
+        Assert.Equal("LOCAL", main.ListBox4.SelectedItem)
+        Assert.Equal({"RELIANCE", "TCS", "INFY", "HDFCBANK"}, main.stocksymbol.Cast(Of String))
+        ' Form4 charts the first security of the end-of-day folder.
+        Assert.Equal("RELIANCE", main.currentsymbol)
+        main.Close()
+    End Sub
+End Class
