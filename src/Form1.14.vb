@@ -176,11 +176,11 @@ Partial Public Class Form1
             ' The four total rows are written into the first filler rows that follow the holdings,
             ' in columns 9 and 10.
             DataGridView1.Rows(row).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(row).Cells(10).Value = sum
+            DataGridView1.Rows(row).Cells(10).Value = sum & ""
             DataGridView1.Rows(row + 1).Cells(9).Value = "Total Investment"
-            DataGridView1.Rows(row + 1).Cells(10).Value = suminvestment
+            DataGridView1.Rows(row + 1).Cells(10).Value = suminvestment & ""
             DataGridView1.Rows(row + 2).Cells(9).Value = "Current Value"
-            DataGridView1.Rows(row + 2).Cells(10).Value = sumcurrentvalue
+            DataGridView1.Rows(row + 2).Cells(10).Value = sumcurrentvalue & ""
             DataGridView1.Rows(row + 3).Cells(9).Value = "ROI"
             ' Integer / yields a Double, so zero investment shows NaN% or Infinity% here instead
             ' of throwing.

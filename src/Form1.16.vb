@@ -234,7 +234,7 @@ Partial Public Class Form1
             DataGridView1.CurrentCell.Selected = False
 
             DataGridView1.Rows(count_).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(count_).Cells(10).Value = total_buy_short
+            DataGridView1.Rows(count_).Cells(10).Value = total_buy_short & ""
             DataGridView1.Rows(count_ + 1).Cells(9).Value = "ROI"
             ' ROI is total profit divided by total investment: 500 on 5000 shows "10%".
             DataGridView1.Rows(count_ + 1).Cells(10).Value = Math.Round((total_buy_short / investment_short) * 100, 1) & "%"

@@ -375,7 +375,7 @@ Partial Public Class Form13
             ' row 4 stays blank, Total P/L goes in row 5 and ROI in row 6. Both rows lie in the
             ' blank padding, so the padding must reach past line + 1.
             DataGridView1.Rows(line).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(line).Cells(10).Value = total
+            DataGridView1.Rows(line).Cells(10).Value = total & ""
             DataGridView1.Rows(line + 1).Cells(9).Value = "ROI"
             ' With no trades both sums are 0, so 0 / 0 yields NaN here.
             DataGridView1.Rows(line + 1).Cells(10).Value = Math.Round((total / totalpricebuy) * 100, 1) & "%"

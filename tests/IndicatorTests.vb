@@ -8,7 +8,7 @@ Imports LorveRio
 ''' </summary>
 Public Class IndicatorTests
     Const N As Integer = 250
-    Shared ReadOnly c(N - 1), h(N - 1), l(N - 1), v(N - 1) As Double
+    Friend Shared ReadOnly c(N - 1), h(N - 1), l(N - 1), v(N - 1) As Double
 
     Shared Sub New()
         For i = 0 To N - 1
@@ -22,7 +22,7 @@ Public Class IndicatorTests
     ''' <summary>
     ''' Writes the series as import.dat rows and loads it the way Form13 does with CSV import.
     ''' </summary>
-    Private Shared Sub Load()
+    Friend Shared Sub Load()
         Dim rows As New List(Of String) From {"settings line"}
         For i = 0 To N - 1
             rows.Add(New Date(2020, 1, 1).AddDays(i).ToString("yyyyMMdd") & ",160000," & String.Join(",", {c(i) - 0.5, h(i), l(i), c(i), v(i)}.Select(Function(x) x.ToString(Globalization.CultureInfo.InvariantCulture))))
@@ -37,7 +37,7 @@ Public Class IndicatorTests
         Assert.Equal(c(N - 1), CDbl(ichart.closelst(N - 1)))
     End Sub
 
-    Private Shared Function Ema(x() As Double, period As Integer, Optional k As Double = 0) As Double()
+    Friend Shared Function Ema(x() As Double, period As Integer, Optional k As Double = 0) As Double()
         If k = 0 Then k = 2 / (period + 1)
         Dim e(x.Length - 1) As Double
         e(period - 1) = x.Take(period).Average()
@@ -47,7 +47,7 @@ Public Class IndicatorTests
         Return e
     End Function
 
-    Private Shared Sub Near(expected As Double, actual As Object, Optional within As Double = 0.0001)
+    Friend Shared Sub Near(expected As Double, actual As Object, Optional within As Double = 0.0001)
         Assert.InRange(CDbl(actual), expected - within, expected + within)
     End Sub
 
@@ -56,7 +56,7 @@ Public Class IndicatorTests
     ''' 25-bar EMA, in percent of the average.
     ''' </summary>
     Friend Shared Function Franklin(x() As Double) As Double()
-        Dim wma = x.Select(Function(v, i) If(i < 49, 0, Enumerable.Range(0, 50).Sum(Function(j) x(i - 49 + j) * (j + 1)) / 1275)).ToArray()
+        Dim wma = x.Select(Function(p, i) If(i < 49, 0, Enumerable.Range(0, 50).Sum(Function(j) x(i - 49 + j) * (j + 1)) / 1275)).ToArray()
         Dim e = Ema(wma.Skip(49).ToArray(), 25)
         Return wma.Select(Function(w, i) If(i < 74, w, (w - e(i - 49)) / w * 100)).ToArray()
     End Function
@@ -168,7 +168,7 @@ Public Class IndicatorTests
         Load()
         TradingSimulator.create(50, 25, 5)
         Dim f = Franklin(c)
-        Near(Enumerable.Range(0, 50).Sum(Function(j) c(N - 50 + j) * (j + 1)) / 1275, TradingSimulator.wmadata(N - 1))
+        Near(Enumerable.Range(0, 50).Sum(Function(j) c(N - 51 + j) * (j + 1)) / 1275, TradingSimulator.wmadata(N - 2))
         Near(f(N - 1), TradingSimulator.franklin(N - 1))
         ' Its 5-bar EMA is seeded at bar 78 with the mean of the first five gaps.
         Near(f.Skip(74).Take(5).Average(), TradingSimulator.franklinema(78))

@@ -5,6 +5,7 @@ Imports LorveRio.My
 ''' The local MetaStock database: the sample folders (stubs/TradingTools/data) are copied beside the
 ''' program as MetaStock\eod and MetaStock\intraday, and database.xml names them for LOCAL.
 ''' </summary>
+<Collection("DataServer")>
 Public Class LocalDatabaseTests
     Private Shared ReadOnly Eod As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "eod")
     Private Shared ReadOnly Intraday As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "intraday")
@@ -75,19 +76,27 @@ Public Class LocalDatabaseTests
         loaded.Close()
     End Sub
 
-    ''' <summary>Needs Form4 and Form1.</summary>
+    ''' <summary>Picking LOCAL in Form1 shows Form5, whose OK opens Form4.</summary>
     <Fact>
     Public Sub Form5OpensForm4OnTheLocalDatabase()
-        MyProject.Forms.Form5.dbase = "LOCAL"
-        MyProject.Forms.Form5.ndbase = 1
-        MyProject.Forms.Form5.Show()
-        MyProject.Forms.Form5.Button1.PerformClick()
-        Dim main As LorveRio.Form4 = MyProject.Forms.Form4
-        Assert.True(main.Visible)
-        Assert.Equal("LOCAL", main.ListBox4.SelectedItem)
-        Assert.Equal({"RELIANCE", "TCS", "INFY", "HDFCBANK"}, main.stocksymbol.Cast(Of String))
-        ' Form4 charts the first security of the end-of-day folder.
-        Assert.Equal("RELIANCE", main.currentsymbol)
-        main.Close()
+        ' The splash screen loads the default index before Form1 opens.
+        Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
+        ' A fresh Form1, as at start-up (closing a Form4 creates a hidden one).
+        MyProject.Forms.Form1 = Nothing
+        Try
+            MyProject.Forms.Form1.Show()
+            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
+            MyProject.Forms.Form5.Button1.PerformClick()
+            Dim main As LorveRio.Form4 = MyProject.Forms.Form4
+            Assert.True(main.Visible)
+            Assert.Equal("LOCAL", main.ListBox4.SelectedItem)
+            Assert.Equal({"RELIANCE", "TCS", "INFY", "HDFCBANK"}, main.stocksymbol.Cast(Of String))
+            ' Form4 charts the first security of the end-of-day folder.
+            Assert.Equal("RELIANCE", main.currentsymbol)
+            Assert.Equal("Reliance Industries", main.XyChartNETCtl.Title.Label)
+        Finally
+            MyProject.Forms.Form4.Close()
+            MyProject.Forms.Form1.Close()
+        End Try
     End Sub
 End Class

@@ -1,8 +1,8 @@
 Public Class ResourceTests
 
     <Fact>
-    Public Sub ScriptsImportHoldsD3ThenTechanThenJquery()
-        Dim html As String = LorveRio.scripts.import
+    Public Sub ChartPageBuilderPagesHoldD3ThenTechanThenJquery()
+        Dim html As String = LorveRio.ChartPageBuilder.blankNews("800", "600")
         Dim d3 As Integer = html.IndexOf("https://d3js.org Version 4.")
         Dim techan As Integer = html.IndexOf("TechanJS v")
         Dim jquery As Integer = html.IndexOf("jQuery v")

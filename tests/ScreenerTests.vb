@@ -1,5 +1,8 @@
 Imports LorveRio
+Imports LorveRio.My
+Imports System.Windows.Forms
 
+<Collection("DataServer")>
 Public Class ScreenerTests
 
     ''' <summary>The sample end-of-day MetaStock folder that the build copies beside the tests.</summary>
@@ -50,6 +53,65 @@ Public Class ScreenerTests
         Assert.Equal(1, CInt(checkme.result()))
         checkme.strength = 15
         Assert.Equal(0, CInt(checkme.result()))
+    End Sub
+
+    ''' <summary>Pumps messages until the screen's BackgroundWorker is done (at most a minute).</summary>
+    Private Shared Sub WaitFor(worker As System.ComponentModel.BackgroundWorker)
+        Dim until = Now.AddSeconds(60)
+        While worker.IsBusy And Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub Form3ScreensForm1sStocksFromTheStandInAndRanksThemInForm12()
+        ' The splash screen loads the default index before Form1 opens.
+        Assert.Equal(200, CInt(ichart.YahooAPI("^NSEI", 75, 1)))
+        ' A fresh Form1, as at start-up; the scan rewrites buylist.xml.
+        MyProject.Forms.Form1 = Nothing
+        Dim main = MyProject.Forms.Form1, saved = File.ReadAllText("buylist.xml")
+        Try
+            main.Show()
+            Dim screen As New Form3
+            screen.Show()
+            screen.TextBox1.Text = "-10,10"
+            screen.Button1.PerformClick()
+            WaitFor(main.BackgroundWorker1)
+            Assert.Equal({"Tata Consultancy Services", "Infosys", "HDFC Bank"}, main.ListBox2.Items.Cast(Of String))
+            Assert.Empty(main.ListBox3.Items)
+            Assert.Equal("Tata Consultancy Services", main.ListBox1.Items(0))
+            Assert.Equal(5, MyProject.Forms.Form12.DataGridView1.RowCount)
+        Finally
+            main.Close()
+            File.WriteAllText("buylist.xml", saved)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Form18ScreensForm13sLocalDatabase()
+        ' As Form15 opens LOCAL; Form13 is not shown, since closing it ends the program. A fresh
+        ' Form13 and new arrow tables, which the scan gives its columns; it rewrites buylist.xml.
+        MyProject.Forms.Form13 = Nothing
+        checkme.uparrow = New System.Data.DataTable("buylist")
+        checkme.downarrow = New System.Data.DataTable("selllist")
+        Dim main = MyProject.Forms.Form13, saved = File.ReadAllText("buylist.xml")
+        Try
+            main.numbase = 1
+            main.eoddir = Eod
+            main.LB4cancel = True
+            main.createlist()
+            MyProject.Forms.Form18.Show()
+            MyProject.Forms.Form18.Button1.PerformClick()
+            WaitFor(main.BackgroundWorker1)
+            Assert.Equal({"Infosys", "Tata Consultancy Services", "Reliance Industries"}, main.ListBox2.Items.Cast(Of String))
+            Assert.Equal({"HDFC Bank"}, main.ListBox3.Items.Cast(Of String))
+            Assert.Equal({"Reliance Industries", "HDFC Bank", "Tata Consultancy Services", "Infosys"}, main.ListBox1.Items.Cast(Of String))
+        Finally
+            MyProject.Forms.Form13 = Nothing
+            File.WriteAllText("buylist.xml", saved)
+        End Try
     End Sub
 
 End Class
