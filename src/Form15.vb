@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Xml
 ''' <summary>
 ''' Form13's data source for the database that Form13 sets in dbase and ndbase. TabPage1 opens
 ''' the database's folders from database.xml, TabPage2 imports a CSV price file and TabPage3 a
@@ -23,16 +22,8 @@ Public Class Form15
         Set(value As String)
             _dbase = value
             Label1.Text = "Database " & value
-            TextBox1.Text = ""
-            TextBox2.Text = ""
-            Try
-                Dim xd As New XmlDocument
-                xd.Load("database.xml")
-                Dim db As XmlNode = xd.GetElementsByTagName("database").Item(0).Item(value)
-                TextBox1.Text = db.Item("eod").InnerText
-                TextBox2.Text = db.Item("intraday").InnerText
-            Catch ex As Exception
-            End Try
+            TextBox1.Text = Form8.folder(value, "eod")
+            TextBox2.Text = Form8.folder(value, "intraday")
         End Set
     End Property
 

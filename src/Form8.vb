@@ -139,7 +139,7 @@ Public Class Form8
     ''' <summary>
     ''' The eod or intraday folder of a database in database.xml, or "" when it has none.
     ''' </summary>
-    Private Function folder(ByVal db As String, ByVal kind As String) As String
+    Public Shared Function folder(ByVal db As String, ByVal kind As String) As String
         Try
             Dim d As New XmlDocument
             d.Load("database.xml")
