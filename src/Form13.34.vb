@@ -127,6 +127,23 @@ Partial Public Class Form13
         TextBox1.Text = Nothing
     End Sub
 
+    Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
+        Try
+            ' Enter looks the name up in stockname (exact, case-sensitive); a name not in the list
+            ' loads nothing. The multiple-charts view fills slot ncharts, compare mode adds a line.
+            If e.KeyCode = Keys.Enter And stockname.Contains(TextBox1.Text) Then
+                If splitchart = 1 Then
+                    splitsearch = stockname.IndexOf(TextBox1.Text)
+                    BackgroundWorker4.RunWorkerAsync()
+                ElseIf compare = 1 Then
+                    comparesymbol = stocksymbol(stockname.IndexOf(TextBox1.Text))
+                    BackgroundWorker7.RunWorkerAsync()
+                End If
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Applies the palette chosen by chartcolor to the form's panels, labels and lists. It is
     ''' declared as a Function with no return type, so it returns Nothing.

@@ -9,10 +9,10 @@ Public Class NetworkJobsTests
         Me.server = server
     End Sub
 
-    ''' <summary>Waits for Form13's loader and for the simulation that it may start before the chart is drawn.</summary>
+    ''' <summary>Waits for Form13's loaders (chart, multiple charts, comparison) and for the simulation that may start before the chart is drawn.</summary>
     Private Shared Sub WaitFor(chart As LorveRio.Form13)
         Dim until = Now.AddSeconds(60)
-        While (chart.BackgroundWorker3.IsBusy Or chart.BackgroundWorker9.IsBusy) And Now < until
+        While {chart.BackgroundWorker3, chart.BackgroundWorker4, chart.BackgroundWorker7, chart.BackgroundWorker9}.Any(Function(w) w.IsBusy) And Now < until
             Application.DoEvents()
         End While
         Application.DoEvents()
@@ -57,6 +57,71 @@ Public Class NetworkJobsTests
             Assert.Equal("Intraday", chart.pdata)
             Assert.Equal(File.ReadAllLines(Path.Combine(server.DataFolder, "minute", "TCS.NS.csv")).Length - 1, LorveRio.ichart.countlist(0))
             Assert.Equal(LorveRio.ichart.countlist(0) - 80, chart.totalrecords)
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>Types a name into Form13's TextBox1 and presses Enter there.</summary>
+    Private Shared Sub TypeName(chart As LorveRio.Form13, name As String)
+        chart.TextBox1.Focus()
+        chart.TextBox1.Text = name
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart.TextBox1, {New KeyEventArgs(Keys.Enter)})
+        WaitFor(chart)
+    End Sub
+
+    ''' <summary>Opens a fresh Form13 (YAHOO, the NSE list) and charts the stock at index.</summary>
+    Private Shared Function OpenChart(index As Integer) As LorveRio.Form13
+        Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        Dim chart = Global.LorveRio.My.MyProject.Forms.Form13
+        chart.Show()
+        WaitFor(chart)
+        If chart.ListBox1.SelectedIndex <> index Then chart.ListBox1.SelectedIndex = index
+        WaitFor(chart)
+        Return chart
+    End Function
+
+    ''' <summary>The multiple-charts view takes the chart's stock in slot 1 and each name typed in TextBox1 in the next slot.</summary>
+    <Fact>
+    Public Sub Form13MultipleChartsFillsTheNextSlotWithTheTypedName()
+        Try
+            Dim chart = OpenChart(1)
+            chart.ToolStripButton39.PerformClick()
+            WaitFor(chart)
+            TypeName(chart, "Infosys")
+            TypeName(chart, "ITC")
+            Assert.Equal({"TCS.NS", "INFY.NS", "ITC.NS"}, {LorveRio.splitchart1.currentsymbol, LorveRio.splitchart2.currentsymbol, LorveRio.splitchart3.currentsymbol})
+            ' The page's data for each slot: its last close and the bars after the first 80.
+            Dim slots = {(LorveRio.splitchart1.finalclose, LorveRio.splitchart1.totalrecords), (LorveRio.splitchart2.finalclose, LorveRio.splitchart2.totalrecords), (LorveRio.splitchart3.finalclose, LorveRio.splitchart3.totalrecords)}
+            For k = 0 To 2
+                Dim rows = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", {"TCS", "INFY", "ITC"}(k) & ".NS.csv")).Skip(1).ToArray
+                Assert.Equal((rows.Last.Split(","c)(4), rows.Length - 80), slots(k))
+            Next
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>In compare mode each name typed in TextBox1 adds its stock, normalised from its own closes, to the chart's stock.</summary>
+    <Fact>
+    Public Sub Form13ComparesTheChartWithTheTypedNames()
+        Try
+            Dim chart = OpenChart(0)
+            chart.tabControl(4)
+            WaitFor(chart)
+            TypeName(chart, "Infosys")
+            TypeName(chart, "Tata Consultancy Services")
+            Assert.Equal({"RELIANCE.NS", "INFY.NS", "TCS.NS"}, LorveRio.normalchart.normallist.Cast(Of String))
+            Dim data = {LorveRio.normalchart.data1, LorveRio.normalchart.data2, LorveRio.normalchart.data3}
+            For k = 0 To 2
+                Dim prices = Text.RegularExpressions.Regex.Matches(data(k), "price:'([^']*)'").Cast(Of Text.RegularExpressions.Match).Select(Function(m) CDbl(m.Groups(1).Value)).ToArray
+                Dim closes = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", LorveRio.normalchart.normallist(k) & ".csv")).Skip(1).Select(Function(l) CDbl(l.Split(","c)(4))).ToArray
+                closes = closes.Skip(closes.Length - prices.Length).ToArray
+                Assert.True(prices.Length > 20)
+                For i = 0 To prices.Length - 1
+                    Assert.Equal((closes(i) - closes(0)) / closes(0), prices(i), 9)
+                Next
+            Next
         Finally
             Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
         End Try
