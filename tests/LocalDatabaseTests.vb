@@ -62,9 +62,9 @@ Public Class LocalDatabaseTests
         Assert.Equal("2024-01-01", daily.DataGridView1.Rows(0).Cells(0).Value)
         Dim intra As New LorveRio.Form11 With {.symbol = "TCS", .mydir = Intraday}
         intra.Show()
-        Assert.Equal(75, intra.DataGridView1.RowCount)
+        Assert.Equal(150, intra.DataGridView1.RowCount)
         ' The last daily bar is the sum of that day's intraday bars, so both end on the same close.
-        Assert.Equal(daily.DataGridView1.Rows(261).Cells(4).Value, intra.DataGridView1.Rows(74).Cells(4).Value)
+        Assert.Equal(daily.DataGridView1.Rows(261).Cells(4).Value, intra.DataGridView1.Rows(149).Cells(4).Value)
 
         Assert.Equal(200, CInt(LorveRio.ichart.getarray("TCS", Eod)))
         Dim loaded As New LorveRio.Form11 With {.symbol = "Tata Consultancy Services", .mydir = "Yahooeod"}
@@ -94,6 +94,33 @@ Public Class LocalDatabaseTests
             ' Form4 charts the first security of the end-of-day folder.
             Assert.Equal("RELIANCE", main.currentsymbol)
             Assert.Equal("Reliance Industries", main.XyChartNETCtl.Title.Label)
+        Finally
+            MyProject.Forms.Form4.Close()
+            MyProject.Forms.Form1.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Form4's intraday chart of the local database leads to the four split panes.</summary>
+    <Fact>
+    Public Sub Form4SplitsTheIntradayChartIntoFourLocalSecurities()
+        Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
+        MyProject.Forms.Form1 = Nothing
+        Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            MyProject.Forms.Form1.Show()
+            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
+            MyProject.Forms.Form5.Button1.PerformClick()
+            Dim main As LorveRio.Form4 = MyProject.Forms.Form4
+            click.Invoke(main.LinkLabel1, {EventArgs.Empty})
+            Assert.True(main.LinkLabel4.Visible)
+            click.Invoke(main.LinkLabel4, {EventArgs.Empty})
+            main.SplitSearch("TCS", 2)
+            main.SplitSearch("INFY", 3)
+            main.SplitSearch("HDFCBANK", 4)
+            Dim panes = {main.XyChartNETCtl1, main.XyChartNETCtl2, main.XyChartNETCtl3, main.XyChartNETCtl4}
+            Assert.Equal({"Reliance Industries", "Tata Consultancy Services", "Infosys", "HDFC Bank"}, panes.Select(Function(p) p.Title.Label))
+            ' Each pane charts the last day's 75 five-minute closes, the last at 15:25.
+            Assert.All(panes, Sub(p) Assert.Equal(New Date(2024, 12, 31, 15, 25, 0).ToOADate, p.ChartData(74, 0)))
         Finally
             MyProject.Forms.Form4.Close()
             MyProject.Forms.Form1.Close()

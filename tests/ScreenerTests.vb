@@ -90,6 +90,35 @@ Public Class ScreenerTests
     End Sub
 
     <Fact>
+    Public Sub Form6ScansForm4sIntradayFolderAndKeepsItsStockList()
+        Assert.Equal(200, CInt(ichart.YahooAPI("^NSEI", 75, 1)))
+        ' Form4 on the LOCAL database, as Form5 opens it; the scan rewrites buylist.xml.
+        MyProject.Forms.Form1 = Nothing
+        Dim saved = File.ReadAllText("buylist.xml")
+        Try
+            MyProject.Forms.Form1.Show()
+            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
+            MyProject.Forms.Form5.Button1.PerformClick()
+            Dim main = MyProject.Forms.Form4
+            main.ToolStripButton15.PerformClick()
+            Dim screen = MyProject.Forms.Form6
+            screen.RadioButton1.Checked = True
+            screen.RadioButton4.Checked = True
+            screen.Button1.PerformClick()
+            WaitFor(main.BackgroundWorker1)
+            Assert.Equal({"Reliance Industries", "Infosys"}, main.ListBox2.Items.Cast(Of String))
+            Assert.Equal({"Tata Consultancy Services"}, main.ListBox3.Items.Cast(Of String))
+            ' Ranked by the last Franklin value of the intraday bars.
+            Assert.Equal({"HDFC Bank", "Infosys", "Tata Consultancy Services", "Reliance Industries"}, main.ListBox1.Items.Cast(Of String))
+        Finally
+            MyProject.Forms.Form12.Close()
+            MyProject.Forms.Form4.Close()
+            MyProject.Forms.Form1.Close()
+            File.WriteAllText("buylist.xml", saved)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Form18ScreensForm13sLocalDatabase()
         ' As Form15 opens LOCAL; Form13 is not shown, since closing it ends the program. A fresh
         ' Form13 and new arrow tables, which the scan gives its columns; it rewrites buylist.xml.
