@@ -26,4 +26,21 @@ Public Class Form1Tests
             Assert.Equal("Stochastic", f.XyChartNETCtl.YAxis(1).Scale.LabelVertical)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The Franklin pane is scaled to the oscillator, not to the "no value" points of the Trend Reversal
+    ''' column that shares its scale, so the painted Franklin line (blue, below the price pane) is a curve.
+    ''' </summary>
+    <Fact>
+    Public Sub Form1PaintsTheFranklinPaneAsACurve()
+        Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
+        Using f As New LorveRio.Form1, b As New Drawing.Bitmap(f.XyChartNETCtl.Width, f.XyChartNETCtl.Height)
+            f.Show()
+            f.ListBox1.SelectedIndex = 0
+            f.XyChartNETCtl.DrawToBitmap(b, New Drawing.Rectangle(0, 0, b.Width, b.Height))
+            Dim top = CInt(b.Height * f.XyChartNETCtl.YStack(0).HeightPercentage / 100) + 4
+            Dim rows = Enumerable.Range(top, b.Height - top).Count(Function(y) Enumerable.Range(0, b.Width).Any(Function(x) b.GetPixel(x, y).ToArgb = Drawing.Color.Blue.ToArgb))
+            Assert.True(rows > b.Height \ 10, rows & " rows")
+        End Using
+    End Sub
 End Class

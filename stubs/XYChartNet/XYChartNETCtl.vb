@@ -1,6 +1,7 @@
 ' Stand-in for the XYChartNet chart control: it keeps what the program sets and draws each visible
 ' profile's first NumSamples rows of ChartData (column 2p = x, 2p+1 = y) as a plain line in the
-' profile's colour, scaled to the data, under the title. Only the members the program calls.
+' profile's colour, scaled to the data, under the title. Samples whose x or y is 1E300 or more in
+' size (the program's "no value") are left out and break the line. Only the members the program calls.
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Windows.Forms
@@ -169,6 +170,7 @@ Namespace XYChartNet
                 drawn.Add(p)
                 If Not ymin.ContainsKey(pr.YScale) Then ymin(pr.YScale) = Double.MaxValue : ymax(pr.YScale) = Double.MinValue
                 For r = 0 To n - 1
+                    If NoValue(r, p) Then Continue For
                     xmin = Math.Min(xmin, ChartData(r, 2 * p)) : xmax = Math.Max(xmax, ChartData(r, 2 * p))
                     ymin(pr.YScale) = Math.Min(ymin(pr.YScale), ChartData(r, 2 * p + 1))
                     ymax(pr.YScale) = Math.Max(ymax(pr.YScale), ChartData(r, 2 * p + 1))
@@ -177,7 +179,7 @@ Namespace XYChartNet
             Dim plot As New RectangleF(30, top + 4, Width - 40, Height - top - 14)
             If drawn.Count = 0 OrElse plot.Width < 2 OrElse plot.Height < 2 Then Return
             For Each p In drawn
-                Dim pr = profiles(p), n = Math.Min(pr.NumSamples, ChartData.GetLength(0)), pts(n - 1) As PointF
+                Dim pr = profiles(p), n = Math.Min(pr.NumSamples, ChartData.GetLength(0)), pts As New List(Of PointF)
                 ' With Y stacking, Y scale s is drawn in stack s, which takes its share of the height.
                 Dim pane = plot
                 If YStacking AndAlso pr.YScale < NumYStacks Then
@@ -187,15 +189,24 @@ Namespace XYChartNet
                     pane.Height = CSng(plot.Height * YStack(pr.YScale).HeightPercentage / 100)
                 End If
                 Dim lo = ymin(pr.YScale), yspan = If(ymax(pr.YScale) > lo, ymax(pr.YScale) - lo, 1), xspan = If(xmax > xmin, xmax - xmin, 1)
-                For r = 0 To n - 1
-                    pts(r) = New PointF(CSng(pane.Left + (ChartData(r, 2 * p) - xmin) / xspan * pane.Width),
-                                        CSng(pane.Bottom - (ChartData(r, 2 * p + 1) - lo) / yspan * pane.Height))
-                Next
                 Using pen As New Pen(pr.LineColor, Math.Max(1, CInt(pr.LineWidth)))
-                    g.DrawLines(pen, pts)
+                    ' Each run of samples with values is drawn as its own line (r = n ends the last run).
+                    For r = 0 To n
+                        If r < n AndAlso Not NoValue(r, p) Then
+                            pts.Add(New PointF(CSng(pane.Left + (ChartData(r, 2 * p) - xmin) / xspan * pane.Width),
+                                               CSng(pane.Bottom - (ChartData(r, 2 * p + 1) - lo) / yspan * pane.Height)))
+                        Else
+                            If pts.Count > 1 Then g.DrawLines(pen, pts.ToArray())
+                            pts.Clear()
+                        End If
+                    Next
                 End Using
             Next
         End Sub
+
+        Private Function NoValue(r As Integer, p As Integer) As Boolean
+            Return Math.Abs(ChartData(r, 2 * p)) >= 1.0E+300 OrElse Math.Abs(ChartData(r, 2 * p + 1)) >= 1.0E+300
+        End Function
 
         Protected Overrides Sub OnMouseDoubleClick(e As MouseEventArgs)
             MyBase.OnMouseDoubleClick(e)
