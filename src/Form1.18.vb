@@ -165,13 +165,14 @@ Partial Public Class Form1
                 zz = ichart.countlist(0) - 1
                 Dim dtc As Date
                 ' Walks back from the newest sample while it has the newest date and a later time
-                ' than the sample before it, so only the final run of today's samples is kept,
-                ' newest first. After a break, yy points back to the oldest kept sample.
+                ' than the sample before it (or that sample is of an earlier day), so only the final
+                ' run of today's samples is kept, newest first. After a break, yy points back to the
+                ' oldest kept sample.
                 While yy > 0
                     dtc = ichart.datelst(yy)
                     Dim tlc = ichart.timelst(yy)
 
-                    If dtc.ToOADate = DateToCheck And tlc > ichart.timelst(yy - 1) Then
+                    If dtc.ToOADate = DateToCheck And (tlc > ichart.timelst(yy - 1) Or ichart.datelst(yy - 1) <> ichart.datelst(yy)) Then
                         clslst.Add(ichart.closelst(yy))
                         datelst1.Add(ichart.datelst(yy))
                         timelst1.Add(ichart.timelst(yy))

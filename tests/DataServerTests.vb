@@ -11,7 +11,10 @@ Public Class DataServerTests
     ''' </summary>
     <Fact>
     Public Sub ChartLoadersGetDailyAndIntradayBarsFromTheDataServer()
-        Dim daily = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", "AAPL.csv")).Skip(1).ToArray
+        ' The chart loader asks for three years of daily bars.
+        Dim rows = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", "AAPL.csv")).Skip(1)
+        Dim from = CDate(rows.Last.Split(","c)(0)).AddYears(-3).ToString("yyyy-MM-dd")
+        Dim daily = rows.Where(Function(l) l.Split(","c)(0) > from).ToArray
         Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("AAPL", 75, 1)))
         Assert.Equal(daily.Length, LorveRio.ichart.countlist(0))
         Assert.Equal(CDbl(daily.Last.Split(","c)(4)), CDbl(LorveRio.ichart.closelst(daily.Length - 1)))

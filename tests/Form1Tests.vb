@@ -26,4 +26,29 @@ Public Class Form1Tests
             Assert.Equal("Stochastic", f.XyChartNETCtl.YAxis(1).Scale.LabelVertical)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Form1's one-minute chart plots the newest of the days that the stand-in serves: from its 09:15 (exchange time)
+    ''' close at 09:15 to its last bar.
+    ''' </summary>
+    <Fact>
+    Public Sub Form1PlotsTheLastDayOfOneMinuteBars()
+        Dim rows = File.ReadAllLines(Path.Combine(server.DataFolder, "minute", "TCS.NS.csv")).Skip(1).Select(Function(l) l.Split(","c)).ToArray
+        Dim day = rows.Where(Function(r) r(0) = rows.Last()(0)).ToArray
+        Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
+        Using f As New LorveRio.Form1
+            f.Show()
+            Application.DoEvents()
+            f.ListBox1.SelectedIndex = 1
+            f.YearsToolStripMenuItem.PerformClick()
+            Dim data = f.XyChartNETCtl.ChartData
+            Dim n = f.XyChartNETCtl.Profile(0).NumSamples
+            Assert.Equal(day.Length, n)
+            ' Exchange time is UTC + 5:30.
+            Assert.Equal("09:15", Date.FromOADate(data(0, 0)).ToUniversalTime.AddMinutes(330).ToString("HH:mm"))
+            Assert.Equal(CDbl(day(0)(5)), data(0, 1))
+            Assert.Equal(day.Last()(1), Date.FromOADate(data(n - 1, 0)).ToUniversalTime.AddMinutes(330).ToString("HH:mm"))
+            Assert.Equal(CDbl(day.Last()(5)), data(n - 1, 1))
+        End Using
+    End Sub
 End Class

@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports System.Xml.Linq
 
@@ -49,7 +50,10 @@ Public Class NetworkJobsTests
             chart.ListBox1.SelectedIndex = 1
             WaitFor(chart)
             Assert.Equal("TCS.NS", chart.currentsymbol)
-            Assert.Equal(File.ReadAllLines(Path.Combine(server.DataFolder, "daily", "TCS.NS.csv")).Length - 1, LorveRio.ichart.countlist(0))
+            ' Three years of daily bars.
+            Dim rows = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", "TCS.NS.csv")).Skip(1)
+            Dim from = CDate(rows.Last.Split(","c)(0)).AddYears(-3).ToString("yyyy-MM-dd")
+            Assert.Equal(rows.Count(Function(l) l.Split(","c)(0) > from), LorveRio.ichart.countlist(0))
             ' The chart page shows the bars after the first 80.
             Assert.Equal(LorveRio.ichart.countlist(0) - 80, chart.totalrecords)
             chart.RadioButton6.PerformClick()
@@ -57,6 +61,60 @@ Public Class NetworkJobsTests
             Assert.Equal("Intraday", chart.pdata)
             Assert.Equal(File.ReadAllLines(Path.Combine(server.DataFolder, "minute", "TCS.NS.csv")).Length - 1, LorveRio.ichart.countlist(0))
             Assert.Equal(LorveRio.ichart.countlist(0) - 80, chart.totalrecords)
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>A fresh default Form13 with the stock at index of its list charted.</summary>
+    Private Shared Function ChartOf(index As Integer) As LorveRio.Form13
+        Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        Dim chart = Global.LorveRio.My.MyProject.Forms.Form13
+        chart.Show()
+        WaitFor(chart)
+        chart.ListBox1.SelectedIndex = index
+        WaitFor(chart)
+        Return chart
+    End Function
+
+    ''' <summary>Form13's weekly chart of TCS with MACD ticked has enough bars for MACD on its page after the 80 lead-in bars.</summary>
+    <Fact>
+    Public Sub Form13ChartsWeeklyBarsWithMacd()
+        Dim chart = ChartOf(1)
+        Try
+            chart.CheckedListBox1.SetItemChecked(6, True)
+            chart.CheckedListBox1.SelectedIndex = 6
+            WaitFor(chart)
+            chart.RadioButton3.PerformClick()
+            WaitFor(chart)
+            Assert.Equal(LorveRio.ichart.countlist(0) - 80, chart.totalrecords)
+            Assert.InRange(chart.totalrecords, 70, 200)
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Form13's FUNDAMENTAL tab of Reliance loads its income statements (every fiscal year of the stand-in's file), the
+    ''' summary and the financial data.
+    ''' </summary>
+    <Fact>
+    Public Sub Form13ShowsTheFundamentalsOfAStock()
+        Dim years = File.ReadAllLines(Path.Combine(server.DataFolder, "fundamentals.csv")).Where(Function(l) l.StartsWith("RELIANCE.NS,")).Select(Function(l) l.Split(","c)(1))
+        Dim previous = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", "RELIANCE.NS.csv")).Reverse.ElementAt(1).Split(","c)(4)
+        Dim chart = ChartOf(0)
+        Try
+            chart.tabControl(1)
+            Dim until = Now.AddSeconds(60)
+            While chart.BackgroundWorker10.IsBusy And Now < until
+                Application.DoEvents()
+            End While
+            Assert.Equal(years.Select(Function(y) "<td>end Date</td><td>" & y & "</td>"),
+                         Regex.Matches(LorveRio.funda.incomestatement, "<td>end Date</td><td>[^<]*</td>").Cast(Of Match).Select(Function(m) m.Value))
+            Dim page = LorveRio.funda.whitePage(chart.currentsymbol)
+            Assert.Contains(LorveRio.funda.incomestatement, page)
+            Assert.Contains("<td>previous Close</td><td>" & CDbl(previous).ToString("#,##0.00", Globalization.CultureInfo.InvariantCulture) & "</td>", page)
+            Assert.Contains("<td>return On Equity</td>", page)
         Finally
             Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
         End Try

@@ -4,10 +4,14 @@
 ' The program sends those hosts' requests here, unchanged, when settings.xml has <dataserver> (src/DataServerSetting.vb).
 ' Every answer is computed from the request and the files in data/:
 '   symbols.csv          the symbols held: name, exchange, type, currency, stock list, UTC offset (s), session open/close
-'   daily/<symbol>.csv   about two years of daily bars: Date,Open,High,Low,Close,Volume
-'   minute/<symbol>.csv  one-minute bars (exchange time) of the last day in daily/; that day's daily bar sums them up
+'   daily/<symbol>.csv   about three years and two months (785 trading days) of daily bars: Date,Open,High,Low,Close,Volume
+'   minute/<symbol>.csv  one-minute bars (exchange time) of the last three days in daily/: Date,Time,Open,High,Low,Close,Volume;
+'                        each of those days' daily bar sums its minutes up
+'   fundamentals.csv     the stocks' fiscal years: year end, revenue, cost of revenue, selling/general/administrative,
+'                        interest, income tax, shares, cash, debt, equity (millions) and dividend per share
 '   news.txt             news items, tab-separated: UTC time, symbols, title, description
-' All dates are moved forward by whole weeks so that the newest day falls within the last seven days.
+' All dates are moved forward by whole weeks so that the newest day falls within the last seven days (the fiscal year
+' ends stay as they are).
 ' The licence path always refuses: it never reads the request's content and never sends what a pass needs.
 ' Start: mono DataServer.exe <port> [data folder]      (listens on http://127.0.0.1:<port>/)
 Imports System.Globalization
@@ -17,6 +21,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
 
 Module DataServer
 
@@ -34,9 +39,19 @@ Module DataServer
         Public SessionOpen As TimeSpan
         Public Daily As New List(Of Bar)
         Public Minute As New List(Of Bar)
+        Public Years As New List(Of FiscalYear)
 
         Function Unix(day As Date, time As TimeSpan) As Long
             Return CLng((day.Add(time) - New Date(1970, 1, 1)).TotalSeconds) - Offset
+        End Function
+    End Class
+
+    Class FiscalYear
+        Public YearEnd As Date
+        Public Revenue, Cost, Sga, Interest, Tax, Shares, Cash, Debt, Equity, Dividend As Double
+
+        Function Net() As Double
+            Return Revenue - Cost - Sga - Interest - Tax
         End Function
     End Class
 
@@ -77,11 +92,18 @@ Module DataServer
                 s.Daily.Add(b)
             Next
             For Each r In File.ReadAllLines(Path.Combine(folder, "minute", s.Symbol & ".csv")).Skip(1)
-                Dim b = ParseBar(r)
-                b.Minute = TimeSpan.Parse(r.Split(","c)(0), inv)
+                Dim b = ParseBar(r, 2)
+                b.Day = Date.ParseExact(r.Split(","c)(0), "yyyy-MM-dd", inv)
+                b.Minute = TimeSpan.Parse(r.Split(","c)(1), inv)
                 s.Minute.Add(b)
             Next
             syms.Add(s)
+        Next
+        For Each line In File.ReadAllLines(Path.Combine(folder, "fundamentals.csv")).Skip(1)
+            Dim f = line.Split(","c)
+            Dim v = f.Skip(2).Select(Function(x) Double.Parse(x, inv) * 1000000.0).ToArray
+            Find(f(0)).Years.Add(New FiscalYear With {.YearEnd = Date.ParseExact(f(1), "yyyy-MM-dd", inv), .Revenue = v(0), .Cost = v(1), .Sga = v(2),
+                                 .Interest = v(3), .Tax = v(4), .Shares = v(5), .Cash = v(6), .Debt = v(7), .Equity = v(8), .Dividend = Double.Parse(f(11), inv)})
         Next
         For Each line In File.ReadAllLines(Path.Combine(folder, "news.txt")).Skip(1)
             Dim f = line.Split(ControlChars.Tab)
@@ -97,7 +119,7 @@ Module DataServer
                 b.T = s.Unix(b.Day, s.SessionOpen)
             Next
             For Each b In s.Minute
-                b.Day = s.Daily.Last.Day
+                b.Day = b.Day.AddDays(shift)
                 b.T = s.Unix(b.Day, b.Minute)
             Next
         Next
@@ -106,10 +128,11 @@ Module DataServer
         Next
     End Sub
 
-    Function ParseBar(line As String) As Bar
-        Dim f = line.Split(","c)
-        Return New Bar With {.O = Double.Parse(f(1), inv), .H = Double.Parse(f(2), inv), .L = Double.Parse(f(3), inv),
-                             .C = Double.Parse(f(4), inv), .V = Long.Parse(f(5), inv)}
+    ' Open, high, low, close and volume from the fields that start at field first.
+    Function ParseBar(line As String, Optional first As Integer = 1) As Bar
+        Dim f = line.Split(","c).Skip(first).ToArray
+        Return New Bar With {.O = Double.Parse(f(0), inv), .H = Double.Parse(f(1), inv), .L = Double.Parse(f(2), inv),
+                             .C = Double.Parse(f(3), inv), .V = Long.Parse(f(4), inv)}
     End Function
 
     Function Find(symbol As String) As Sym
@@ -145,6 +168,8 @@ Module DataServer
                 body = Spark(q)
             ElseIf p = "/v1/finance/search" Then
                 body = Search(q)
+            ElseIf p.StartsWith("/v10/finance/quoteSummary/") Then
+                body = Summary(parts(4), q("modules"), status)
             ElseIf p.StartsWith("/v6/finance/recommendationsbysymbol/") Then
                 body = Recommend(parts(4))
             ElseIf p = "/d/quotes.csv" Then
@@ -334,7 +359,8 @@ Module DataServer
                                                                           .[error] = CObj(Nothing)}})
     End Function
 
-    Function Correlation(a As Sym, b As Sym) As Double
+    ' With slope, the beta of a's daily returns on b's instead.
+    Function Correlation(a As Sym, b As Sym, Optional slope As Boolean = False) As Double
         Dim other = b.Daily.ToDictionary(Function(x) x.Day, Function(x) x.C)
         Dim xs As New List(Of Double), ys As New List(Of Double)
         For i = 1 To a.Daily.Count - 1
@@ -352,7 +378,95 @@ Module DataServer
             sxx += (xs(i) - mx) ^ 2
             syy += (ys(i) - my) ^ 2
         Next
-        Return If(sxx = 0 Or syy = 0, 0, sxy / Math.Sqrt(sxx * syy))
+        Return If(sxx = 0 Or syy = 0, 0, If(slope, sxy / syy, sxy / Math.Sqrt(sxx * syy)))
+    End Function
+
+    ' ---- quote summary (fundamentals) -----------------------------------------------------------------------
+
+    ' A value as the service gives it with formatted=true: raw and its text, kind n (#,##0.00), b (big: k, M, B, T),
+    ' % (raw is a fraction) or d (raw is a Unix time).
+    Function Value(raw As Double, Optional kind As String = "n") As Object
+        Dim text As String
+        Select Case kind
+            Case "%" : text = (raw * 100).ToString("0.00", inv) & "%"
+            Case "d" : text = New Date(1970, 1, 1).AddSeconds(raw).ToString("yyyy-MM-dd", inv)
+            Case "b"
+                Dim i = 0
+                While i < 4 AndAlso Math.Abs(raw) >= 1000.0 ^ (i + 1)
+                    i += 1
+                End While
+                text = (raw / 1000.0 ^ i).ToString(If(i = 0, "0", "0.00"), inv) & {"", "k", "M", "B", "T"}(i)
+            Case Else : text = raw.ToString("#,##0.00", inv)
+        End Select
+        Return New With {.raw = Math.Round(raw, 4), .fmt = text}
+    End Function
+
+    ' One year of incomeStatementHistory, endDate first; the profits follow from the file's revenue and costs.
+    Function Statement(y As FiscalYear) As Object
+        Dim gross = y.Revenue - y.Cost, operating = gross - y.Sga
+        Return New With {.maxAge = 1, .endDate = Value(y.YearEnd.Subtract(New Date(1970, 1, 1)).TotalSeconds, "d"),
+                         .totalRevenue = Value(y.Revenue, "b"), .costOfRevenue = Value(y.Cost, "b"), .grossProfit = Value(gross, "b"),
+                         .sellingGeneralAdministrative = Value(y.Sga, "b"), .totalOperatingExpenses = Value(y.Cost + y.Sga, "b"),
+                         .operatingIncome = Value(operating, "b"), .interestExpense = Value(-y.Interest, "b"),
+                         .incomeBeforeTax = Value(operating - y.Interest, "b"), .incomeTaxExpense = Value(y.Tax, "b"), .netIncome = Value(y.Net(), "b")}
+    End Function
+
+    ' The modules asked (incomeStatementHistory, summaryDetail, price, financialData, defaultKeyStatistics) from the daily
+    ' bars and the stock's fiscal years, newest first; an index has no fiscal years and gets only its market values.
+    ' An unknown symbol gets the service's not-found answer.
+    Function Summary(symbol As String, modules As String, ByRef status As Integer) As String
+        Dim s = Find(symbol)
+        If s Is Nothing Then
+            status = 404
+            Return JsonConvert.SerializeObject(New With {.quoteSummary = New With {.result = CObj(Nothing),
+                .[error] = New With {.code = "Not Found", .description = "Quote not found for ticker symbol: " & symbol}}})
+        End If
+        Dim d = s.Daily, last = d.Last, prev = d(d.Count - 2), price = last.C
+        Dim yearBars = d.Where(Function(b) b.Day > last.Day.AddYears(-1)).ToList
+        Dim years = s.Years.OrderByDescending(Function(y) y.YearEnd).ToList
+        Dim detail = JObject.FromObject(New With {.maxAge = 1, .previousClose = Value(prev.C), .open = Value(last.O), .dayLow = Value(last.L),
+            .dayHigh = Value(last.H), .volume = Value(last.V, "b"), .averageVolume = Value(d.Skip(d.Count - 63).Average(Function(b) b.V), "b"),
+            .fiftyTwoWeekLow = Value(yearBars.Min(Function(b) b.L)), .fiftyTwoWeekHigh = Value(yearBars.Max(Function(b) b.H)),
+            .fiftyDayAverage = Value(d.Skip(d.Count - 50).Average(Function(b) b.C)),
+            .twoHundredDayAverage = Value(d.Skip(d.Count - 200).Average(Function(b) b.C)), .currency = s.Currency})
+        Dim quote = JObject.FromObject(New With {.maxAge = 1, .regularMarketPrice = Value(price), .regularMarketChange = Value(price - prev.C),
+            .regularMarketChangePercent = Value(price / prev.C - 1, "%"), .regularMarketDayHigh = Value(last.H), .regularMarketDayLow = Value(last.L),
+            .regularMarketVolume = Value(last.V, "b"), .regularMarketPreviousClose = Value(prev.C), .exchangeName = s.Exchange,
+            .quoteType = s.Type.ToUpperInvariant, .symbol = s.Symbol, .shortName = s.Name, .longName = s.Name, .currency = s.Currency})
+        Dim financial = JObject.FromObject(New With {.maxAge = 86400})
+        Dim keys = JObject.FromObject(New With {.maxAge = 1})
+        If years.Count > 0 Then
+            Dim y = years(0), before = If(years.Count > 1, years(1), y)
+            Dim cap = price * y.Shares, eps = y.Net / y.Shares, ev = cap + y.Debt - y.Cash
+            Dim index = syms.FirstOrDefault(Function(x) x.List = s.List AndAlso x.Type = "Index")
+            detail.Merge(JObject.FromObject(New With {.marketCap = Value(cap, "b"), .trailingPE = Value(price / eps), .dividendRate = Value(y.Dividend),
+                .dividendYield = Value(y.Dividend / price, "%"), .payoutRatio = Value(y.Dividend / eps, "%"),
+                .beta = Value(If(index Is Nothing, 1, Correlation(s, index, True)))}))
+            quote("marketCap") = JToken.FromObject(Value(cap, "b"))
+            financial.Merge(JObject.FromObject(New With {.currentPrice = Value(price), .totalCash = Value(y.Cash, "b"),
+                .totalCashPerShare = Value(y.Cash / y.Shares), .totalDebt = Value(y.Debt, "b"), .debtToEquity = Value(100 * y.Debt / y.Equity),
+                .totalRevenue = Value(y.Revenue, "b"), .revenuePerShare = Value(y.Revenue / y.Shares),
+                .revenueGrowth = Value(y.Revenue / before.Revenue - 1, "%"), .grossProfits = Value(y.Revenue - y.Cost, "b"),
+                .grossMargins = Value(1 - y.Cost / y.Revenue, "%"), .operatingMargins = Value(1 - (y.Cost + y.Sga) / y.Revenue, "%"),
+                .profitMargins = Value(y.Net / y.Revenue, "%"), .returnOnEquity = Value(y.Net / y.Equity, "%"),
+                .earningsGrowth = Value(y.Net / before.Net - 1, "%"), .financialCurrency = s.Currency}))
+            keys.Merge(JObject.FromObject(New With {.enterpriseValue = Value(ev, "b"), .sharesOutstanding = Value(y.Shares, "b"),
+                .bookValue = Value(y.Equity / y.Shares), .priceToBook = Value(cap / y.Equity), .trailingEps = Value(eps),
+                .netIncomeToCommon = Value(y.Net(), "b"), .enterpriseToRevenue = Value(ev / y.Revenue),
+                .lastFiscalYearEnd = Value(y.YearEnd.Subtract(New Date(1970, 1, 1)).TotalSeconds, "d")}))
+        End If
+        Dim result As New Dictionary(Of String, Object)
+        For Each m In Words(modules)
+            Select Case m
+                Case "incomeStatementHistory" : result(m) = New With {.incomeStatementHistory = years.Select(Function(y) Statement(y)), .maxAge = 86400}
+                Case "summaryDetail" : result(m) = detail
+                Case "price" : result(m) = quote
+                Case "financialData" : result(m) = financial
+                Case "defaultKeyStatistics" : result(m) = keys
+                Case Else : Throw New ArgumentException("Invalid module " & m)
+            End Select
+        Next
+        Return JsonConvert.SerializeObject(New With {.quoteSummary = New With {.result = {result}, .[error] = CObj(Nothing)}})
     End Function
 
     ' ---- CSV -----------------------------------------------------------------------------------------------
