@@ -291,7 +291,6 @@ skip:
                     pstop = 0
                     BackgroundWorker1.WorkerReportsProgress = True
                     BackgroundWorker1.WorkerSupportsCancellation = True
-                    BackgroundWorker1.RunWorkerAsync()
                     ToolStripButton15.Enabled = False
                     ToolStripButton14.Enabled = True
                     ToolStripProgressBar1.Visible = True
@@ -305,6 +304,7 @@ skip:
                     buydate.Clear()
                     buyprice.Clear()
                     buystat = 0
+                    BackgroundWorker1.RunWorkerAsync()
                     With ToolStripStatusLabel1
                         If ToolStripProgressBar1.Visible = True Then
                             ' The label takes half the width left beside the bar plus 50, e.g.
@@ -362,7 +362,6 @@ skip:
                     pstop = 0
                     BackgroundWorker1.WorkerReportsProgress = True
                     BackgroundWorker1.WorkerSupportsCancellation = True
-                    BackgroundWorker1.RunWorkerAsync()
                     ToolStripButton15.Enabled = False
                     ToolStripButton14.Enabled = True
                     ToolStripProgressBar1.Visible = True
@@ -376,6 +375,7 @@ skip:
                     buydate.Clear()
                     buyprice.Clear()
                     buystat = 0
+                    BackgroundWorker1.RunWorkerAsync()
                     With ToolStripStatusLabel1
                         If ToolStripProgressBar1.Visible = True Then
                             .Width = ((Me.ClientRectangle.Width - ToolStripProgressBar1.Width) / 2) + 50
@@ -394,7 +394,6 @@ skip:
                 pstop = 0
                 BackgroundWorker1.WorkerReportsProgress = True
                 BackgroundWorker1.WorkerSupportsCancellation = True
-                BackgroundWorker1.RunWorkerAsync()
                 ToolStripButton15.Enabled = False
                 ToolStripButton14.Enabled = True
                 ToolStripProgressBar1.Visible = True
@@ -408,6 +407,7 @@ skip:
                 buydate.Clear()
                 buyprice.Clear()
                 buystat = 0
+                BackgroundWorker1.RunWorkerAsync()
                 With ToolStripStatusLabel1
                     If ToolStripProgressBar1.Visible = True Then
                         .Width = ((Me.ClientRectangle.Width - ToolStripProgressBar1.Width) / 2) + 50

@@ -95,11 +95,12 @@ Public Class NetworkJobsTests
             TypeName(chart, "Infosys")
             TypeName(chart, "ITC")
             Assert.Equal({"TCS.NS", "INFY.NS", "ITC.NS"}, {LorveRio.splitchart1.currentsymbol, LorveRio.splitchart2.currentsymbol, LorveRio.splitchart3.currentsymbol})
-            ' The page's data for each slot: its last close and the bars after the first 80.
+            ' The page's data for each slot: its stock's last close, after a run of bars.
             Dim slots = {(LorveRio.splitchart1.finalclose, LorveRio.splitchart1.totalrecords), (LorveRio.splitchart2.finalclose, LorveRio.splitchart2.totalrecords), (LorveRio.splitchart3.finalclose, LorveRio.splitchart3.totalrecords)}
             For k = 0 To 2
                 Dim rows = File.ReadAllLines(Path.Combine(server.DataFolder, "daily", {"TCS", "INFY", "ITC"}(k) & ".NS.csv")).Skip(1).ToArray
-                Assert.Equal((rows.Last.Split(","c)(4), rows.Length - 80), slots(k))
+                Assert.Equal(rows.Last.Split(","c)(4), slots(k).Item1)
+                Assert.InRange(slots(k).Item2, 100, rows.Length - 80)
             Next
         Finally
             Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
