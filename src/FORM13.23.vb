@@ -398,11 +398,11 @@ Partial Public Class Form13
                 ' n equals the number of holding rows in both paths, so the totals occupy the
                 ' first four filler rows.
                 .Rows(n).Cells(9).Value = "Total P/L"
-                .Rows(n).Cells(10).Value = profit
+                .Rows(n).Cells(10).Value = profit & ""
                 .Rows(n + 1).Cells(9).Value = "Total Investment"
-                .Rows(n + 1).Cells(10).Value = investment
+                .Rows(n + 1).Cells(10).Value = investment & ""
                 .Rows(n + 2).Cells(9).Value = "Current Value"
-                .Rows(n + 2).Cells(10).Value = curval
+                .Rows(n + 2).Cells(10).Value = curval & ""
                 .Rows(n + 3).Cells(9).Value = "ROI"
                 ' Integer "/" yields a Double, e.g. 250 / 5000 gives 5%. A zero investment shows
                 ' Infinity or NaN rather than throwing.

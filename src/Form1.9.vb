@@ -177,7 +177,7 @@ Partial Public Class Form1
                         Else
                             currentsymbol = currentsymbol.Replace("&", "&amp;")
                             currentname = currentname.Replace("&", "&amp;")
-                            tradeentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<buydate>" & purchasedpriceraw & "</buydate>" & vbNewLine & vbTab & "<buyprice>" & purchasedprice & "</buyprice>" & vbNewLine & vbTab & "<buyquantity>" & purchasedqty & "</buyquantity>" & vbNewLine & "<selldate>" & parts(0) & "</selldate>" & vbNewLine & vbTab & "<sellprice>" & parts(1) & "</sellprice>" & vbNewLine & vbTab & "<sellquantity>" & parts(2) & "</sellquantity>" & vbNewLine & "  </" & database(numbase) & ">"
+                            tradeentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<buydate>" & purchasedpriceraw & "</buydate>" & vbNewLine & vbTab & "<buyprice>" & purchasedprice & "</buyprice>" & vbNewLine & vbTab & "<buyquantity>" & parts(2) & "</buyquantity>" & vbNewLine & "<selldate>" & parts(0) & "</selldate>" & vbNewLine & vbTab & "<sellprice>" & parts(1) & "</sellprice>" & vbNewLine & vbTab & "<sellquantity>" & parts(2) & "</sellquantity>" & vbNewLine & "  </" & database(numbase) & ">"
                             ' The shared document now holds the trade book, so the portfolio must
                             ' be reloaded before it is edited.
                             _xmlDocument.Load("tradebook.xml")

@@ -18,9 +18,9 @@ Partial Public Class Form13
             If itemcheck = 0 Then Exit Sub
             If baddata = 1 Then Exit Sub 'avoid alert before redownload data
             If BackgroundWorker3.IsBusy Then Exit Sub
-            ' Item 4 opens Form15 on its third tab and then carries on with the normal redraw,
-            ' since there is no Exit Sub here.
-            If customindicator = 0 And CheckedListBox1.SelectedIndex = 4 And CheckedListBox1.GetItemChecked(4) Then
+            ' Item 3, Custom Indicator, opens Form15 on its third tab and then carries on with the
+            ' normal redraw, since there is no Exit Sub here.
+            If customindicator = 0 And CheckedListBox1.SelectedIndex = 3 And CheckedListBox1.GetItemChecked(3) Then
                 LB4cancel = False
                 ' database is indexed by ListBox4.SelectedIndex before the numbase check below may
                 ' change that selection.

@@ -85,10 +85,9 @@ Partial Public Class Form13
             checkme.scantype = scantype : checkme.tradetype = tradetype
             If scanlist = 0 Then
                 If verify.active = 0 And numbase = 0 Then
-                    ' GetRange throws when there are fewer than 100 symbols; the outer Catch then
-                    ' ends the scan with no results.
-                    rawlist.AddRange(stocksymbol.GetRange(0, 100))
-                    rawnames.AddRange(stockname.GetRange(0, 100))
+                    ' At most the first 100 symbols are scanned.
+                    rawlist.AddRange(stocksymbol.GetRange(0, Math.Min(100, stocksymbol.Count)))
+                    rawnames.AddRange(stockname.GetRange(0, Math.Min(100, stockname.Count)))
                 Else
                     rawlist.AddRange(stocksymbol)
                     rawnames.AddRange(stockname)

@@ -250,8 +250,8 @@ Partial Public Class Form13
     End Sub
 
     ''' <summary>
-    ''' Owner-draws a ListBox4 entry, switching to the highlight text brush when a database entry
-    ''' matches the current one.
+    ''' Owner-draws a ListBox4 entry, switching to the highlight text brush for the current
+    ''' database's row.
     ''' </summary>
     Private Sub ListBox4_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox4.DrawItem
 
@@ -263,21 +263,14 @@ Partial Public Class Form13
             textBrush = Brushes.Black
             drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
 
-            ' database(numbase) is used as a regex pattern, so any regex characters in it act as
-            ' pattern syntax. The result does not depend on e.Index, so every row gets the same
-            ' brush.
-            For Each db In database
-                Dim dbMatch As Match = Regex.Match(db, database(numbase), RegexOptions.IgnoreCase)
-                If dbMatch.Success = True Then
-                    textBrush = SystemBrushes.HighlightText
-                    drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
-                    Exit For
-                End If
-            Next
+            If e.Index = numbase Then
+                textBrush = SystemBrushes.HighlightText
+                drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
+            End If
 
-            ' Text is taken from ListBox3 at the same index; an index ListBox3 lacks (such as -1)
-            ' throws, the Catch swallows it, and only the background is drawn.
-            e.Graphics.DrawString(ListBox3.Items(e.Index).ToString, drawFont, textBrush, e.Bounds.X, e.Bounds.Y)
+            ' An index ListBox4 lacks (such as -1) throws, the Catch swallows it, and only the
+            ' background is drawn.
+            e.Graphics.DrawString(ListBox4.Items(e.Index).ToString, drawFont, textBrush, e.Bounds.X, e.Bounds.Y)
         Catch ex As Exception
 
         End Try

@@ -1,3 +1,5 @@
+Imports System.Drawing
+
 Public Class Form13Tests
 
     Public Sub New()
@@ -15,6 +17,52 @@ Public Class Form13Tests
             Assert.Equal({"Reliance Industries", "Tata Consultancy Services", "Infosys", "HDFC Bank", "ITC"}, form.ListBox1.Items.Cast(Of String)())
             Assert.Equal(form.indicators.Length, form.CheckedListBox1.Items.Count)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Form13DrawsItsDatabaseNamesAndHighlightsOnlyTheCurrentOne()
+        Using form As New LorveRio.Form13
+            form.createlist()
+            ' The list lays its rows out once it has a window handle.
+            Dim box = form.ListBox4, shot As New Bitmap(box.Width, box.Height), handle = box.Handle
+            box.DrawToBitmap(shot, New Rectangle(Point.Empty, box.Size))
+            ' LOCAL, not the current database, is drawn in dark text on the white background.
+            Dim row = box.GetItemRectangle(1)
+            Assert.Contains(Enumerable.Range(row.Left, row.Width).SelectMany(Function(x) Enumerable.Range(row.Top, row.Height).Select(Function(y) shot.GetPixel(x, y).GetBrightness)), Function(b) b < 0.5)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TickingCustomIndicatorOpensForm15OnItsCustomIndicatorTab()
+        Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        Dim chart = Global.LorveRio.My.MyProject.Forms.Form13, settings = Global.LorveRio.My.MyProject.Forms.Form15
+        Try
+            chart.createlist()
+            chart.CheckedListBox1.SetItemChecked(Array.IndexOf(chart.indicators, "Custom Indicator"), True)
+            ' With no chart loaded, the redraw that follows may end in a message box.
+            LocalDatabaseTests.AnswerOk(Sub() chart.CheckedListBox1.SelectedIndex = Array.IndexOf(chart.indicators, "Custom Indicator"))
+            Assert.True(settings.Visible)
+            Assert.Equal(2, settings.TabControl1.SelectedIndex)
+        Finally
+            settings.Close()
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Form2OpensOnForm13sStockListWithoutAnError()
+        Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        Try
+            ' Once Form13 has loaded its list, its exchange is set.
+            Global.LorveRio.My.MyProject.Forms.Form13.createlist()
+            Using search As New LorveRio.Form2
+                Assert.Equal(0, LocalDatabaseTests.AnswerOk(Sub() search.Show()))
+                search.TextBox1.Text = "Infosys"
+                Assert.Equal("INFY.NS", search.DataGridView1.Rows(0).Cells(0).Value)
+            End Using
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
     End Sub
 
 End Class

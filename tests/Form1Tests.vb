@@ -26,4 +26,27 @@ Public Class Form1Tests
             Assert.Equal("Stochastic", f.XyChartNETCtl.YAxis(1).Scale.LabelVertical)
         End Using
     End Sub
+
+    ''' <summary>Selling part of a holding from Form1's portfolio menu books the part sold, which the tradebook table totals.</summary>
+    <Fact>
+    Public Sub Form1SellsPartOfAHoldingAndTheTradebookShowsTheReturnOnThePartSold()
+        Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
+        Dim portfolio = File.ReadAllText("portfolio.xml"), book = File.ReadAllText("tradebook.xml")
+        Try
+            File.WriteAllText("portfolio.xml", "<portfolio><YAHOO><symbol>TCS.NS</symbol><name>Tata Consultancy Services</name>" &
+                              "<date>1/2/2024</date><price>50</price><quantity>100</quantity></YAHOO></portfolio>")
+            Using f As New LorveRio.Form1
+                f.Show()
+                f.ListBox1.SelectedIndex = 1
+                ' 30 of the 100 bought at 50 sold at 55: 150 gained on 1500.
+                LocalDatabaseTests.AnswerOk(Sub() f.DeleteFromPortfolioToolStripMenuItem.PerformClick(), "3/1/2024,55,30")
+                f.TableToolStripMenuItem2.PerformClick()
+                Dim rows = f.DataGridView1.Rows
+                Assert.Equal({"Total P/L", "150", "ROI", "10%"}, {rows(2).Cells(9).Value, rows(2).Cells(10).Value, rows(3).Cells(9).Value, rows(3).Cells(10).Value})
+            End Using
+        Finally
+            File.WriteAllText("portfolio.xml", portfolio)
+            File.WriteAllText("tradebook.xml", book)
+        End Try
+    End Sub
 End Class

@@ -11,21 +11,26 @@ Public Class LocalDatabaseTests
     Private Shared ReadOnly Intraday As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "intraday")
 
     ''' <summary>
-    ''' Clicks OK in the message boxes that open while action runs.
+    ''' Clicks OK in the message and input boxes that open while action runs, first typing answer into an input
+    ''' box, and returns how many it answered.
     ''' </summary>
-    Private Shared Sub AnswerOk(action As Action)
+    Friend Shared Function AnswerOk(action As Action, Optional answer As String = Nothing) As Integer
+        Dim answered As Integer = 0
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                        For Each b In f.Controls.OfType(Of Button).Where(Function(x) x.Text = "OK")
+                                           If answer IsNot Nothing Then f.Controls.OfType(Of TextBox).ToList.ForEach(Sub(x) x.Text = answer)
                                            b.PerformClick()
+                                           answered += 1
                                        Next
                                    Next
                                End Sub
             t.Start()
             action()
         End Using
-    End Sub
+        Return answered
+    End Function
 
     ''' <summary>Needs Form4 (Form10 refreshes an open Form4 after deleting).</summary>
     <Fact>
@@ -74,6 +79,27 @@ Public Class LocalDatabaseTests
         daily.Close()
         intra.Close()
         loaded.Close()
+    End Sub
+
+    ''' <summary>Form13's portfolio table on LOCAL: a row per holding priced from the sample folder, then the totals.</summary>
+    <Fact>
+    Public Sub Form13sPortfolioTableTotalsTheHoldings()
+        Dim saved = File.ReadAllText("portfolio.xml")
+        Try
+            File.WriteAllText("portfolio.xml", "<portfolio><LOCAL><symbol>TCS</symbol><name>Tata Consultancy Services</name>" &
+                              "<date>1/2/2024</date><price>100</price><quantity>10</quantity></LOCAL></portfolio>")
+            Using form As New LorveRio.Form13 With {.numbase = 1, .eoddir = Eod}
+                form.createlist()
+                ' Without the totals the click ends in a message box.
+                Assert.Equal(0, AnswerOk(Sub() form.ToolStripButton27.PerformClick()))
+                Dim rows = form.DataGridView1.Rows
+                Assert.Equal({"Total P/L", "Total Investment", "Current Value", "ROI"}, {1, 2, 3, 4}.Select(Function(i) rows(i).Cells(9).Value))
+                Assert.Equal({rows(0).Cells(10).Value, "1000", CStr(1000 + rows(0).Cells(10).Value)}, {1, 2, 3}.Select(Function(i) rows(i).Cells(10).Value))
+                Assert.Equal("portfolio.xml", form.filename)
+            End Using
+        Finally
+            File.WriteAllText("portfolio.xml", saved)
+        End Try
     End Sub
 
     ''' <summary>Picking LOCAL in Form1 shows Form5, whose OK opens Form4.</summary>

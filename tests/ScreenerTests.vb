@@ -114,4 +114,24 @@ Public Class ScreenerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Form18TrialScanOfForm13sShortStockList()
+        ' Not licensed, Form13 scans at most the first 100 stocks of the YAHOO list, here all five.
+        MyProject.Forms.Form13 = Nothing
+        checkme.uparrow = New System.Data.DataTable("buylist")
+        checkme.downarrow = New System.Data.DataTable("selllist")
+        Dim main = MyProject.Forms.Form13, saved = File.ReadAllText("buylist.xml")
+        Try
+            main.createlist()
+            MyProject.Forms.Form18.Show()
+            MyProject.Forms.Form18.Button1.PerformClick()
+            WaitFor(main.BackgroundWorker1)
+            Assert.Equal({"HDFC Bank", "Infosys"}, main.ListBox2.Items.Cast(Of String))
+            Assert.Equal({"ITC", "Reliance Industries", "Tata Consultancy Services"}, main.ListBox3.Items.Cast(Of String))
+        Finally
+            MyProject.Forms.Form13 = Nothing
+            File.WriteAllText("buylist.xml", saved)
+        End Try
+    End Sub
+
 End Class
