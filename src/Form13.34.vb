@@ -131,12 +131,13 @@ Partial Public Class Form13
         Try
             ' Enter looks the name up in stockname (exact, case-sensitive); a name not in the list
             ' loads nothing. The multiple-charts view fills slot ncharts, compare mode adds a line.
-            If e.KeyCode = Keys.Enter And stockname.Contains(TextBox1.Text) Then
+            Dim found As Integer = stockname.IndexOf(TextBox1.Text)
+            If e.KeyCode = Keys.Enter And found >= 0 Then
                 If splitchart = 1 Then
-                    splitsearch = stockname.IndexOf(TextBox1.Text)
+                    splitsearch = found
                     BackgroundWorker4.RunWorkerAsync()
                 ElseIf compare = 1 Then
-                    comparesymbol = stocksymbol(stockname.IndexOf(TextBox1.Text))
+                    comparesymbol = stocksymbol(found)
                     BackgroundWorker7.RunWorkerAsync()
                 End If
             End If

@@ -102,18 +102,22 @@ Public Class LocalDatabaseTests
         End Try
     End Sub
 
+    ''' <summary>A fresh Form1, as at start-up (closing a Form4 creates a hidden one), where picking LOCAL shows Form5, whose OK opens Form4.</summary>
+    Friend Shared Function OpenLocalForm4() As LorveRio.Form4
+        MyProject.Forms.Form1 = Nothing
+        MyProject.Forms.Form1.Show()
+        MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
+        MyProject.Forms.Form5.Button1.PerformClick()
+        Return MyProject.Forms.Form4
+    End Function
+
     ''' <summary>Picking LOCAL in Form1 shows Form5, whose OK opens Form4.</summary>
     <Fact>
     Public Sub Form5OpensForm4OnTheLocalDatabase()
         ' The splash screen loads the default index before Form1 opens.
         Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
-        ' A fresh Form1, as at start-up (closing a Form4 creates a hidden one).
-        MyProject.Forms.Form1 = Nothing
         Try
-            MyProject.Forms.Form1.Show()
-            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
-            MyProject.Forms.Form5.Button1.PerformClick()
-            Dim main As LorveRio.Form4 = MyProject.Forms.Form4
+            Dim main = OpenLocalForm4()
             Assert.True(main.Visible)
             Assert.Equal("LOCAL", main.ListBox4.SelectedItem)
             Assert.Equal({"RELIANCE", "TCS", "INFY", "HDFCBANK"}, main.stocksymbol.Cast(Of String))
@@ -130,13 +134,9 @@ Public Class LocalDatabaseTests
     <Fact>
     Public Sub Form4SplitsTheIntradayChartIntoFourLocalSecurities()
         Assert.Equal(200, CInt(LorveRio.ichart.YahooAPI("^NSEI", 75, 1)))
-        MyProject.Forms.Form1 = Nothing
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Try
-            MyProject.Forms.Form1.Show()
-            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
-            MyProject.Forms.Form5.Button1.PerformClick()
-            Dim main As LorveRio.Form4 = MyProject.Forms.Form4
+            Dim main = OpenLocalForm4()
             click.Invoke(main.LinkLabel1, {EventArgs.Empty})
             Assert.True(main.LinkLabel4.Visible)
             click.Invoke(main.LinkLabel4, {EventArgs.Empty})

@@ -10,10 +10,10 @@ Public Class NetworkJobsTests
         Me.server = server
     End Sub
 
-    ''' <summary>Waits for Form13's loaders (chart, multiple charts, comparison) and for the simulation that may start before the chart is drawn.</summary>
+    ''' <summary>Waits for Form13's loaders (chart, multiple charts, comparison, fundamentals) and for the simulation that may start before the chart is drawn.</summary>
     Private Shared Sub WaitFor(chart As LorveRio.Form13)
         Dim until = Now.AddSeconds(60)
-        While {chart.BackgroundWorker3, chart.BackgroundWorker4, chart.BackgroundWorker7, chart.BackgroundWorker9}.Any(Function(w) w.IsBusy) And Now < until
+        While {chart.BackgroundWorker3, chart.BackgroundWorker4, chart.BackgroundWorker7, chart.BackgroundWorker9, chart.BackgroundWorker10}.Any(Function(w) w.IsBusy) And Now < until
             Application.DoEvents()
         End While
         Application.DoEvents()
@@ -160,10 +160,7 @@ Public Class NetworkJobsTests
         Dim chart = OpenChart(0)
         Try
             chart.tabControl(1)
-            Dim until = Now.AddSeconds(60)
-            While chart.BackgroundWorker10.IsBusy And Now < until
-                Application.DoEvents()
-            End While
+            WaitFor(chart)
             Assert.Equal(years.Select(Function(y) "<td>end Date</td><td>" & y & "</td>"),
                          Regex.Matches(LorveRio.funda.incomestatement, "<td>end Date</td><td>[^<]*</td>").Cast(Of Match).Select(Function(m) m.Value))
             Dim page = LorveRio.funda.whitePage(chart.currentsymbol)

@@ -93,13 +93,9 @@ Public Class ScreenerTests
     Public Sub Form6ScansForm4sIntradayFolderAndKeepsItsStockList()
         Assert.Equal(200, CInt(ichart.YahooAPI("^NSEI", 75, 1)))
         ' Form4 on the LOCAL database, as Form5 opens it; the scan rewrites buylist.xml.
-        MyProject.Forms.Form1 = Nothing
         Dim saved = File.ReadAllText("buylist.xml")
         Try
-            MyProject.Forms.Form1.Show()
-            MyProject.Forms.Form1.ListBox4.SelectedItem = "LOCAL"
-            MyProject.Forms.Form5.Button1.PerformClick()
-            Dim main = MyProject.Forms.Form4
+            Dim main = LocalDatabaseTests.OpenLocalForm4()
             main.ToolStripButton15.PerformClick()
             Dim screen = MyProject.Forms.Form6
             screen.RadioButton1.Checked = True
