@@ -246,7 +246,7 @@ Module ChartPageBuilder
                 ' characters; otherwise this quadrant stays empty.
                 If chart2data.Length > 20 Then
                     ' The arguments, in order, are:
-                    chart2call = "splitchart('" & JsText(splitchart2.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart2.currentname) & "', " & splitchart2.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width / 2 & ", " & height / 2 & ", '" & splitchart2.totalrecords & "', 2, '" & splitchart2.finalclose & "', " & newsym2 & ");"
+                    chart2call = "splitchart('" & JsText(splitchart2.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart2.currentname) & "', " & splitchart2.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width \ 2 & ", " & height \ 2 & ", '" & splitchart2.totalrecords & "', 2, '" & splitchart2.finalclose & "', " & newsym2 & ");"
                 End If
             End If
 
@@ -255,7 +255,7 @@ Module ChartPageBuilder
                 Dim newsym3 As String = splitchart3.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & symbolsuffix
                 If chart3data.Length > 20 Then
                     ' Same argument layout as chart 2, placed in quadrant 3.
-                    chart3call = "splitchart('" & JsText(splitchart3.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart3.currentname) & "', " & splitchart3.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width / 2 & ", " & height / 2 & ", '" & splitchart3.totalrecords & "', 3, '" & splitchart3.finalclose & "', " & newsym3 & ");"
+                    chart3call = "splitchart('" & JsText(splitchart3.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart3.currentname) & "', " & splitchart3.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width \ 2 & ", " & height \ 2 & ", '" & splitchart3.totalrecords & "', 3, '" & splitchart3.finalclose & "', " & newsym3 & ");"
                 End If
             End If
 
@@ -264,7 +264,7 @@ Module ChartPageBuilder
                 Dim newsym4 As String = splitchart4.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & symbolsuffix
                 If chart4data.Length > 20 Then
                     ' Same argument layout as chart 2, placed in quadrant 4.
-                    chart4call = "splitchart('" & JsText(splitchart4.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart4.currentname) & "', " & splitchart4.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width / 2 & ", " & height / 2 & ", '" & splitchart4.totalrecords & "', 4, '" & splitchart4.finalclose & "', " & newsym4 & ");"
+                    chart4call = "splitchart('" & JsText(splitchart4.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart4.currentname) & "', " & splitchart4.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width \ 2 & ", " & height \ 2 & ", '" & splitchart4.totalrecords & "', 4, '" & splitchart4.finalclose & "', " & newsym4 & ");"
                 End If
             End If
 
@@ -356,8 +356,8 @@ Module ChartPageBuilder
             "    svg.append('text').attr('x', 5).attr('y', 15).text(name);   " & vbCr & vbLf & vbCr & vbLf & _
             "    svg.append('rect').attr('class', 'pane').attr('width', width).attr('height', height).call(zoom);" & vbCr & vbLf & vbCr & vbLf & _
             "                    var accessor = candlestick.accessor();" & vbCr & vbLf & _
-            "                    var splitStart = Math.round(totalRecords * " & Form13.splitstart / 100 & ");" & vbCr & vbLf & vbCr & vbLf & _
-            "                    data = symbol.slice(splitStart, totalRecords).map(function(d) {" & vbCr & vbLf & _
+            "                    var splitStart = Math.round(totalRecords * " & Form13.splitstart & " / 100);" & vbCr & vbLf & vbCr & vbLf & _
+            "                    var data = symbol.slice(splitStart, totalRecords).map(function(d) {" & vbCr & vbLf & _
             "                        return {" & vbCr & vbLf & _
             "                            id: +d.ID," & vbCr & vbLf & _
             "                            date: parseDate(d.Date)," & vbCr & vbLf & _
@@ -381,7 +381,7 @@ Module ChartPageBuilder
             "        svg.append('g').attr('class', 'tradearrow').attr('clip-path', 'url(#clip)');" & vbCr & vbLf & _
             "        var p = 0;" & vbCr & vbLf & _
             "        while (p < tradedata.length){" & vbCr & vbLf & _
-            "        if (data[p].date <= tradedata[p].date){break;}" & vbCr & vbLf & _
+            "        if (data[0].date <= tradedata[p].date){break;}" & vbCr & vbLf & _
             "        p++;}" & vbCr & vbLf & _
             "        tradedata = tradedata.slice(p);" & vbCr & vbLf & _
             "        var lastdate = svg.append('g').attr('class', 'x annotation top').datum([{value: x.domain()[d3.max(data, function(d) {return d.id;}) - d3.min(data, function(d) {return d.id;})]}]);" & vbCr & vbLf & _
@@ -440,7 +440,7 @@ Module ChartPageBuilder
             "    };" & vbCr & vbLf & _
             "   }    " & vbCr & vbLf & vbCr & vbLf & _
             "    var newSym = " & splitchart1.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & symbolsuffix & ";" & vbCr & vbLf & _
-            "    var foo = splitchart('" & JsText(splitchart1.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart1.currentname) & "', " & splitchart1.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width / 2 & ", " & height / 2 & ", '" & splitchart1.totalrecords & "', 1, '" & splitchart1.finalclose & "', newSym" & "); " & vbCr & vbLf & _
+            "    var foo = splitchart('" & JsText(splitchart1.currentsymbol.Replace("^", "").Split(".")(0)) & "', '" & JsText(splitchart1.currentname) & "', " & splitchart1.currentsymbol.Replace(" ", "").Replace("-", "_").Replace("&", "").Replace(".", "").Replace("^", "").Insert(0, "D") & ", " & width \ 2 & ", " & height \ 2 & ", '" & splitchart1.totalrecords & "', 1, '" & splitchart1.finalclose & "', newSym" & "); " & vbCr & vbLf & _
             "    function loading(){foo.loader(1);}" & vbCr & vbLf &
             "    " & chart2call & "    " & vbCr & vbLf & _
             "    " & chart3call & "   " & vbCr & vbLf & _
