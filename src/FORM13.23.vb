@@ -240,10 +240,10 @@ Partial Public Class Form13
                 Dim nodelist1 As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
 
                 For Each sym As Object In portsymbol
-                    ' VB does not reset a Dim without an initializer on each loop pass. A symbol
-                    ' with no matching node keeps the previous holding's values.
-                    Dim symdesp, k, smaxpurc, smaxqt
-                    Dim formatdate As DateTime
+                    ' Each pass starts with empty values, so a symbol with no matching node does
+                    ' not carry over the previous holding's values.
+                    Dim symdesp As Object = Nothing, k As Object = Nothing, smaxpurc As Object = Nothing, smaxqt As Object = Nothing
+                    Dim formatdate As DateTime = Nothing
 
                     For Each node1 As XmlNode In nodelist1
 
@@ -373,7 +373,7 @@ Partial Public Class Form13
             ' Filler rows cover the rest of the screen. With 1080 pixels and n = 10, (1080 - 220)
             ' / 22 gives 39, and the loop adds 40.
             If (n * 22) <= (Screen.PrimaryScreen.Bounds.Height) Then
-                blankrows = Int(((Screen.PrimaryScreen.Bounds.Height) - (n * 22)) / 22)
+                blankrows = Math.Max(Int(((Screen.PrimaryScreen.Bounds.Height) - (n * 22)) / 22), 3)
 
             Else
                 blankrows = 15
@@ -517,7 +517,11 @@ Partial Public Class Form13
             Exit Sub
         Catch ex As Exception
             ' Any failure above, including XML or grid errors, is reported as a server connection
-            ' failure.
+            ' failure. A data directory left open by a failed read is closed.
+            Try
+                _metaLib.CloseDirectory()
+            Catch ex2 As Exception
+            End Try
             Timer3.Enabled = False
             Panel13.BringToFront()
             DataGridView1.BringToFront()
