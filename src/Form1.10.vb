@@ -77,7 +77,7 @@ Partial Public Class Form1
                 Loop
                 ' Bounds are upper indexes. Only rows 0 (origin) and 1 (latest point) are written
                 ' below.
-                ReDim DataArray(.Profile(1).NumSamples, ((2 * .NumProfiles) - 1))
+                ReDim DataArray(.Profile(0).NumSamples, ((2 * .NumProfiles) - 1))
             End With
             ToolStripStatusLabel2.Text = ""
             ToolStripProgressBar2.Minimum = 0
@@ -216,9 +216,8 @@ Partial Public Class Form1
                 str = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity seperated by commas", "Edit portfolio of " & currentname, date2 & "," & prevprice & "," & prevquant)
                 If str = "" Then Return
                 Dim validate As New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
-                ' Only digits, '/', ',' and '.' are allowed. Scanning starts at index 1, so the
-                ' first character is not checked.
-                Dim vmatch = validate.Match(str, 1)
+                ' Only digits, '/', ',' and '.' are allowed.
+                Dim vmatch = validate.Match(str)
                 If vmatch.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                     ' Prompts again by calling itself. The outer call returns right after, and
@@ -315,10 +314,10 @@ Partial Public Class Form1
                 If last.ToString.Length > 7 Then
                     last = last.ToString.Substring(0, 7)
                 End If
-                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", date1 & "," & last)
+                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", CDate(date1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & last)
                 If str = "" Then Return
                 Dim validate As New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
-                Dim vmatch = validate.Match(str, 1)
+                Dim vmatch = validate.Match(str)
                 If vmatch.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number")
                     AddToWatchlistToolStripMenuItem_Click(Me, e)
@@ -341,16 +340,19 @@ Partial Public Class Form1
                 ' back after saving.
                 currentsymbol = currentsymbol.Replace("&", "&amp;")
                 currentname = currentname.Replace("&", "&amp;")
-                Dim str1 As String = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & vbTab & "<name>" & currentname & "</name>" & vbCrLf & vbTab & "<date>" & pin(0) & "</date>" & vbCrLf & vbTab & "<price>" & pin(1) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
-                ' Reloaded because _xmlDocument may have been replaced since the duplicate check.
-                _xmlDocument.Load("watchlist.xml")
-                Dim frag As Xml.XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
-                frag.InnerXml = str1
-                Dim root As Xml.XmlNode = _xmlDocument.DocumentElement
-                root.AppendChild(frag)
-                _xmlDocument.Save("watchlist.xml")
-                currentsymbol = currentsymbol.Replace("&amp;", "&")
-                currentname = currentname.Replace("&amp;", "&")
+                Try
+                    Dim str1 As String = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & vbTab & "<name>" & currentname & "</name>" & vbCrLf & vbTab & "<date>" & pin(0) & "</date>" & vbCrLf & vbTab & "<price>" & pin(1) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
+                    ' Reloaded because _xmlDocument may have been replaced since the duplicate check.
+                    _xmlDocument.Load("watchlist.xml")
+                    Dim frag As Xml.XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
+                    frag.InnerXml = str1
+                    Dim root As Xml.XmlNode = _xmlDocument.DocumentElement
+                    root.AppendChild(frag)
+                    _xmlDocument.Save("watchlist.xml")
+                Finally
+                    currentsymbol = currentsymbol.Replace("&amp;", "&")
+                    currentname = currentname.Replace("&amp;", "&")
+                End Try
                 MsgBox("Stock " & currentname & " added to your watchlist")
             End If
             ' The watchlist is rebuilt from the file so ListBox6, watchsymbol and watchname stay
