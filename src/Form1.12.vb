@@ -21,8 +21,7 @@ Partial Public Class Form1
             ' node.
             If DataGridView1.CurrentCellAddress.X > 0 Then
                 ' Flags any character other than a digit, '/' or '.'; a successful match means the
-                ' cell is invalid. Matching starts at index 1, so the first character is not
-                ' checked.
+                ' cell is invalid. Matching starts at index 0, so every character is checked.
                 Dim reg As New Regex("[^/\.0-9]")
                 If filename = "portfolio.xml" Then columnnumber = 5 'portfolio
                 If filename = "watchlist.xml" Then columnnumber = 5 'watchlist
@@ -32,7 +31,7 @@ Partial Public Class Form1
                 While columncount < columnnumber
                     Dim match As Match
                     If DataGridView1.CurrentRow.Cells(columncount).Value <> "N/A" Then
-                        match = reg.Match(CStr(DataGridView1.CurrentRow.Cells(columncount).Value), 1)
+                        match = reg.Match(CStr(DataGridView1.CurrentRow.Cells(columncount).Value))
                     Else
                         match = reg.Match("0", 1)
                     End If
@@ -157,7 +156,7 @@ Partial Public Class Form1
             DataGridView1.Enabled = False
             ' A single data cell in the symbol column charts only that symbol; anything else
             ' charts the whole open list.
-            If DataGridView1.CurrentCellAddress.X = 0 And DataGridView1.CurrentCellAddress.Y > 0 Then
+            If DataGridView1.CurrentCellAddress.X = 0 AndAlso (DataGridView1.CurrentCellAddress.Y > 0 Or DataGridView1.CurrentCell.Selected) Then
                 createcharts(DataGridView1.CurrentCell.Value, DataGridView1.CurrentRow.Cells(1).Value)
             Else
 
@@ -185,6 +184,8 @@ Partial Public Class Form1
 
             DataGridView1.Enabled = True
         Catch ex As Exception
+            DataGridView1.Enabled = True
+            MsgBox("Error! The graph could not be created", MsgBoxStyle.Critical)
         End Try
 
     End Sub
