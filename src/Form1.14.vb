@@ -166,6 +166,7 @@ Partial Public Class Form1
             Else
                 lastrow = 15
             End If
+            If lastrow < 3 Then lastrow = 3
             Dim fillrow As Integer = 0
             While fillrow < lastrow + 1
                 linklist.Add(New Stringvalue1(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
@@ -298,6 +299,7 @@ Partial Public Class Form1
             tabletop = 1
             showstrip(3)
 
+            DataGridView1.Enabled = True
             MsgBox("Unable to connect to the data server. Please try after some time")
             ToolStripProgressBar2.Value = 100
             ToolStripProgressBar2.Visible = False
@@ -314,8 +316,8 @@ Partial Public Class Form1
 
     Private Sub ViewPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewPortfolioToolStripMenuItem.Click
         Try
-            ' The grid is re-enabled by TableToolStripMenuItem_Click on the empty-portfolio path
-            ' and after a successful load.
+            ' The grid is re-enabled by TableToolStripMenuItem_Click on the empty-portfolio path,
+            ' after a successful load and after a failed load.
             DataGridView1.Enabled = False
             TableToolStripMenuItem_Click(Me, e)
 
