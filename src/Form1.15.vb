@@ -142,7 +142,7 @@ Partial Public Class Form1
                         ' price that cannot be converted lands in the Catch.
                         percentageChange = Math.Round((recentclose - price) / price, 3) * 100
                     Catch ex As Exception
-                        percentageChange = "0%"
+                        percentageChange = "0"
                     End Try
 
                     list.Add(New Stringvalue6(symbolst, name, addedon, price, noofdays, timelimit, recentclose, highprice, lowprice, pchan, percentageChange & "%"))
