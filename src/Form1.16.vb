@@ -123,7 +123,7 @@ Partial Public Class Form1
             While (k_ < tbook.Count)
                 ' A trade whose sell date comes before its buy date, or whose gain is above 200%,
                 ' is drawn at 0,0 instead of its real values.
-                If (list1_(k_) < 0 Or list2_(k_) > 200) Then
+                If (list1_(k_) < 1 Or list2_(k_) > 200) Then
                     DataArray(1, l_) = 0
                     DataArray(1, l_ + 1) = 0
                 Else
@@ -223,7 +223,7 @@ Partial Public Class Form1
             ' adds 39 blank rows. Rows count_ and count_ + 1 must exist for the totals below, so
             ' at least three spare rows are needed.
             If (count_ * 22) <= Screen.PrimaryScreen.Bounds.Height Then
-                totrowc = Int((Screen.PrimaryScreen.Bounds.Height - (count_ * 22)) / 22)
+                totrowc = Math.Max(2, Int((Screen.PrimaryScreen.Bounds.Height - (count_ * 22)) / 22))
             Else
                 totrowc = 15
             End If
@@ -317,7 +317,7 @@ Handles Timer4.Tick
                 ''scrolling right for intraday chart
                 If nodintra / 3 <= 100 Then
                     plotintraday(nplot, HScrollBar1.Value * 3, 1, 2)
-                    HScrollBar1.Value = 100 - (nodintra / 3)
+                    HScrollBar1.Value = (nodintra / 3)
                 End If
                 XyChartNETCtl.Enabled = True
                 XyChartNETCtl.Focus()
@@ -337,7 +337,7 @@ Handles Timer4.Tick
                 End If
             End If
         Catch ex As Exception
-
+            XyChartNETCtl.Enabled = True
         End Try
     End Sub
 
@@ -382,7 +382,7 @@ Handles Timer4.Tick
                 End If
             End If
         Catch ex As Exception
-
+            XyChartNETCtl.Enabled = True
         End Try
     End Sub
 
