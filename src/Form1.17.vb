@@ -376,15 +376,21 @@ Partial Public Class Form1
 
             ' The warning font scales with how much of the screen the form covers. Example: a
             ' 960-wide form on a 1920-wide screen gives Int(7) = 7 point.
-            margin = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+            margin = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
             f = New Font("Microsoft Sans Serif", margin, FontStyle.Bold)
 
             If x > 0 Then
                 Label3.Top = CInt(XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75)
                 Label3.Text = "Some data for this chart is missing"
-                Label3.Font = f
+                If f.Equals(Label3.Font) Then
+                    f.Dispose()
+                Else
+                    Label3.Font = f
+                End If
                 Label3.Visible = True
                 Label3.BringToFront()
+            Else
+                f.Dispose()
             End If
             ' nplot keeps the indicator now shown.
             nplot = m
@@ -400,7 +406,11 @@ Partial Public Class Form1
             LinkLabel3.Visible = True
             LinkLabel3.Top = ListBox2.Top - 65
             LinkLabel4.Visible = False
-            LinkLabel1.Font = f1
+            If f1.Equals(LinkLabel1.Font) Then
+                f1.Dispose()
+            Else
+                LinkLabel1.Font = f1
+            End If
             LinkLabel1.Text = "Intraday charts"
             LinkLabel1.BringToFront()
             LinkLabel2.BringToFront()
