@@ -110,17 +110,17 @@ Partial Public Class Form1
             End With
             With Panel4
                 .Left = SplitContainer3.Left + 89 : .Top = XyChartNETCtl3.Top
-                .Width = SplitContainer5.SplitterDistance / 4
+                .Width = SplitContainer4.SplitterDistance / 4
                 .Height = 24
             End With
             With Panel5
                 .Left = XyChartNETCtl2.Left + 215 : .Top = XyChartNETCtl4.Top
-                .Width = SplitContainer5.SplitterDistance / 4
+                .Width = SplitContainer4.SplitterDistance / 4
                 .Height = 24
             End With
 
-            ' Panel4 and Panel5 were sized from SplitContainer5's distance before this line copies
-            ' SplitContainer4's value into it. Moving this line earlier changes their widths.
+            ' Panel4 and Panel5 are sized from SplitContainer4's distance, which this line copies
+            ' into SplitContainer5.
             SplitContainer5.SplitterDistance = SplitContainer4.SplitterDistance
 
             With ToolStrip8
@@ -231,9 +231,8 @@ Partial Public Class Form1
 
                 ' Int truncates the scaled size, so a 960-pixel-wide form on a 1920-pixel screen
                 ' gets 14 * 0.5 = 7. On a form narrower than about a fourteenth of the screen the
-                ' size becomes 0, Font throws for a size of 0, and the Catch then skips every
-                ' layout step after this one.
-                Dim fontsize As Integer = Int(14 * ((Me.Width) / Screen.PrimaryScreen.Bounds.Width))
+                ' scaled size would be 0, which Font rejects, so the size is kept at 1 or more.
+                Dim fontsize As Integer = Math.Max(1, Int(14 * ((Me.Width) / Screen.PrimaryScreen.Bounds.Width)))
 
                 Dim ourFont As New Font("Microsoft Sans Serif", fontsize, FontStyle.Bold)
                 .Font = ourFont
@@ -348,6 +347,7 @@ Partial Public Class Form1
             listlabels()
 
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
 
     End Sub
