@@ -220,7 +220,7 @@ Partial Public Class Form1
             For i = 0 To i1 - 1
                 Dim Rowstring As String = DataGridView1.Rows(i).Cells(10).Value
                 Try
-                    If t1a_days = 1 Then
+                    If Convert.ToString(DataGridView1.Rows(i).Cells(4).Value) = "1" Then
 
                         DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb(230, 255, 230)
                     ElseIf Rowstring.Replace("%", "") < 0 Then
