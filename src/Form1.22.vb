@@ -328,7 +328,7 @@ Partial Public Class Form1
             WebBrowser1.Navigate("about:blank")
             ' Document can still be Nothing right after Navigate. Any failure in this function is
             ' swallowed and leaves the browser as it was.
-            WebBrowser1.Document.Write("Hello World")
+            If WebBrowser1.Document IsNot Nothing Then WebBrowser1.Document.Write("Hello World")
             sdata = ChartPageBuilder.democode(WebBrowser1.Width - 35, WebBrowser1.Height - 75)
             WebBrowser1.DocumentText = sdata
             WebBrowser1.BringToFront()
