@@ -13,6 +13,7 @@ Partial Public Class Form1
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents ToolStripDropDownButton1 As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents ToolStripDropDownButton2 As System.Windows.Forms.ToolStripDropDownButton
+    Private lastExchangeIndex As Integer = -1
 
     ''' <summary>
     ''' n = 1 and n = 3 disable the toolbar buttons and leave ToolStripButton13 as it is; n = 2
@@ -131,11 +132,15 @@ Partial Public Class Form1
             If ToolStripProgressBar1.Visible = True Then
                 MsgBox("The stock filter is running. Please stop the stock filter or wait for it to complete before changing the stocklist.", MsgBoxStyle.Exclamation)
                 ListBox4.SelectedIndex = 0
+                RemoveHandler ComboBox1.SelectedIndexChanged, AddressOf ComboBox1_SelectedIndexChanged
+                If lastExchangeIndex >= 0 Then ComboBox1.SelectedIndex = lastExchangeIndex
+                AddHandler ComboBox1.SelectedIndexChanged, AddressOf ComboBox1_SelectedIndexChanged
                 ComboBox1.Focus()
                 ComboBox1.SelectedText = ""
                 XyChartNETCtl.Focus()
                 Exit Sub
             End If
+            lastExchangeIndex = ComboBox1.SelectedIndex
             ' A relative path, so it is resolved against the current working directory.
             _xmlDocument.Load("database.xml")
             Dim xmlNodes As XmlNodeList = _xmlDocument.GetElementsByTagName("exchange")
@@ -159,6 +164,7 @@ Partial Public Class Form1
             Dim m_DataListCollection As New AutoCompleteStringCollection()
             ' File number 1 must not be open anywhere else while this runs.
             FileOpen(1, exchange, OpenMode.Input)
+            Try
             Do Until EOF(1)
                 ' Each line needs a symbol and a name as its first two comma-separated fields; any
                 ' further fields are ignored, and a name that contains a comma is cut short.
@@ -185,13 +191,15 @@ Partial Public Class Form1
             ToolStripTextBox3.AutoCompleteCustomSource = m_DataListCollection
             ToolStripTextBox4.AutoCompleteCustomSource = m_DataListCollection
             ToolStripTextBox5.AutoCompleteCustomSource = m_DataListCollection
-            FileClose(1)
+            Finally
+                FileClose(1)
+            End Try
 
             'default symbol
             Select Case index
                 Case "ASX-Australia"
                     default_symbol = "^AXJO"
-                    default_name = "S&amp;P ASX 200"
+                    default_name = "S&P ASX 200"
                     ToolStripButton13.Image = My.Resources.Australia
                 Case "VIENNA-Austria"
                     default_symbol = "^ATX"
@@ -207,7 +215,7 @@ Partial Public Class Form1
                     ToolStripButton13.Image = My.Resources.Brazil
                 Case "TORONTO-Canada"
                     default_symbol = "^GSPTSE"
-                    default_name = "S&amp;P/TSX Composite index"
+                    default_name = "S&P/TSX Composite index"
                     ToolStripButton13.Image = My.Resources.Canada
                 Case "SHANGHAI-China"
                     default_symbol = "000300.SS"
