@@ -28,7 +28,7 @@ Partial Public Class Form1
             Form7.dbase = "YAHOO"
             Form7.Show()
         Catch s As Exception
-
+            MsgBox("Error. Unable to open news.", MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -261,7 +261,7 @@ Partial Public Class Form1
             pppp.exch = ComboBox1.SelectedItem
             pppp.Show()
         Catch ex As Exception
-
+            MsgBox("Error. Unable to open this window.", MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
@@ -293,6 +293,7 @@ Partial Public Class Form1
             End If
             Form11.Show()
         Catch
+            MsgBox("Error. Unable to open the chart.", MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -325,16 +326,15 @@ Partial Public Class Form1
                 ' The default offered is the last loaded chart point: its date and its low price.
                 Dim tradedate As Date = ichart.datelst(ichart.countlist(0) - 1)
                 Dim tradeprice As Object = ichart.lowlst(ichart.countlist(0) - 1)
-                Dim ans As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " + currentname + " to buylist", tradedate & "," & tradeprice)
+                Dim ans As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " + currentname + " to buylist", tradedate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & tradeprice)
                 ' InputBox returns an empty string on Cancel, so the add is abandoned.
                 If ans = "" Then
                     Exit Sub
                 End If
-                ' Only digits, slashes, commas and periods are accepted. Match starts at index 1,
-                ' so the first character of the answer is not checked.
+                ' Only digits, slashes, commas and periods are accepted.
                 Dim pattern As String = "[^/,\.0-9]"
                 Dim r As Regex = New Regex(pattern)
-                Dim m As Match = r.Match(ans, 1)
+                Dim m As Match = r.Match(ans)
                 If m.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number")
                     ' On invalid input the handler calls itself to prompt again. Each retry also
@@ -362,15 +362,18 @@ Partial Public Class Form1
                 ' saving, so the in-memory lists and later lookups use the plain value.
                 currentsymbol = currentsymbol.Replace("&", "&amp;")
                 currentname = currentname.Replace("&", "&amp;")
-                Dim xstr As String = ("<" & database(numbase) & ">" & vbCrLf & ControlChars.Tab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & ControlChars.Tab & "<name>" & currentname & "</name>" & vbCrLf & ControlChars.Tab & "<date>" & ansarr(0) & "</date>" & vbCrLf & ControlChars.Tab & "<price>" & ansarr(1) & "</price>" & vbCrLf & ControlChars.Tab & "  </" & database(numbase) & ">")
-                _xmlDocument.Load("buylist.xml")
-                Dim newelem As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
-                newelem.InnerXml = xstr
-                Dim root As XmlNode = _xmlDocument.DocumentElement
-                root.AppendChild(newelem)
-                _xmlDocument.Save("buylist.xml")
-                currentsymbol = currentsymbol.Replace("&amp;", "&")
-                currentname = currentname.Replace("&amp;", "&")
+                Try
+                    Dim xstr As String = ("<" & database(numbase) & ">" & vbCrLf & ControlChars.Tab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & ControlChars.Tab & "<name>" & currentname & "</name>" & vbCrLf & ControlChars.Tab & "<date>" & ansarr(0) & "</date>" & vbCrLf & ControlChars.Tab & "<price>" & ansarr(1) & "</price>" & vbCrLf & ControlChars.Tab & "  </" & database(numbase) & ">")
+                    _xmlDocument.Load("buylist.xml")
+                    Dim newelem As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
+                    newelem.InnerXml = xstr
+                    Dim root As XmlNode = _xmlDocument.DocumentElement
+                    root.AppendChild(newelem)
+                    _xmlDocument.Save("buylist.xml")
+                Finally
+                    currentsymbol = currentsymbol.Replace("&amp;", "&")
+                    currentname = currentname.Replace("&amp;", "&")
+                End Try
                 buylist.Add(currentsymbol)
                 buyname.Add(currentname)
                 buydate.Add(ansarr(0))
