@@ -253,7 +253,7 @@ Partial Public Class Form1
     ''' rows with the symbol in the first field and the name in the second; the first row whose name
     ''' equals search exactly (ordinal, case-sensitive) supplies the symbol. With no match, or with
     ''' x outside 1 to 4, no panel changes. A row without a comma throws and ends the search through
-    ''' the empty Catch.
+    ''' the Catch, which closes the file.
     ''' </summary>
     Function SplitSearch(search As String, x As Integer)
         Dim stk
@@ -347,6 +347,7 @@ Partial Public Class Form1
             ' failed.
             ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
         Catch ex As Exception
+            FileClose(1)
 
         End Try
 
@@ -432,6 +433,7 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
+            FileClose(1)
 
         End Try
 
@@ -521,6 +523,7 @@ Partial Public Class Form1
                 ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
             End If
         Catch ex As Exception
+            ToolStripProgressBar2.Visible = False
 
         End Try
 
