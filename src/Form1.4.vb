@@ -41,6 +41,7 @@ Partial Public Class Form1
     Dim prate1 As Double
     Dim cmflow As Double
     Dim cmflow1 As Double
+    Dim label7Font As Font
 
     Function chartlabel(Optional entry As Integer = 0)
 
@@ -149,11 +150,11 @@ Partial Public Class Form1
 
                 labexchn = ichart.exchange()
                 If labexchn = "" Then
-                    Dim regex1 As Regex = New Regex(".NS")
-                    Dim regex2 As Regex = New Regex(".BO")
+                    Dim regex1 As Regex = New Regex("\.NS")
+                    Dim regex2 As Regex = New Regex("\.BO")
                     Dim regex3 As Regex = New Regex("NSEI")
                     Dim regex4 As Regex = New Regex("BSESN")
-                    ' In these patterns the dot matches any character. The search starts at index
+                    ' In these patterns the dot is a literal dot. The search starts at index
                     ' 1, so the first character of the symbol is never tested. NSE is checked
                     ' first, so a symbol matching both NSE and BSE patterns shows NSE.
                     Dim match1 As Match = regex1.Match(currentsymbol, 1)
@@ -185,8 +186,8 @@ Partial Public Class Form1
                     labpre = "0.0"
                     labchn = "0.0"
                     labpchn = "0.0%"
-                    Dim regex1 As Regex = New Regex(".NS")
-                    Dim regex2 As Regex = New Regex(".BO")
+                    Dim regex1 As Regex = New Regex("\.NS")
+                    Dim regex2 As Regex = New Regex("\.BO")
                     Dim regex3 As Regex = New Regex("NSEI")
                     Dim regex4 As Regex = New Regex("BSESN")
                     Dim match1 As Match = regex1.Match(currentsymbol, 1)
@@ -323,6 +324,7 @@ Partial Public Class Form1
 
             Dim f As New Font("Wingdings 3", 11, FontStyle.Regular)
             Dim f1 As New Font("Arial", 8, FontStyle.Bold)
+            f1.Dispose()
 
 
             ' When havewings is 0, the first private font family is used. If that fails, the
@@ -336,6 +338,13 @@ Partial Public Class Form1
             Else
                 Label7.Font = f
             End If
+            If Label7.Font IsNot f Then
+                f.Dispose()
+            End If
+            If label7Font IsNot Nothing AndAlso label7Font IsNot Label7.Font Then
+                label7Font.Dispose()
+            End If
+            label7Font = Label7.Font
 
             ' Red is the default. Only the rising cases below switch to green.
             Label7.ForeColor = Color.Red
