@@ -53,7 +53,7 @@ Partial Public Class Form1
                 If purchasedpricerawval.ToString.Length > 7 Then
                     purchasedpricerawval = purchasedpricerawval.ToString.Substring(0, 7)
                 End If
-                words = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " & currentname & " to portfolio", purchasedprice & "," & purchasedpricerawval & "," & purchasedqtyval)
+                words = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " & currentname & " to portfolio", purchasedprice.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & purchasedpricerawval & "," & purchasedqtyval)
                 ' Cancel or an empty answer leaves the file untouched.
                 If words = "" Then
                     Exit Sub
@@ -63,7 +63,7 @@ Partial Public Class Form1
                 ' Any character other than digits, '/', ',' or '.' fails the input, so a space
                 ' after a comma is rejected.
                 regs = New Regex("[^/,\.0-9]")
-                check = regs.Match(words, 1)
+                check = regs.Match(words)
                 If check.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.", MsgBoxStyle.OkOnly, Nothing)
                     ' Bad input re-prompts by calling this handler again, which nests one call per
@@ -91,6 +91,7 @@ Partial Public Class Form1
                         ' comparisons see raw text.
                         currentsymbol = currentsymbol.Replace("&", "&amp;")
                         currentname = currentname.Replace("&", "&amp;")
+                        Try
                         portfolioentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<date>" & parts(0) & "</date>" & vbNewLine & vbTab & "<price>" & parts(1) & "</price>" _
                 & vbNewLine & vbTab & "<quantity>" & parts(2) & "</quantity>" & vbNewLine & "  </" & database(numbase) & ">"
                         _xmlDocument.Load("portfolio.xml")
@@ -100,6 +101,11 @@ Partial Public Class Form1
                         Dim rootNode As XmlNode = _xmlDocument.DocumentElement
                         rootNode.AppendChild(xDocFrag)
                         _xmlDocument.Save("portfolio.xml")
+                        Catch
+                            currentsymbol = currentsymbol.Replace("&amp;", "&")
+                            currentname = currentname.Replace("&amp;", "&")
+                            Throw
+                        End Try
                         currentsymbol = currentsymbol.Replace("&amp;", "&")
                         currentname = currentname.Replace("&amp;", "&")
                         MsgBox("Stock " & currentname & " added to your portfolio")
@@ -152,14 +158,14 @@ Partial Public Class Form1
                     ' The defaults are the last close and the full held quantity, so accepting
                     ' them sells everything.
                     currentpriceraw = ichart.closelst(ichart.countlist(0) - 1)
-                    words = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", currentdate & "," & currentpriceraw & "," & purchasedqty)
+                    words = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", currentdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & currentpriceraw & "," & purchasedqty)
                     If words = "" Then
                         Exit Sub
                     End If
                     Dim regs As Regex
                     Dim check As Match
                     regs = New Regex("[^/,\.0-9]")
-                    check = regs.Match(words, 1)
+                    check = regs.Match(words)
                     If check.Success Then
                         MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.", MsgBoxStyle.OkOnly, Nothing)
                         DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
@@ -170,6 +176,11 @@ Partial Public Class Form1
                         parts(2) = Regex.Replace(parts(2), "/", "")
                         Dim subparts As String() = parts(0).Split("/"c)
                         Dim convdate As String = subparts(2) & "-" & subparts(0) & "-" & subparts(1)
+                        If IsNumeric(parts(2)) = False Then
+                            MsgBox("Invalid input. The quantity should be an integer.", MsgBoxStyle.OkOnly, Nothing)
+                            DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
+                            Exit Sub
+                        End If
                         If IsDate(convdate) = False Then
                             MsgBox("The entered date is not valid, the date must be in MM/dd/yyyy format.", MsgBoxStyle.OkOnly, Nothing)
                             DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
@@ -180,12 +191,18 @@ Partial Public Class Form1
                             tradeentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<buydate>" & purchasedpriceraw & "</buydate>" & vbNewLine & vbTab & "<buyprice>" & purchasedprice & "</buyprice>" & vbNewLine & vbTab & "<buyquantity>" & parts(2) & "</buyquantity>" & vbNewLine & "<selldate>" & parts(0) & "</selldate>" & vbNewLine & vbTab & "<sellprice>" & parts(1) & "</sellprice>" & vbNewLine & vbTab & "<sellquantity>" & parts(2) & "</sellquantity>" & vbNewLine & "  </" & database(numbase) & ">"
                             ' The shared document now holds the trade book, so the portfolio must
                             ' be reloaded before it is edited.
+                            Try
                             _xmlDocument.Load("tradebook.xml")
                             Dim xDocFrag As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
                             xDocFrag.InnerXml = tradeentry
                             Dim rootNode As XmlNode = _xmlDocument.DocumentElement
                             rootNode.AppendChild(xDocFrag)
                             _xmlDocument.Save("tradebook.xml")
+                            Catch
+                                currentsymbol = currentsymbol.Replace("&amp;", "&")
+                                currentname = currentname.Replace("&amp;", "&")
+                                Throw
+                            End Try
                             ' This is a full sale only when the entered quantity text equals the
                             ' stored text. Otherwise the entry is kept and reduced.
                             If parts(2) = purchasedqty Then
