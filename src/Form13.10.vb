@@ -511,7 +511,7 @@ Partial Public Class Form13
             ' A value below the scrollbar minimum throws, and the empty Catch drops that scroll
             ' without a redraw.
             If HScrollBar1.Value + e.Delta * mouseresolution < ichart.countlist(0) - 1 Then
-                HScrollBar1.Value = HScrollBar1.Value + e.Delta * mouseresolution
+                HScrollBar1.Value = Math.Max(HScrollBar1.Minimum, HScrollBar1.Value + e.Delta * mouseresolution)
                 ' pushend counts pushes past the last bar. Scrolling back inward first pays that
                 ' count down while the bar stays pinned at the end, and it leaves only once the
                 ' count reaches 0.
@@ -577,6 +577,7 @@ Partial Public Class Form13
             ' take a screenshot of the screen area just around
             ' the form, and save it to the graphics object
             gr.CopyFromScreen(New Point(R.wLeft + 134, R.wTop + 65), Point.Empty, resultBMP.Size)
+            gr.Dispose()
 
             ' show the SaveFileDialog
             SaveFileDialog1.Filter = "PNG Files (*.png*)|*.png"
@@ -586,7 +587,9 @@ Partial Public Class Form13
                     resultBMP.Save(SaveFileDialog1.FileName)
                 End If
             End If
+            resultBMP.Dispose()
         Catch ex As Exception
+            MsgBox("The chart image could not be saved: " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
