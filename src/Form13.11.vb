@@ -34,14 +34,17 @@ Partial Public Class Form13
             gr.CopyFromScreen(New Point((rcWeb.wLeft + 134), (rcWeb.wTop + 65)), Point.Empty, pic.Size)
             Try
                 ' The file is saved to a relative path, so it lands in the current working
-                ' directory, and PrintPage reads the same name. If saving fails, the dialogs still
-                ' open with whatever printme.png already exists.
+                ' directory, and PrintPage reads the same name. If saving fails, no dialog opens.
                 pic.Save("printme.png")
             Catch ex As Exception
-
+                gr.Dispose()
+                pic.Dispose()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+                Exit Sub
             End Try
 
             gr.Dispose()
+            pic.Dispose()
             PageSetupDialog1.ShowDialog()
             PrintPreviewDialog1.ShowDialog()
         Catch ex As Exception
@@ -67,10 +70,14 @@ Partial Public Class Form13
             Try
                 pic.Save("printme.png")
             Catch ex As Exception
-
+                gr.Dispose()
+                pic.Dispose()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+                Exit Sub
             End Try
 
             gr.Dispose()
+            pic.Dispose()
             If PrintDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 PrintDocument1.Print()
             End If
@@ -166,9 +173,8 @@ Partial Public Class Form13
             ' instead of 60.
             If ichart.countlist(0) < 90 Then n = 0.05
             If HScrollBar1.Value + (delta * n) < ichart.countlist(0) - 1 Then
-                ' A step below the bar's Minimum throws in the Value setter. The Catch then skips
-                ' showchart.
-                HScrollBar1.Value += delta * n
+                ' A step below the bar's Minimum stops at Minimum.
+                HScrollBar1.Value = Math.Max(HScrollBar1.Minimum, HScrollBar1.Value + delta * n)
                 ' Pushes past the end are undone by later in-range steps. Each such step lowers
                 ' pushend by one and puts the bar back on the last index, until pushend reaches 0.
                 If pushend > 0 Then
