@@ -49,7 +49,7 @@ Partial Public Class Form13
                         Exit Sub
                     End If
                     Dim regex As New Regex("[^(\d+, ?)*\d*$]")
-                    Dim match As Match = regex.Match(input, 1)
+                    Dim match As Match = regex.Match(input, 0)
                     If match.Success Then
                         MsgBox("Invalid input. The EMA period should be an Integer.")
                         ' Re-entering with itemcheck still set and item 13 still selected brings
@@ -133,7 +133,7 @@ Partial Public Class Form13
                         Exit Sub
                     End If
                     Dim regex As New Regex("[^(\d+, ?)*\d*$]")
-                    Dim match As Match = regex.Match(input, 1)
+                    Dim match As Match = regex.Match(input, 0)
                     If match.Success Then
                         MsgBox("Invalid input. The SMA period should be an Integer.")
                         CheckedListBox1_SelectedIndexChanged(Me, e)
@@ -212,6 +212,12 @@ Partial Public Class Form13
                 ToolStripProgressBar2.Visible = True
                 ToolStripProgressBar2.Value = 20
             End If
+            ' EMA and SMA (list positions 13 and 14) are not counted, so they are left out of the
+            ' ticked items that the branches below map to indicators.
+            Dim ticked As New ArrayList
+            For Each t In CheckedListBox1.CheckedItems
+                If Not Object.Equals(t, indicators(13)) And Not Object.Equals(t, indicators(14)) Then ticked.Add(t)
+            Next
             ' Nothing ticked: indicator2 = -1 keeps the simulation from starting.
             If count = 0 Then
                 indicator1 = 0
@@ -222,7 +228,7 @@ Partial Public Class Form13
                 ' j ends as the list position of the single ticked item. The value stored is j +
                 ' 1, so list index 5 becomes indicator1 = 6.
                 For Each item In indicators
-                    If Object.Equals(item, CheckedListBox1.CheckedItems(0)) Then
+                    If CheckedListBox1.CheckedItems.Contains(item) And k <> 13 And k <> 14 Then
                         j = k
                     End If
                     k += 1
@@ -245,7 +251,7 @@ Partial Public Class Form13
                 ' The second loop skips position i, the first item's position, so two entries with
                 ' equal text cannot resolve to the same slot.
                 For Each item In indicators
-                    If Object.Equals(item, CheckedListBox1.CheckedItems(0)) Then
+                    If Object.Equals(item, ticked(0)) Then
                         j = i
                         Exit For
                     End If
@@ -253,7 +259,7 @@ Partial Public Class Form13
                 Next
                 m = 0
                 For Each item In indicators
-                    If Object.Equals(item, CheckedListBox1.CheckedItems(1)) And m <> i Then k = m
+                    If Object.Equals(item, ticked(1)) And m <> i Then k = m
                     m += 1
                 Next
                 indicator1 = j + 1
@@ -328,13 +334,13 @@ Partial Public Class Form13
                         ' CheckedItems follows list order.
                         For Each item In indicators
                             If i < 5 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(0)) Then
+                                If Object.Equals(item, ticked(0)) Then
                                     j = i
                                     Exit For
                                 End If
 
                             ElseIf i > 5 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(1)) Then
+                                If Object.Equals(item, ticked(1)) Then
                                     j = i
                                     Exit For
                                 End If
@@ -344,9 +350,9 @@ Partial Public Class Form13
                         m = 0
                         For Each item In indicators
                             If m < 5 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(1)) And m <> i Then k = m
+                                If Object.Equals(item, ticked(1)) And m <> i Then k = m
                             ElseIf m > 5 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(2)) And m <> i Then k = m
+                                If Object.Equals(item, ticked(2)) And m <> i Then k = m
                             End If
                             m += 1
                         Next
@@ -360,13 +366,13 @@ Partial Public Class Form13
                     Else
                         For Each item In indicators
                             If i < 10 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(0)) Then
+                                If Object.Equals(item, ticked(0)) Then
                                     j = i
                                     Exit For
                                 End If
 
                             ElseIf i > 10 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(1)) Then
+                                If Object.Equals(item, ticked(1)) Then
                                     j = i
                                     Exit For
                                 End If
@@ -376,9 +382,9 @@ Partial Public Class Form13
                         m = 0
                         For Each item In indicators
                             If m < 10 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(1)) And m <> i Then k = m
+                                If Object.Equals(item, ticked(1)) And m <> i Then k = m
                             ElseIf m > 10 Then
-                                If Object.Equals(item, CheckedListBox1.CheckedItems(2)) And m <> i Then k = m
+                                If Object.Equals(item, ticked(2)) And m <> i Then k = m
                             End If
                             m += 1
                         Next
@@ -393,7 +399,7 @@ Partial Public Class Form13
                         ' The overlay at index 15 sits after every other indicator, so both items
                         ' are matched in plain order.
                         For Each item In indicators
-                            If Object.Equals(item, CheckedListBox1.CheckedItems(0)) Then
+                            If Object.Equals(item, ticked(0)) Then
                                 j = i
                                 Exit For
                             End If
@@ -401,7 +407,7 @@ Partial Public Class Form13
                         Next
                         m = 0
                         For Each item In indicators
-                            If Object.Equals(item, CheckedListBox1.CheckedItems(1)) And m <> i Then k = m
+                            If Object.Equals(item, ticked(1)) And m <> i Then k = m
                             m += 1
                         Next
                         indicator0 = 16
