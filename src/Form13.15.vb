@@ -39,6 +39,7 @@ Partial Public Class Form13
                     End If
                     ' A 200 status with an empty data list still counts as unplottable.
                     If x <> 200 Or splitchart1.countlist = 0 Then
+                        x = 0
                         MsgBox("Unable to plot data for this symbol.", MsgBoxStyle.Information)
                     Else
                         splitchart1.create(50, 25, 3)
@@ -219,6 +220,8 @@ Partial Public Class Form13
                 splitchart = 0
             End If
         Catch ex As Exception
+            spliterror = 1
+            splitchart = 0
         End Try
     End Sub
     ''' <summary>
