@@ -14,8 +14,8 @@ Partial Public Class Form13
 
     ''' <summary>
     ''' Reloads each visible split chart from the online service or from local files, then rebuilds
-    ''' it with create(50, 25, 3). Any exception stops the remaining charts and is discarded, so a
-    ''' refresh can be partial with no error reported.
+    ''' it with create(50, 25, 3). Any exception stops the remaining charts and is passed on to the
+    ''' completion handler, which shows it in the status bar.
     ''' </summary>
     Private Sub BackgroundWorker5_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker5.DoWork
         Try
@@ -190,6 +190,7 @@ Partial Public Class Form13
         End If
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -236,6 +237,9 @@ Partial Public Class Form13
                     splitchart4.GetJsonString()
                 End If
                 checkAlerts()
+            End If
+            If e.Error IsNot Nothing Then
+                ToolStripStatusLabel2.Text = "Update error: " & e.Error.Message
             End If
         Catch ex As Exception
         End Try
@@ -453,9 +457,9 @@ Partial Public Class Form13
 
                 ' Create a file to write to. 
                 Using sw As StreamWriter = File.CreateText(Path)
-                    ' Fields are joined with bare commas and no quoting, so a comma inside name or
-                    ' any other field adds an extra column.
-                    sw.WriteLine(calltime & "," & symbol & "," & name & "," & type & "," & price & "," & signal & "," & timeframe)
+                    ' Fields are joined with commas; a field holding a comma, quote or line break
+                    ' is quoted so it stays in one column.
+                    sw.WriteLine(csvField(calltime) & "," & csvField(symbol) & "," & csvField(name) & "," & csvField(type) & "," & csvField(price) & "," & csvField(signal) & "," & timeframe)
 
                 End Using
             Else
@@ -466,7 +470,7 @@ Partial Public Class Form13
                 ' Opening with append False truncates the file. The new line is written first and
                 ' the old text is appended after it, so this read must stay before the truncation.
                 Using writer As New StreamWriter(Path, False)
-                    writer.WriteLine(calltime & "," & symbol & "," & name & "," & type & "," & price & "," & signal & "," & timeframe)
+                    writer.WriteLine(csvField(calltime) & "," & csvField(symbol) & "," & csvField(name) & "," & csvField(type) & "," & csvField(price) & "," & csvField(signal) & "," & timeframe)
 
                 End Using
 
@@ -482,6 +486,15 @@ Partial Public Class Form13
         Catch ex As Exception
 
         End Try
+    End Function
+
+
+    Private Function csvField(ByVal value As String) As String
+        If value Is Nothing Then Return ""
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
     End Function
 
 
