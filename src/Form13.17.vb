@@ -79,11 +79,11 @@ Partial Public Class Form13
                 ' The level is only checked after the slot's alertTime has passed. A blank or
                 ' non-numeric level is never an alert, which is how clearAlerts keeps price alerts
                 ' quiet.
-                If (Now.ToOADate > alertTime(0)) And (IsNumeric(TextBox2.Text)) Then
+                If (Now.ToOADate > alertTime(0)) And (IsNumeric(TextBox2.Text)) And IsNumeric(splitchart1.previousclose) And IsNumeric(splitchart1.finalclose) Then
                     ' The level must lie strictly between the previous and final close. For
                     ' example, with a previous close of 99.50, a final close of 100.20 and a level
                     ' of 100, the alert fires. A close exactly on the level does not. A
-                    ' non-numeric close makes CDec throw and ends the whole pass.
+                    ' non-numeric close leaves the level unchecked for this pass.
                     If (CDec(splitchart1.previousclose) < CDec(TextBox2.Text)) And (CDec(TextBox2.Text) < CDec(splitchart1.finalclose)) Then
                         If CheckBox13.Checked = True Then
                             My.Computer.Audio.Play(My.Resources.alert3, AudioPlayMode.Background)
@@ -142,7 +142,7 @@ Partial Public Class Form13
                 callcount += 1
             End If
             If CheckBox4.Checked = True Then
-                If (Now.ToOADate > alertTime(1)) And (IsNumeric(TextBox3.Text)) Then
+                If (Now.ToOADate > alertTime(1)) And (IsNumeric(TextBox3.Text)) And IsNumeric(splitchart2.previousclose) And IsNumeric(splitchart2.finalclose) Then
                     If (CDec(splitchart2.previousclose) < CDec(TextBox3.Text)) And (CDec(TextBox3.Text) < CDec(splitchart2.finalclose)) Then
                         If CheckBox13.Checked = True Then
                             My.Computer.Audio.Play(My.Resources.alert3, AudioPlayMode.Background)
@@ -197,7 +197,7 @@ Partial Public Class Form13
                 callcount += 1
             End If
             If CheckBox7.Checked = True Then
-                If (Now.ToOADate > alertTime(2)) And (IsNumeric(TextBox4.Text)) Then
+                If (Now.ToOADate > alertTime(2)) And (IsNumeric(TextBox4.Text)) And IsNumeric(splitchart3.previousclose) And IsNumeric(splitchart3.finalclose) Then
                     If (CDec(splitchart3.previousclose) < CDec(TextBox4.Text)) And (CDec(TextBox4.Text) < CDec(splitchart3.finalclose)) Then
                         If CheckBox13.Checked = True Then
                             My.Computer.Audio.Play(My.Resources.alert3, AudioPlayMode.Background)
@@ -252,7 +252,7 @@ Partial Public Class Form13
                 callcount += 1
             End If
             If CheckBox10.Checked = True Then
-                If (Now.ToOADate > alertTime(3)) And (IsNumeric(TextBox5.Text)) Then
+                If (Now.ToOADate > alertTime(3)) And (IsNumeric(TextBox5.Text)) And IsNumeric(splitchart4.previousclose) And IsNumeric(splitchart4.finalclose) Then
                     If (CDec(splitchart4.previousclose) < CDec(TextBox5.Text)) And (CDec(TextBox5.Text) < CDec(splitchart4.finalclose)) Then
                         If CheckBox13.Checked = True Then
                             My.Computer.Audio.Play(My.Resources.alert3, AudioPlayMode.Background)
