@@ -126,8 +126,8 @@ Partial Public Class Form13
                         For j = 0 To DataGridView1.Columns.Count - 1
                             ' Cells holding the " " placeholder are skipped, so such rows have
                             ' fewer fields than the header line.
-                            If DataGridView1(j, i).Value.ToString <> " " Then
-                                data = data & DataGridView1(j, i).Value.ToString & ","
+                            If Convert.ToString(DataGridView1(j, i).Value) <> " " Then
+                                data = data & Convert.ToString(DataGridView1(j, i).Value) & ","
                             End If
                         Next
                         data = data.Remove(data.Length - 1, 1)
@@ -189,7 +189,7 @@ Partial Public Class Form13
             End If
 
         Catch ex As Exception
-
+            MsgBox("Unable to export chart data to notepad.", 48)
         End Try
     End Sub
 
@@ -218,8 +218,7 @@ Partial Public Class Form13
             If DataGridView1.CurrentCellAddress.X > 0 Then
                 Dim ms As Match
                 ' Matches any character other than a digit, '.' or '/'. A match means the value is
-                ' rejected. Match(value, 1) starts scanning at the second character, so the first
-                ' character is never tested.
+                ' rejected. Every character of the value is tested, starting with the first.
                 Dim r As New Regex("[^/\.0-9]")
                 If filename = "portfolio.xml" Then
                     col = 5
@@ -235,12 +234,11 @@ Partial Public Class Form13
                 End If
                 While tcol < col
                     If DataGridView1.CurrentRow.Cells(tcol).Value <> "N/A" Then
-                        ms = r.Match(DataGridView1.CurrentRow.Cells(tcol).Value, 1)
+                        ms = r.Match(DataGridView1.CurrentRow.Cells(tcol).Value)
 
                     Else
-                        ms = r.Match("0", 1)
+                        ms = r.Match("0")
                     End If
-                    ms = r.Match(DataGridView1.CurrentRow.Cells(tcol).Value, 1)
                     If ms.Success Then
                         MsgBox("The input value is not valid. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.", 48)
                         If filename = "tradebook.xml" Then
