@@ -95,10 +95,10 @@ Partial Public Class Form13
                         End If
                         h += 1
                     Next
-                    ' Rebuilds the lists only if buylist held more than one entry before the
+                    ' Rebuilds the lists only if buylist held at least one entry before the
                     ' delete. All four ArrayLists and ListBox2 are refilled together so their
                     ' indices stay aligned.
-                    If buylist.Count > 1 Then
+                    If buylist.Count > 0 Then
                         buylist.Clear()
                         buyname.Clear()
                         buydate.Clear()
