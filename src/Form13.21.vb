@@ -320,6 +320,7 @@ Partial Public Class Form13
                                             Timer2.Enabled = True
                                         End If
                                     Else
+                                        _metaLib.CloseDirectory()
                                         buydateperiodlst.Add(date_60min.ToOADate)
                                         Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
                                         If daydiff = 1 Then
@@ -352,7 +353,6 @@ Partial Public Class Form13
                                     Else
                                         buypricelst.Add(r_eod.Close)
                                     End If
-                                    m_eod.CloseDirectory()
                                 Else
                                     buydateperiodlst.Add(buydatelst.Item(p))
                                     buypricelst.Add(buyquantitylst.Item(p))
