@@ -106,7 +106,7 @@ Partial Public Class Form13
             _xmlDocument.Load("watchlist.xml")
             Dim xmlnode As XmlNodeList
             ' Each entry is an element named by database(numbase) and needs a "symbol" child.
-            ' Without one, Item returns Nothing and the exception is swallowed silently.
+            ' Without one, Item returns Nothing and the add stops with an error message.
             xmlnode = _xmlDocument.GetElementsByTagName(database(numbase))
             Dim xNode As XmlNode
             For Each xNode In xmlnode
@@ -128,6 +128,7 @@ Partial Public Class Form13
             Form14.currentsymbol = currentsymbol
             Form14.Show()
         Catch ex As Exception
+            MsgBox("Unable to add to the watchlist.", MsgBoxStyle.Critical, "Add to watchlist")
         End Try
     End Sub
 
