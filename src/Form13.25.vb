@@ -183,7 +183,7 @@ Partial Public Class Form13
                                 ' gives 0.1, shown as 10.
                                 priceinc = Math.Round(((latestclose - watchprice) / watchprice), 3) * 100
                             Catch ex As Exception
-                                priceinc = "0%"
+                                priceinc = "0"
                             End Try
 
                             stringdatalist.Add(New Stringvalue6(symbol, companyname, symbolvalue.Item("date").InnerText, watchprice, nooftradingdays, latesttrade, latestclose, latesthigh, latestlow, daysgain, priceinc & percentvalue))
@@ -466,7 +466,7 @@ Partial Public Class Form13
     End Function
 
     ''' <summary>
-    ''' Skipped while BackgroundWorker3 is busy. Any exception is dropped without a message.
+    ''' Skipped while BackgroundWorker3 is busy. Any exception is reported with a message.
     ''' </summary>
     Private Sub ToolStripButton32_Click(sender As Object, e As EventArgs) Handles ToolStripButton32.Click
         Try
@@ -495,6 +495,7 @@ Partial Public Class Form13
             End If
 
         Catch ex As Exception
+            MsgBox("Unable to load the chart data. Please try after some time")
         End Try
     End Sub
 End Class
