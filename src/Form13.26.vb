@@ -193,37 +193,41 @@ Partial Public Class Form13
 
                 For i As Integer = 0 To nodelist.Count - 1
                     Dim nodess As XmlNode = nodelist.Item(i).SelectSingleNode("title")
-                    If Not nodess.Equals(Nothing) Then
+                    If nodess IsNot Nothing Then
                         titles = nodess.InnerText
                         titlelist.Add(titles)
                     Else
                         titles = ""
+                        titlelist.Add(titles)
                     End If
 
                     nodess = nodelist.Item(i).SelectSingleNode("link")
-                    If Not nodess.Equals(Nothing) Then
+                    If nodess IsNot Nothing Then
                         links = nodess.InnerText
                         linklist.Add(links)
                     Else
                         links = ""
+                        linklist.Add(links)
                     End If
 
                     nodess = nodelist.Item(i).SelectSingleNode("description")
-                    If Not nodess.Equals(Nothing) Then
+                    If nodess IsNot Nothing Then
                         descript = nodess.InnerText
                         descrip.Add(descript)
                     Else
                         descript = ""
+                        descrip.Add(descript)
                     End If
 
                     nodess = nodelist.Item(i).SelectSingleNode("pubDate")
-                    If Not nodess.Equals(Nothing) Then
+                    If nodess IsNot Nothing Then
                         ' VB's string-to-Date conversion throws on text it cannot parse, which
                         ' ends reading through the Catch below.
                         pubdate = nodess.InnerText
                         newsdate.Add(pubdate)
                     Else
-                        pubdate = ""
+                        pubdate = Now.Date
+                        newsdate.Add(pubdate)
                     End If
 
                     ToolStripProgressBar2.Value = 100
@@ -274,9 +278,9 @@ Partial Public Class Form13
             ProcessRSSItem(rssURL)
             ' If the feed gave no titles, titlelist(0) throws and the outer Catch shows the
             ' load-failure message.
-            titlelist.Add(titlelist(0))
-            linklist.Add(linklist(0))
-            descrip.Add(descrip(0))
+            Dim firsttitle As Object = titlelist(0)
+            Dim firstlink As Object = linklist(0)
+            Dim firstdescrip As Object = descrip(0)
 
             ' Kept in its own Try so a feed with no dates still loads.
             Try
@@ -361,6 +365,8 @@ Partial Public Class Form13
         End Try
     End Sub
 
+    Private addresssync As Boolean = False
+
     Private Sub WebBrowser1_DocumentTitleChanged(sender As Object, e As EventArgs) Handles WebBrowser1.DocumentTitleChanged
         Try
             Dim m As String = WebBrowser1.Url.ToString
@@ -369,7 +375,9 @@ Partial Public Class Form13
             If Not ToolStripComboBox1.Items.Contains(m) Then
                 ToolStripComboBox1.Items.Add(m)
             End If
+            addresssync = True
             ToolStripComboBox1.SelectedItem = m
+            addresssync = False
         Catch ex As Exception
         End Try
     End Sub
@@ -377,9 +385,9 @@ Partial Public Class Form13
     Private Sub WebBrowser1_ProgressChanged(sender As Object, e As WebBrowserProgressChangedEventArgs) Handles WebBrowser1.ProgressChanged
         Try
             ' Maximum is set before Value so the new value falls within range; a value still out
-            ' of range throws and is ignored.
+            ' of range is clamped to the bar's range.
             ToolStripProgressBar2.Maximum = e.MaximumProgress
-            ToolStripProgressBar2.Value = e.CurrentProgress
+            ToolStripProgressBar2.Value = Math.Min(Math.Max(e.CurrentProgress, ToolStripProgressBar2.Minimum), ToolStripProgressBar2.Maximum)
             If ToolStripProgressBar2.Value = 0 Then
                 ToolStripProgressBar2.Visible = False
             Else
@@ -391,7 +399,7 @@ Partial Public Class Form13
 
     Private Sub ToolStripComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         Try
-            WebBrowser1.Stop()
+            If Not addresssync Then WebBrowser1.Stop()
             ' Back and forward step through the address list, not the browser's own history: back
             ' is on unless the first entry is selected, forward unless the last.
             If ToolStripComboBox1.SelectedIndex > 0 Then
@@ -407,6 +415,7 @@ Partial Public Class Form13
             End If
 
             WebBrowser1.ScriptErrorsSuppressed = True
+            If addresssync Then Exit Sub
             WebBrowser1.Stop()
             Try
                 InstanceMutex.WaitOne(10000, False)
