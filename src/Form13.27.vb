@@ -59,7 +59,7 @@ Partial Public Class Form13
             WebBrowser1.ScriptErrorsSuppressed = True
 
         Catch ex As Exception
-
+            MsgBox("The news channel list could not be loaded: " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Function
