@@ -48,6 +48,7 @@ Partial Public Class Form13
             ' the boxes never offer a mix of the old and the new market.
             Dim MyCollection As New AutoCompleteStringCollection()
             FileOpen(1, exchange, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
+            Try
             Do While Not EOF(1)
                 ' Each line is "symbol,name": "ABC,Alpha Corp" gives symbol "ABC" and name "Alpha
                 ' Corp". Only the first two fields are used.
@@ -64,7 +65,9 @@ Partial Public Class Form13
                     End
                 End If
             Loop
-            FileClose(1)
+            Finally
+                FileClose(1)
+            End Try
             ToolStripTextBox1.AutoCompleteCustomSource = MyCollection
             TextBox1.AutoCompleteCustomSource = MyCollection
             ' Both stay Nothing when the selected text matches no Case below.
@@ -73,7 +76,7 @@ Partial Public Class Form13
             Select Case selected
                 Case "ASX-Australia"
                     defaultsymbol = "^AXJO"
-                    defaultname = "S&amp;P ASX 200"
+                    defaultname = "S&P ASX 200"
                     ToolStripButton13.Image = My.Resources.Australia
                 Case "VIENNA-Austria"
                     defaultsymbol = "^ATX"
@@ -89,7 +92,7 @@ Partial Public Class Form13
                     ToolStripButton13.Image = My.Resources.Brazil
                 Case "TORONTO-Canada"
                     defaultsymbol = "^GSPTSE"
-                    defaultname = "S&amp;P/TSX Composite index"
+                    defaultname = "S&P/TSX Composite index"
                     ToolStripButton13.Image = My.Resources.Canada
                 Case "SHANGHAI-China"
                     defaultsymbol = "000001.SS"
