@@ -34,7 +34,6 @@ Partial Public Class Form13
                 With BackgroundWorker1
                     .WorkerReportsProgress = True
                     .WorkerSupportsCancellation = True
-                    .RunWorkerAsync()
                     ToolStripButton15.Enabled = False
                     ToolStripButton14.Enabled = True
                     ToolStripProgressBar1.Visible = True
@@ -47,6 +46,8 @@ Partial Public Class Form13
                     sellname.Clear()
                     buydate.Clear()
                     buyprice.Clear()
+                    Button14.Image = My.Resources.stopscanner
+                    .RunWorkerAsync()
                     With ToolStripStatusLabel1
                         If ToolStripProgressBar1.Visible = True Then
                             ' For example, with a client width of 800 and a bar width of 100, the
@@ -297,7 +298,7 @@ bumpout3:
 stopper:
 
         Catch ex As Exception
-
+            MsgBox("Stock scanner stopped: " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Function
     ''' <summary>
@@ -318,7 +319,6 @@ stopper:
     End Function
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Try
-            Button14.Image = My.Resources.stopscanner
             stocker()
         Catch ex As Exception
 
