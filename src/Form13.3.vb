@@ -93,7 +93,7 @@ Partial Public Class Form13
                         sValue = n.Item("chart").InnerText
                         ' Only the values 0 or 1 are accepted; any other value in the chart
                         ' element falls back to 1.
-                        If IsNumeric(sValue) And (sValue = 0 Or sValue = 1) Then
+                        If IsNumeric(sValue) AndAlso (sValue = 0 Or sValue = 1) Then
                             chartcolor = CInt(sValue)
                         Else
                             chartcolor = 1
