@@ -213,13 +213,19 @@ Partial Public Class Form13
                             _metaLib.CloseDirectory()
                             m = intraday.getEOD(a, eoddir)
                         Else
-                            _metaLib.SeekForLastRecord()
-                            Dim reclast = _metaLib.ReadPriceRecord()
-                            Dim d = reclast.Date.MLDate
-                            ' MLDate is read as eight characters, year, month, day, and rejoined
-                            ' with dashes so it converts to a Date.
-                            Dim lastParts() = {d.Substring(0, 4), d.Substring(4, 2), d.Substring(6, 2)}
-                            Dim mlastdate As Date = Join(lastParts, "-")
+                            Dim mlastdate As Date
+                            Try
+                                _metaLib.SeekForLastRecord()
+                                Dim reclast = _metaLib.ReadPriceRecord()
+                                Dim d = reclast.Date.MLDate
+                                ' MLDate is read as eight characters, year, month, day, and rejoined
+                                ' with dashes so it converts to a Date.
+                                Dim lastParts() = {d.Substring(0, 4), d.Substring(4, 2), d.Substring(6, 2)}
+                                mlastdate = Join(lastParts, "-")
+                            Catch
+                                _metaLib.CloseDirectory()
+                                Throw
+                            End Try
                             _metaLib.CloseDirectory()
                             _metaLib.OpenDirectory(eoddir, FileAccess.Read)
                             If _metaLib.OpenSecuritySymbol(a) = False Then
@@ -379,6 +385,10 @@ Partial Public Class Form13
             ToolStripProgressBar2.Visible = False
             ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
         Catch ex As Exception
+            Try
+                _metaLib.CloseDirectory()
+            Catch ex2 As Exception
+            End Try
             ' Timer3 is stopped so no refresh runs against a list that failed to load.
             Timer3.Enabled = False
             tabletop = 1
