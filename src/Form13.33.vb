@@ -246,6 +246,8 @@ Partial Public Class Form13
                                     ' and back, so "09" becomes "21". Padding has already run, and
                                     ' 1 to 11 plus 12 always gives two digits.
                                     hh += 12
+                                ElseIf (splitdf(2) = "AM" Or splitdf(2) = "am") And hh = 12 Then
+                                    hh = "00"
                                 End If
                                 Dim dfs As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = dd & M & Y
@@ -423,6 +425,8 @@ Partial Public Class Form13
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
                                 If (splitdf(2) = "PM" Or splitdf(2) = "pm") And hh <> 12 Then
                                     hh += 12
+                                ElseIf (splitdf(2) = "AM" Or splitdf(2) = "am") And hh = 12 Then
+                                    hh = "00"
                                 End If
                                 Dim dfs As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = dd & M & Y
@@ -442,16 +446,15 @@ Partial Public Class Form13
             If df.Count > 0 Then
                 Dim yy As Boolean = False
                 Dim gg As String() = df(0).Split(",")
-                ' At least two parsed rows are needed. With exactly one, this index throws and the
-                ' outer Catch returns before anything is written, leaving J and Timer5 as they
-                ' were.
-                Dim kk As String() = df(1).Split(",")
-                Dim dt1 As String = gg(1)
-                Dim dt2 As String = kk(1)
-                ' Only the time fields of the first two rows decide the order. Zero-padded
-                ' six-digit times compare as text in clock order, so "093500" > "093000" means the
-                ' list runs latest first and is reversed. The date field plays no part in this
-                ' test.
+                ' The first row is compared with the last. With exactly one row both are the
+                ' same, so no reversal happens.
+                Dim kk As String() = df(df.Count - 1).Split(",")
+                Dim dt1 As String = gg(0) & gg(1)
+                Dim dt2 As String = kk(0) & kk(1)
+                ' The date and time fields of the first and last rows decide the order. An
+                ' eight-digit date followed by a zero-padded six-digit time compares as text in
+                ' clock order, so a greater first value means the list runs latest first and is
+                ' reversed.
                 If dt1 > dt2 Then yy = True
                 If yy = True Then
                     df.Reverse()
