@@ -536,13 +536,15 @@ Partial Public Class Form13
                 End If
             End If
         Catch ex As Exception
+            normalchart.errorcall = 1
+            MsgBox("Unable to download data.", MsgBoxStyle.Information)
         End Try
     End Sub
 
     Private Sub BackgroundWorker7_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker7.RunWorkerCompleted
         Try
-            ' The worker sets errorcall to 1 only when a local reader returns code 100, and that
-            ' selects display mode 3 instead of 0.
+            ' The worker sets errorcall to 1 when a local reader returns code 100 or the load
+            ' throws, and that selects display mode 3 instead of 0.
             If normalchart.errorcall = 0 Then
                 shownormalchart(0)
             Else
