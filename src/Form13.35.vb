@@ -9,9 +9,10 @@ Partial Public Class Form13
     Private Sub BackgroundWorker8_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker8.DoWork
         Try
             Dim x As Integer
-            ' The Try wraps the whole loop, so an exception on one ticker skips the remaining
-            ' tickers and is discarded.
+            ' Each ticker has its own Try, so an exception on one ticker is discarded and the
+            ' remaining tickers still load.
             For Each item In normalchart.normallist
+              Try
                 ' Only the provider named "YAHOO" is fetched online. Any other provider reads from
                 ' the eod and real-time folders.
                 If database.Item(numbase) = "YAHOO" Then
@@ -53,6 +54,8 @@ Partial Public Class Form13
                 If x = 200 Then
                     Dim ticker = normalchart.GetNormalString(2)
                 End If
+              Catch ex As Exception
+              End Try
             Next
 
         Catch ex As Exception
@@ -178,8 +181,8 @@ Partial Public Class Form13
                 sortarray.Sort()
                 Dim closewater = ichart.closelst(ichart.countlist(stepback) - 1)
                 If lcall = 3 Then
-                    ' An empty list throws here. The inner catch requests cancellation, but
-                    ' execution continues to stoploss with lclose still 0.
+                    ' An empty list throws here. The inner catch requests cancellation and
+                    ' leaves the worker before stoploss runs.
                     pclose = sortarray.Item(sortarray.Count - 1)
                 End If
                 If lcall = 5 Then
@@ -212,6 +215,7 @@ Partial Public Class Form13
 
             Catch ex As Exception
                 BackgroundWorker9.CancelAsync()
+                Exit Sub
             End Try
 
             stoploss()
@@ -370,9 +374,11 @@ Partial Public Class Form13
             End While
         Catch ex As Exception
             stepback = 0
-            Panel9.Visible = False
-            Panel10.Visible = False
-            PictureBox1.Visible = False
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub()
+                                                                 Panel9.Visible = False
+                                                                 Panel10.Visible = False
+                                                                 PictureBox1.Visible = False
+                                                             End Sub))
 
         End Try
 
