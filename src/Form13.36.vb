@@ -6,6 +6,8 @@ Imports System.Data.SqlClient
 Partial Public Class Form13
     Inherits System.Windows.Forms.Form
 
+    Private Shared ReadOnly sharedRnd As New Random()
+
 
 
     Public Function stoploss()
@@ -190,7 +192,7 @@ Partial Public Class Form13
             If BackgroundWorker9.CancellationPending Then
                 Exit Function
             End If
-            Dim rnd As New Random()
+            Dim rnd As Random = sharedRnd
             Dim c As Integer
             c = smalllist.Count - 1
             Dim szvar As Integer = 3
@@ -286,6 +288,7 @@ Partial Public Class Form13
                 smalllist.AddRange(ichart.closelists(80, ichart.countlist(stepback) - 80 - 10))
                 If simrun < 2 Then
                     findtarget(level, lcall, flin)
+                    Exit Function
                 Else
                     Exit Function
                 End If
@@ -363,7 +366,7 @@ Partial Public Class Form13
     End Function
     Public Function simulateFranklin(ByVal newclose As Double)
         Dim BufferSize As Integer = 50
-        Dim sumclose As Integer
+        Dim sumclose As Double
         Dim factor = 25
         Dim constValue As Integer = 5
         Dim counter As Integer = 0
@@ -426,7 +429,7 @@ Partial Public Class Form13
                 counter = counter + 1
             End While
 
-            While counter < (smalllist.Count - 1)
+            While counter < smalllist.Count
                 ' Window t covers smalllist(t..t+49) with weights 1 to 50, newest heaviest, and
                 ' lands at frank index 49+t. So frank(i) is the weighted average of the 50 closes
                 ' ending at smalllist(i), and the 1.79E+308 placeholders keep that index
