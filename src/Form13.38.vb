@@ -165,7 +165,7 @@ Partial Public Class Form13
                 Panel10.SendToBack()
                 Label4.Text = ""
 
-            Else
+            ElseIf BackgroundWorker9.IsBusy = False Then
                 BackgroundWorker9.RunWorkerAsync()
 
             End If
