@@ -465,7 +465,6 @@ Partial Public Class Form13
     Private Sub ListBox3_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox3.DrawItem
         Try
             e.DrawBackground()
-            Dim m As Match
             Dim myBrush As Brush = SystemBrushes.ControlText
             Dim sell As String
             Dim myFont As Font
@@ -477,11 +476,10 @@ Partial Public Class Form13
             ElseIf selllist.Count > 0 Then
 
                 For Each line In portsymbol
-                    ' The sell entry is used as a regular expression, matched anywhere in each
-                    ' portfolio line and ignoring case, so characters such as "." or "^" act as
-                    ' pattern syntax. The first matching line is enough to colour the entry red.
-                    m = Regex.Match(line, sell, RegexOptions.IgnoreCase)
-                    If m.Success Then
+                    ' The sell entry must equal a portfolio line, ignoring case, so characters
+                    ' such as "." or "^" match themselves. The first matching line is enough to
+                    ' colour the entry red.
+                    If String.Equals(CStr(line), sell, StringComparison.OrdinalIgnoreCase) Then
 
                         myBrush = Brushes.Red
                         myFont = New Font(myFont.FontFamily, myFont.Size, System.Drawing.FontStyle.Regular)
