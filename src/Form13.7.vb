@@ -26,11 +26,14 @@ Partial Public Class Form13
             ' The loading page is shown only when no bars are held yet.
             If ichart.countlist(0) = 0 Then
 
-                If chartcolor = 1 Then
-                    WebBrowser4.DocumentText = "<html><body bgcolor='#292929'></body></html>"
-                End If
+                Dim showLoading As New MethodInvoker(Sub()
+                                                         If chartcolor = 1 Then
+                                                             WebBrowser4.DocumentText = "<html><body bgcolor='#292929'></body></html>"
+                                                         End If
 
-                WebBrowser2.DocumentText = ChartPageBuilder.loading(WebBrowser2.Width - 35, WebBrowser2.Height - 75, chartcolor)
+                                                         WebBrowser2.DocumentText = ChartPageBuilder.loading(WebBrowser2.Width - 35, WebBrowser2.Height - 75, chartcolor)
+                                                     End Sub)
+                If InvokeRequired Then Invoke(showLoading) Else showLoading()
 
             End If
 
@@ -224,6 +227,7 @@ Partial Public Class Form13
             ' Reporting 100 lets the progress bar finish after any failure. The completed handler
             ' still runs afterwards.
             loader = 0
+            baddata = 1
             BackgroundWorker3.ReportProgress(100)
             Timer5.Enabled = False
         End Try

@@ -14,7 +14,8 @@ Public Class SettingsFormTests
     Public Sub New()
         Dim bin = AppDomain.CurrentDomain.BaseDirectory
         Directory.CreateDirectory(Path.Combine(dir, "MetaStock", "eod"))
-        For Each f In {"settings.xml", "database.xml"}
+        Directory.CreateDirectory(Path.Combine(dir, "Database"))
+        For Each f In {"settings.xml", "database.xml", "index.xml", "portfolio.xml", "watchlist.xml", "tradebook.xml", "buylist.xml", Path.Combine("Database", "NSE.txt")}
             File.Copy(Path.Combine(bin, f), Path.Combine(dir, f))
         Next
         For Each f In Directory.GetFiles(Path.Combine(bin, "MetaStock", "eod"))
@@ -88,7 +89,9 @@ Public Class SettingsFormTests
         form.ComboBox3.SelectedIndex = 1
         form.NumericUpDown1.Value = 3
         form.TextBox4.Text = "Prices"
-        form.Button3.PerformClick()
+        ' Form15 is opened from Form13, which has read its databases and lists by then.
+        LorveRio.My.MyProject.Forms.Form13.createlist()
+        Assert.Equal(0, LocalDatabaseTests.AnswerOk(Sub() form.Button3.PerformClick()))
         Dim main As Form13 = LorveRio.My.MyProject.Forms.Form13
         ' RefreshCSV loads the chart in the background; let it finish before loading again.
         Dim until = Now.AddSeconds(30)
