@@ -42,7 +42,11 @@ Public Class Form14
             If lastclose = 0 Then
                 ' countlist(0) - 1 is the index of the latest chart entry. For example, 250
                 ' entries gives index 249, and a low of 12.3456 is shown as 12.35.
-                TextBox1.Text = Decimal.Round(CDec(ichart.lowlst(CInt(ichart.countlist(0) - 1))), 2)
+                Try
+                    TextBox1.Text = Decimal.Round(CDec(ichart.lowlst(CInt(ichart.countlist(0) - 1))), 2)
+                Catch ex As Exception
+
+                End Try
             Else
                 TextBox1.Text = lastclose
             End If
@@ -67,7 +71,11 @@ Public Class Form14
                         End If
                     Next
                     If lastclose = 0 Then
-                        TextBox1.Text = Decimal.Round(CDec(ichart.highlst(CInt(ichart.countlist(0) - 1))), 2)
+                        Try
+                            TextBox1.Text = Decimal.Round(CDec(ichart.highlst(CInt(ichart.countlist(0) - 1))), 2)
+                        Catch ex As Exception
+
+                        End Try
                     Else
                         TextBox1.Text = lastclose
                     End If
@@ -86,7 +94,7 @@ Public Class Form14
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' Any exception, such as a missing file or element, ends the handler without a message.
+        ' Any exception, such as a missing file or element, ends the handler with a message.
         Try
             If Not IsNumeric(TextBox1.Text) Then
                 MsgBox("Invalid input. The price should be a number.", vbExclamation)
@@ -120,7 +128,7 @@ Public Class Form14
                 ' closes before the message box appears.
                 Form13.refreshlist()
                 Me.Close()
-                MsgBox(currentname & " has been added to your " & book, vbInformation)
+                MsgBox(currentname.Replace("&amp;", "&") & " has been added to your " & book, vbInformation)
                 Exit Sub
             End If
             If filename = "buylist.xml" Then
@@ -141,7 +149,7 @@ Public Class Form14
                 xd.Save(filename)
                 Form13.refreshlist()
                 Me.Close()
-                MsgBox(currentname & " has been added to your " & book, vbInformation)
+                MsgBox(currentname.Replace("&amp;", "&") & " has been added to your " & book, vbInformation)
                 Exit Sub
             End If
             If filename = "portfolio.xml" Then
@@ -167,6 +175,18 @@ Public Class Form14
                             i += 1
                         End If
                     Next
+                    ' If a lot with that number is still held, the next free number is used.
+                    Dim taken As Boolean = True
+                    While i > 1 AndAlso taken
+                        taken = False
+                        For Each node As XmlNode In nodelist
+                            If Equals("[" & CStr(i) & "]" & currentname, node.Item("name").InnerText) Then
+                                taken = True
+                                i += 1
+                                Exit For
+                            End If
+                        Next
+                    End While
                     If i > 1 Then
                         currentname = "[" & CStr(i) & "]" & currentname
 
@@ -187,9 +207,13 @@ Public Class Form14
                     xd.Save(filename)
                     Form13.refreshlist()
                     Me.Close()
-                    MsgBox(currentname & " has been added to your " & book, vbInformation)
+                    MsgBox(currentname.Replace("&amp;", "&") & " has been added to your " & book, vbInformation)
                 End If
                 If trade = "sell" Then
+                    If quantity < 0 Then
+                        MsgBox("Invalid input. The sale quantity cannot be negative.", vbExclamation)
+                        Exit Sub
+                    End If
                     xd.Load("portfolio.xml")
                     Dim nodelist As XmlNodeList = xd.GetElementsByTagName(dbase)
                     Dim bprice As Decimal
@@ -275,7 +299,7 @@ Public Class Form14
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbExclamation)
         End Try
     End Sub
 
