@@ -100,6 +100,11 @@ Partial Public Class Form4
         Catch ex As Exception
             ' Any failure above is treated the same as a failed save check.
             buystat = 1
+            If autoscan = True Then
+                Timer6.Interval = scaninterval * 60000
+                Timer6.Enabled = True
+            End If
+            MsgBox("Error while processing the scan results: " + ex.Message, MsgBoxStyle.Critical, Nothing)
         End Try
     End Sub
 
@@ -214,6 +219,7 @@ Partial Public Class Form4
             If exist = 0 Then
                 _metaLib.SeekForLastRecord()
                 Dim lastrecord As PriceRecord = _metaLib.ReadPriceRecord()
+                _metaLib.CloseDirectory()
                 Dim dt As String = lastrecord.Date.MLDate
                 ' MLDate is yyyyMMdd. It is rewritten as yyyy-MM-dd so it can convert to a Date.
                 Dim mlj As String = dt.Substring(0, 4) + "-" + dt.Substring(4, 2) + "-" + dt.Substring(6, 2)
@@ -222,11 +228,11 @@ Partial Public Class Form4
                 ' quantity is 100.
                 Dim xprice As Double = Math.Round(lastrecord.Low, 2)
                 Dim qty As Integer = 100
-                Dim input As String = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " + currentname + " to portfolio", CStr(mlt) + "," + CStr(xprice) + "," + CStr(qty))
+                Dim input As String = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " + currentname + " to portfolio", mlt.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "," + CStr(xprice) + "," + CStr(qty))
                 ' Cancel or an empty entry returns "" and nothing is added.
                 If input = "" Then Exit Sub
                 Dim wrongfr As New Regex("[^/,\.0-9]")
-                Dim incorrect As Match = wrongfr.Match(input, 1)
+                Dim incorrect As Match = wrongfr.Match(input)
                 If incorrect.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.", MsgBoxStyle.OkOnly, Nothing)
                     ' Each retry calls this handler again, which reloads portfolio.xml and shows
@@ -277,6 +283,8 @@ Partial Public Class Form4
                 portname.Add(inode.Item("name").InnerText)
             Next
         Catch ex As Exception
+            If currentsymbol IsNot Nothing Then currentsymbol = currentsymbol.Replace("&amp;", "&")
+            If currentname IsNot Nothing Then currentname = currentname.Replace("&amp;", "&")
             MsgBox("Unable to add this stock to portfolio! The data is likely corrupted", MsgBoxStyle.Critical, Nothing)
         End Try
     End Sub
