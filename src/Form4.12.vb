@@ -63,6 +63,7 @@ Partial Public Class Form4
                 'select selling price. set it to the latest close as default. User updates in box.
                 _metaLib.SeekForLastRecord()
                 Dim rl = _metaLib.ReadPriceRecord
+                _metaLib.CloseDirectory()
                 ' MLDate is split as yyyyMMdd and rejoined as yyyy-MM-dd so the implicit
                 ' conversion to Date below can read it.
                 Dim dateM$() = {rl.Date.MLDate().Substring(0, 4), rl.Date.MLDate().Substring(4, 2), rl.Date.MLDate().Substring(6, 2)}
@@ -74,12 +75,12 @@ Partial Public Class Form4
 
                 ' The defaults are the last close date, the close rounded to 2 places and the full
                 ' held quantity, so accepting them sells the whole holding.
-                Dim temp As String = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", date1 & "," & sellp & "," & m_q)
+                Dim temp As String = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", date1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & sellp & "," & m_q)
                 If temp = "" Then Exit Sub
 
                 Dim rgx As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
 
-                Dim match As System.Text.RegularExpressions.Match = rgx.Match(temp, 1)
+                Dim match As System.Text.RegularExpressions.Match = rgx.Match(temp)
                 If match.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                     ' Invalid input re-runs the whole command, which reloads the portfolio and
@@ -102,6 +103,12 @@ Partial Public Class Form4
 
                 If Not IsDate(ipdate) Then
                     MsgBox("The entered date is not valid, the date must be in MM/dd/yyyy format.")
+                    DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
+                    Exit Sub
+                End If
+
+                If Val(items(2)) > Val(m_q) Then
+                    MsgBox("The quantity cannot be larger than the held quantity of " & m_q & ".")
                     DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
                     Exit Sub
                 End If
@@ -134,7 +141,7 @@ Partial Public Class Form4
 
                 'try to remove stock or subtract quantity while updating portfolio
 
-                If items(2) = m_q Then
+                If Val(items(2)) = Val(m_q) Then
                     portsymbol.Clear()
                     portname.Clear()
                     ListBox5.Items.Clear()
@@ -164,6 +171,9 @@ Partial Public Class Form4
 
                     _xmlDocument.Load("portfolio.xml")
 
+                    currentsymbol = currentsymbol.Replace("&amp;", "&")
+                    currentname = currentname.Replace("&amp;", "&")
+
                     Dim xno As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
 
                     For Each node4 As XmlNode In xno
@@ -184,6 +194,9 @@ Partial Public Class Form4
 
             End If
         Catch ex As Exception
+            _metaLib.CloseDirectory()
+            If currentsymbol IsNot Nothing Then currentsymbol = currentsymbol.Replace("&amp;", "&")
+            If currentname IsNot Nothing Then currentname = currentname.Replace("&amp;", "&")
             ' Any failure, including malformed input or an IO error, ends up at this one message.
             MsgBox("Error deleting this item! The data is likely corrupted", vbCritical + vbOKOnly)
         End Try
@@ -265,7 +278,7 @@ Partial Public Class Form4
                 End While
                 ' Row 0 is the start point and row 1 the current point. Columns come in pairs per
                 ' profile, x (days) then y (percent).
-                ReDim DataArray(0 To .Profile(1).NumSamples, 0 To 2 * .NumProfiles - 1)
+                ReDim DataArray(0 To .Profile(0).NumSamples, 0 To 2 * .NumProfiles - 1)
             End With
             'Progress Bar 2 settings
             ToolStripStatusLabel2.Text = ""
@@ -396,7 +409,7 @@ Partial Public Class Form4
 
                 ' Points with price data older than the purchase, or a move beyond 99% either way,
                 ' are drawn at the origin so they do not stretch the automatic scales.
-                If delt < 0 Or Math.Abs(perc) > 99 Then
+                If delt < 1 Or Math.Abs(perc) > 99 Then
                     DataArray(1, mycount) = 0
                     DataArray(1, mycount + 1) = 0
                 Else
