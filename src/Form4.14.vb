@@ -152,6 +152,7 @@ Partial Public Class Form4
                         End If
                         j.CloseDirectory()
                     Else
+                        Try
                         _metaLib.SeekForLastRecord()
                         Dim record As TradingTools.PriceRecord
                         record = _metaLib.ReadPriceRecord()
@@ -161,7 +162,9 @@ Partial Public Class Form4
 
                         PricehistoryDateTime.Add(d.ToOADate)
                         PricehistoryPrice.Add(record.Close)
-                        _metaLib.CloseDirectory()
+                        Finally
+                            _metaLib.CloseDirectory()
+                        End Try
                     End If
                 Else
                     Dim j As New TradingTools.MetaLib
@@ -211,7 +214,7 @@ Partial Public Class Form4
                 ' A last record older than the add date, or a move beyond ±99%, is drawn at the
                 ' origin instead. This also catches a buy price of zero with a nonzero close,
                 ' because that makes the change infinite.
-                If pricetobuy < 0 Or Math.Abs(gh) > 99 Then
+                If pricetobuy < 1 Or Math.Abs(gh) > 99 Then
                     DataArray(1, tempcount2) = 0
                     DataArray(1, tempcount2 + 1) = 0
                 Else
@@ -319,9 +322,10 @@ Partial Public Class Form4
                     If i = 5 Then
                         i = 6
                     End If
-                    ' The pattern matches any character other than a digit, a slash or a dot. The
-                    ' search starts at index 1, so the first character is not tested.
-                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(i).Value, 1)
+                    ' The pattern matches any character other than a digit, a slash or a dot. Cells
+                    ' the user edits are searched whole; computed read-only cells (days held, negative
+                    ' for a date after the last quote) skip the first character.
+                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(i).Value, If(DataGridView1.Columns(i).ReadOnly, 1, 0))
                     If temp.Success Then
                         MsgBox("The input value is not valid. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                         'reset the current selected value
@@ -360,7 +364,7 @@ Partial Public Class Form4
                     Exit Sub
                 End If
                 If filename = "tradebook.xml" Then
-                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(5).Value, 1)
+                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(5).Value)
                     If temp.Success Then
                         MsgBox("The input value is not valid. The date must be in MM/dd/yyyy format.")
                         TableToolStripMenuItem2_Click(Me, e)
