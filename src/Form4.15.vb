@@ -6,9 +6,9 @@ Partial Public Class Form4
     Private Sub ShowGraphToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowGraphToolStripMenuItem.Click
         Try
             DataGridView1.Enabled = False
-            ' Column 0 with a row above 0 charts that one symbol, with column 1 passed as the
-            ' second argument. Any other cell charts the whole current list.
-            If DataGridView1.CurrentCellAddress.X = 0 And DataGridView1.CurrentCellAddress.Y > 0 Then
+            ' Column 0 with a row above 0, or the selected first row, charts that one symbol, with
+            ' column 1 passed as the second argument. Any other cell charts the whole current list.
+            If DataGridView1.CurrentCellAddress.X = 0 AndAlso (DataGridView1.CurrentCellAddress.Y > 0 Or DataGridView1.CurrentCell.Selected) Then
                 createcharts(DataGridView1.CurrentCell.Value, DataGridView1.CurrentRow.Cells(1).Value)
             ElseIf filename = "tradebook.xml" Then
                 DataGridView1.Enabled = False
@@ -29,7 +29,8 @@ Partial Public Class Form4
             End If
             DataGridView1.Enabled = True
         Catch ex As Exception
-
+            DataGridView1.Enabled = True
+            MsgBox("Error! The chart could not be shown: " & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -129,7 +130,7 @@ Partial Public Class Form4
                                 k = k + 1
                             End If
                         Next
-                        If buylist.Count > 1 Then
+                        If buylist.Count > 0 Then
                             buylist.Clear()
                             buyname.Clear()
                             buydate.Clear()
