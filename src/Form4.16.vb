@@ -169,9 +169,9 @@ Partial Public Class Form4
             Dim f As Object
             Me.DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
-            ' Blank padding rows fill the rest of the screen at 22 pixels per row. Past one
-            ' screen, 15 blank rows are added.
-            If q * 22 <= Screen.PrimaryScreen.Bounds.Height Then
+            ' Blank padding rows fill the rest of the screen at 22 pixels per row. With less than
+            ' three rows of room left on the screen, 15 blank rows are added.
+            If q * 22 <= Screen.PrimaryScreen.Bounds.Height - 66 Then
 
                 f = Int((Screen.PrimaryScreen.Bounds.Height - q * 22) / 22)
 
@@ -312,6 +312,7 @@ Partial Public Class Form4
         Catch ex As Exception
 
             Me.Timer3.Enabled = False
+            DataGridView1.Enabled = True
 
             Me.XyChartNETCtl.BringToFront()
             Me.DataGridView1.BringToFront()
