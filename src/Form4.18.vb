@@ -109,7 +109,7 @@ Partial Public Class Form4
                     ' This loop reads nday(i) for every tbook entry, so tbook and the XML records
                     ' must match one-to-one and in the same order. A short record list throws and
                     ' ends in the catch message.
-                    If (nday(i) < 0) Or (dgain(i) > 200) Then
+                    If (nday(i) < 1) Or (dgain(i) > 200) Then
                         DataArray(1, i2) = 0 'datadaybuy
                         DataArray(1, i2 + 1) = 0 'datadaysell
                     Else
@@ -203,7 +203,7 @@ Partial Public Class Form4
             ' 1080 and ns = 11, (1080 - 242) / 22 rounds down to 38, and the loop adds 39 rows.
             ' When the records exceed the screen, 16 rows are added.
             If ns * 22 <= Screen.PrimaryScreen.Bounds.Height Then
-                nst = Int((Screen.PrimaryScreen.Bounds.Height - ns * 22) / 22)
+                nst = Math.Max(2, CInt(Int((Screen.PrimaryScreen.Bounds.Height - ns * 22) / 22)))
             Else
                 nst = 15
             End If
@@ -309,6 +309,7 @@ Partial Public Class Form4
                 End If
             End If
         Catch ex As Exception
+            XyChartNETCtl.Enabled = True
         End Try
     End Sub
 
@@ -344,6 +345,7 @@ Partial Public Class Form4
                 End If
             End If
         Catch ex As Exception
+            XyChartNETCtl.Enabled = True
         End Try
     End Sub
 #End Region
