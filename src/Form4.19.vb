@@ -455,13 +455,12 @@ Partial Public Class Form4
                         ' Scales the warning font with the form's share of the screen width. A
                         ' 960-pixel form on a 1920-pixel screen gives Int(7.0) = 7 points.
                         Dim fontSize As Integer = CInt(Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
-                        Dim labelFont As New Font("Microsoft Sans Serif", fontSize, FontStyle.Bold)
                         If (x > 0) Then
                             ' The warning sits three quarters of the way down the chart, over the
                             ' indicator stack.
                             Label3.Top = XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75
                             Label3.Text = "Some data for this chart is missing"
-                            Label3.Font = labelFont
+                            SetBoldFont(Label3, fontSize)
                             Label3.Visible = True
                             Label3.BringToFront()
                         End If
@@ -476,14 +475,14 @@ Partial Public Class Form4
                         ' 300, emax 80 and ndays 75, the value is (1 - 75/220) * 100, about 66.
                         ' Showing more days moves it left.
                         HScrollBar1.Value = (1 - (ndays / (ichart.countlist(0) - emax))) * 100
-                        Dim afont As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
+
                         LinkLabel1.Visible = True
                         LinkLabel2.Visible = True
                         LinkLabel3.Visible = True
                         LinkLabel3.Top = ListBox2.Top - 65
                         LinkLabel4.Visible = False
                         HScrollBar1.Visible = True
-                        LinkLabel1.Font = afont
+                        SetBoldFont(LinkLabel1, 8)
                         LinkLabel1.Text = "Intraday charts"
                         LinkLabel1.BringToFront()
                         LinkLabel2.BringToFront()
@@ -513,4 +512,15 @@ Partial Public Class Form4
         ' than 0 or 1.
         Return Nothing
     End Function
+
+    Private Sub SetBoldFont(ByVal ctl As Control, ByVal size As Single)
+        Dim current As Font = ctl.Font
+        If current.Bold AndAlso current.Size = size AndAlso current.Name = "Microsoft Sans Serif" Then
+            Return
+        End If
+        ctl.Font = New Font("Microsoft Sans Serif", size, FontStyle.Bold)
+        If ctl.Parent IsNot Nothing AndAlso current IsNot ctl.Parent.Font Then
+            current.Dispose()
+        End If
+    End Sub
 End Class
