@@ -230,13 +230,13 @@ Partial Public Class Form4
                             ' With timeinterval = 1 only the visible part from nodintra on sets
                             ' the scale. If GetRange falls outside the list it throws, and the
                             ' catch below uses the whole list instead.
-                            arrall.AddRange(arrfran.GetRange(nodintra, chart1.Count - nodintra - 1))
+                            arrall.AddRange(arrfran.GetRange(nodintra - nstart, chart1.Count - nodintra))
                         End If
                         If (ti = 6) Then
-                            arrall.AddRange(arrmacd.GetRange(nodintra, chart1.Count - nodintra - 1))
+                            arrall.AddRange(arrmacd.GetRange(nodintra - nstart, chart1.Count - nodintra))
                         End If
                         If (ti = 8) Then
-                            arrall.AddRange(arrrsi.GetRange(nodintra, chart1.Count - nodintra - 1))
+                            arrall.AddRange(arrrsi.GetRange(nodintra - nstart, chart1.Count - nodintra))
                         End If
                     Else
                         If (ti = 2) Then
@@ -316,9 +316,9 @@ Partial Public Class Form4
                         ' Times come as HHMMSS, or as HMMSS before ten o'clock, so the hour is one
                         ' or two digits.
                         If ttime.Length = 6 Then
-                            ntimestamp1 = ((CDbl(ttime.Substring(0, 2)) - 9) * 3600) + (CDbl(ttime.Substring(2, 2)) * 30)
+                            ntimestamp1 = ((CDbl(ttime.Substring(0, 2)) - 9) * 3600) + (CDbl(ttime.Substring(2, 2)) * 60)
                         Else
-                            ntimestamp1 = ((CDbl(ttime.Substring(0, 1)) - 9) * 3600) + (CDbl(ttime.Substring(1, 2)) * 30)
+                            ntimestamp1 = ((CDbl(ttime.Substring(0, 1)) - 9) * 3600) + (CDbl(ttime.Substring(1, 2)) * 60)
                         End If
                         ' The time is padded to six digits so hour, minute and second can be cut
                         ' at fixed places. The label shows the newest bar's date and time.
@@ -348,12 +348,12 @@ Partial Public Class Form4
                                 ' is taken off the span so the axis still ends at the same clock
                                 ' time. Example: a first bar at 10:15 gives noffset = 3600 and
                                 ' nenddate = 20100, so the axis runs from 10:15 to 15:50.
-                                noffset = ((nhr - 9) * 3600) + ((nminute - 15) * 30)
+                                noffset = ((nhr - 9) * 3600) + ((nminute - 15) * 60)
                             Else
                                 ntimestamp = (CDbl(ttime2.Substring(0, 1)) * 3600) + (CDbl(ttime2.Substring(1, 2)) * 30)
                                 nhr = ttime2.Substring(0, 1)
                                 nminute = ttime2.Substring(1, 2)
-                                noffset = ((nhr - 9) * 3600) + ((nminute - 15) * 30)
+                                noffset = ((nhr - 9) * 3600) + ((nminute - 15) * 60)
                             End If
 
                             nstartdate = DateTimeToUnixTimestamp(CDate(New DateTime(ddate.Substring(0, 4), ddate.Substring(5, 2), ddate.Substring(8, 2), nhr, nminute, "00").ToString()))
@@ -405,7 +405,7 @@ Partial Public Class Form4
                                 End If
                             ElseIf (ti = 6 Or ti = 8) Then
                                 .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.smManual
-                                .ScaleManualMax = 1.1 * arrall(arrall.Count - 1)
+                                .ScaleManualMax = arrall(arrall.Count - 1) + 0.1 * Abs(arrall(arrall.Count - 1))
                                 .ScaleManualMin = arrall(0)
                             Else
                                 .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.smAuto
@@ -730,12 +730,11 @@ Partial Public Class Form4
 
                 ''''''''''''''''''''''''''''''''''''''''
                 Dim plen As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
-                Dim font As Font = New Font("Microsoft Sans Serif", plen, System.Drawing.FontStyle.Bold)
 
                 If pctr > 0 Then
                     Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height * 0.75)
                     Label3.Text = "Some data for this chart is missing"
-                    Label3.Font = font
+                    SetBoldFont(Label3, plen)
                     Label3.Visible = True
                     Label3.BringToFront()
                 End If
@@ -743,7 +742,7 @@ Partial Public Class Form4
                 If chart1.Count < 2 Then
                     Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height / 2)
                     Label3.Text = "Not enough data to plot this chart"
-                    Label3.Font = font
+                    SetBoldFont(Label3, plen)
                     Label3.Visible = True
                     Label3.BringToFront()
                 End If
@@ -755,8 +754,6 @@ Partial Public Class Form4
 
                 XyChartNETCtl.Refresh()
 
-                Dim font1 As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
-
                 LinkLabel1.Visible = True
                 LinkLabel2.Visible = True
                 LinkLabel3.Visible = True
@@ -764,7 +761,7 @@ Partial Public Class Form4
                 LinkLabel4.Visible = True
                 HScrollBar1.Visible = True
 
-                LinkLabel1.Font = font1
+                SetBoldFont(LinkLabel1, 8)
                 LinkLabel1.Text = "Endofday charts"
                 LinkLabel1.BringToFront()
                 LinkLabel2.BringToFront()
