@@ -18,9 +18,9 @@ Partial Public Class Form4
     Private Sub WebBrowser1_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles WebBrowser1.ProgressChanged
         Try
             ' Maximum is set before Value so the new Value is checked against this page's range.
-            ' An out-of-range value throws and is swallowed.
+            ' An out-of-range value is clamped to the bar's range.
             ToolStripProgressBar2.Maximum = e.MaximumProgress
-            ToolStripProgressBar2.Value = e.CurrentProgress
+            ToolStripProgressBar2.Value = Math.Min(Math.Max(e.CurrentProgress, ToolStripProgressBar2.Minimum), ToolStripProgressBar2.Maximum)
             If ToolStripProgressBar2.Value = 0 Then
                 ToolStripProgressBar2.Visible = False
             Else
@@ -54,12 +54,13 @@ Partial Public Class Form4
             WebBrowser1.Stop()
             Try
                 ' Waits at most 10 seconds for the mutex, which is shared by every Form4. The
-                ' result is not checked, so navigation also goes ahead after a timeout, and the
-                ' inner Catch swallows any error from the mutex calls.
+                ' result is not checked, so navigation also goes ahead after a timeout, and any
+                ' error from the mutex calls is swallowed.
                 _navigationMutex.WaitOne(10000)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
-                _navigationMutex.releasemutex()
             Catch ex As Exception
+            Finally
+                _navigationMutex.releasemutex()
             End Try
         Catch ex As Exception
 
@@ -98,8 +99,9 @@ Partial Public Class Form4
                 _navigationMutex.WaitOne(10000)
                 ' Refresh navigates again to the selected item.
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
-                _navigationMutex.releasemutex()
             Catch ex As Exception
+            Finally
+                _navigationMutex.releasemutex()
             End Try
         Catch ex As Exception
         End Try
