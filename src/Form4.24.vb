@@ -124,6 +124,7 @@ Partial Public Class Form4
                             buyperformance = Math.Round(((currentprice - buyprice) / buyprice) * 100, 2)
                             _metaLib.CloseDirectory()
                         Else
+                            _metaLib.CloseDirectory()
                             Dim start As New MetaLib
                             start.OpenDirectory(eoddir, FileAccess.ReadWrite)
                             Dim ans1 As Boolean = start.OpenSecuritySymbol(datarow)
@@ -155,6 +156,7 @@ Partial Public Class Form4
                                 ' The symbol is found in neither source, so the row shows the buy
                                 ' price, 1 day held and zero change. The gain becomes "0.0%" and
                                 ' the row is coloured as a gain.
+                                start.CloseDirectory()
                                 curdate = stockbuydate(index)
                                 diffdate = "1"
                                 currentprice = stockbuyprice(index)
@@ -191,6 +193,7 @@ Partial Public Class Form4
                             dayschange = Math.Round(currentprice - prevrecord.Close, 1)
                             start.CloseDirectory()
                         Else
+                            start.CloseDirectory()
                             curdate = stockbuydate(index)
                             diffdate = "1"
                             currentprice = stockbuyprice(index)
