@@ -130,6 +130,7 @@ Partial Public Class Form4
                 If realdir <> "" Then
                     _metaLib.OpenDirectory(realdir, System.IO.FileAccess.ReadWrite)
                     If _metaLib.OpenSecuritySymbol(item) Then
+                        Try
                         _metaLib.SeekForLastRecord()
                         Dim pr As PriceRecord = _metaLib.ReadPriceRecord
                         Dim MLdate As String = pr.Date.MLDate
@@ -140,11 +141,16 @@ Partial Public Class Form4
                         Dim oadate As Double = mydate.ToOADate()
                         endpercentcgange.Add(oadate)
                         endprice.Add(pr.Close)
+                        Catch
+                            _metaLib.CloseDirectory()
+                            Throw
+                        End Try
                         _metaLib.CloseDirectory()
                     Else
                         _metaLib.CloseDirectory()
                         Dim m2 As New MetaLib
                         m2.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
+                        Try
                         If m2.OpenSecuritySymbol(item) Then
                             m2.SeekForLastRecord()
                             Dim pr As PriceRecord = m2.ReadPriceRecord
@@ -158,12 +164,15 @@ Partial Public Class Form4
                             endpercentcgange.Add(xdate(x1))
                             endprice.Add(xprice(x1))
                         End If
-                        m2.CloseDirectory()
+                        Finally
+                            m2.CloseDirectory()
+                        End Try
                     End If
                 Else
                     _metaLib.CloseDirectory()
                     Dim m2 As New MetaLib
                     m2.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
+                    Try
                     If m2.OpenSecuritySymbol(item) Then
                         m2.SeekForLastRecord()
                         Dim pr As PriceRecord = m2.ReadPriceRecord
@@ -177,7 +186,9 @@ Partial Public Class Form4
                         endpercentcgange.Add(xdate(x1))
                         endprice.Add(xprice(x1))
                     End If
-                    m2.CloseDirectory()
+                    Finally
+                        m2.CloseDirectory()
+                    End Try
                 End If
                 x1 = x1 + 1
             Next
