@@ -15,6 +15,9 @@ Imports Newtonsoft.Json
 Partial Public Class Form4
     Inherits System.Windows.Forms.Form
 
+    Private liveLabel3Font As Font
+    Private liveTickerFont As Font
+
     Private Sub ToolStripButton22_Click(sender As Object, e As EventArgs) Handles ToolStripButton22.Click
         Dim found As Integer = 0
         Dim secIndex, occurance
@@ -121,9 +124,14 @@ Partial Public Class Form4
         ' All records are already held in memory, so the directory is closed before any chart
         ' work.
         m.CloseDirectory()
-        ' If the symbol has no price records, the last-date lookup below reads index -1 and throws
-        ' outside the Try block.
+        ' If the symbol has no price records there is nothing to plot, so the function returns
+        ' before the last-date lookup.
         intradata.Clear()
+        If mydate.Count = 0 Then
+            ToolStripProgressBar2.Visible = False
+            MsgBox("Not enough data to plot this chart")
+            Exit Function
+        End If
 
         ''find last date
         Dim lastdate As Date = mydate.Item(mydate.Count - 1)
@@ -131,8 +139,8 @@ Partial Public Class Form4
         Dim i As Integer = mydate.Count - 1
 
         ' Walks back from the newest record while the date still matches the last trading day, so
-        ' mylast1 and intradata receive that day's closes newest first. Index 0 is never tested
-        ' here; when every record is from the last day, the check below adds it to intradata only.
+        ' mylast1 and intradata receive that day's closes newest first. Index 0 is tested by the
+        ' check below, which adds it to both lists when it is from the last day.
         Do While i > 0
             If CType(mydate.Item(i), Date).ToOADate >= msd Then
                 mylast1.Add(mylast.Item(i))
@@ -142,17 +150,20 @@ Partial Public Class Form4
             End If
             i -= 1
         Loop
-        If i = 0 Then
+        If i = 0 AndAlso CType(mydate.Item(i), Date).ToOADate >= msd Then
+            mylast1.Add(mylast.Item(i))
             intradata.Add(mylast.Item(i))
+        Else
+            i += 1
         End If
         ' Ascending order makes item 0 the day's low and the last item its high, which become the
-        ' close axis limits. With a single record mylast1 stays empty, setting those limits
-        ' throws, and the catch block reports the error.
+        ' close axis limits. With a single record both limits take that one close.
         mylast1.Sort()
 
 
-        ' Plotting starts at index i. Example: 10 records with the last day at indexes 7 to 9 stop
-        ' the walk at i = 6, giving 10 - 6 = 4 samples.
+        ' Plotting starts at index i, the first record of the last day. Example: 10 records with the
+        ' last day at indexes 7 to 9 stop the walk at i = 6, which moves i to 7, giving 10 - 7 = 3
+        ' samples.
         Dim count As Integer = i
         Dim j As Integer = 0
         Dim k As Integer = 0
@@ -377,6 +388,12 @@ Partial Public Class Form4
                 Label3.Visible = True
                 Label3.BringToFront()
             End If
+            ' A font equal to the label's current one may not be taken, so only fonts the labels
+            ' do not hold are disposed.
+            If Label3.Font IsNot font1 Then font1.Dispose()
+            If Label3.Font IsNot font2 Then font2.Dispose()
+            If liveLabel3Font IsNot Nothing AndAlso liveLabel3Font IsNot Label3.Font Then liveLabel3Font.Dispose()
+            liveLabel3Font = Label3.Font
             Dim tickerFont As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
             LinkLabel1.Visible = True
             LinkLabel2.Visible = True
@@ -385,6 +402,9 @@ Partial Public Class Form4
             LinkLabel4.Visible = False
 
             LinkLabel1.Font = tickerFont
+            If LinkLabel1.Font IsNot tickerFont Then tickerFont.Dispose()
+            If liveTickerFont IsNot Nothing AndAlso liveTickerFont IsNot LinkLabel1.Font Then liveTickerFont.Dispose()
+            liveTickerFont = LinkLabel1.Font
             LinkLabel1.Text = "Endofday charts"
             LinkLabel1.BringToFront()
             LinkLabel2.BringToFront()
