@@ -27,6 +27,7 @@ Partial Public Class Form4
             Exit Function
         End If
 
+        Try
         While Reader.PriceRecordsLeft > 0
             Dim r As PriceRecord = Reader.ReadPriceRecord()
             mydate.Add(r.Date.MLDateInt)
@@ -34,8 +35,9 @@ Partial Public Class Form4
             myclose1.Add(r.Close)
             myvolume.Add(r.Volume)
         End While
-
+        Finally
         Reader.CloseDirectory()
+        End Try
         ' myclose1 is a sorted copy used only for the scale bounds; myclose keeps date order for
         ' plotting. With no records, myclose1(Count - 1) throws at the scale setup and the Catch
         ' shows the plotting error.
@@ -99,7 +101,7 @@ Partial Public Class Form4
                     .LabelVertical = "Closing Value"
                     .LabelColor = Drawing.Color.Black
                     .TicksColor = Drawing.Color.Black
-                    .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.SCALEMODE_FROMDATA
+                    .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.SCALEMODE_MANUAL
                     ' Adds a 0.1% margin on each side: a max of 200 gives 200.2 and a min of 100
                     ' gives 99.9.
                     .ScaleManualMax = myclose1(myclose1.Count - 1) * 1.001
@@ -192,25 +194,21 @@ Partial Public Class Form4
             ' width a5 is 0, the Font constructor rejects it, and the Catch runs.
             Dim a4 As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
             Dim a5 As Integer = Int(10 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
-            Dim f As New Font("Microsoft Sans Serif", a4, FontStyle.Bold)
-            Dim g As New Font("Microsoft Sans Serif", a5, FontStyle.Bold)
             ' After every successful plot the five-months message is shown. The block below
             ' replaces it only when there are fewer than 3 closes.
             Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height * 3 / 4)
             Label3.Text = "Not enough data to plot technical analysis charts." + vbNewLine + "  Please download atleast 5 months of EOD data."
-            Label3.Font = g
+            SetBoldFont(Label3, a5)
             Label3.Visible = True
             Label3.BringToFront()
 
             If myclose.Count < 3 Then
                 Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height / 2)
                 Label3.Text = "Not enough data to plot this chart"
-                Label3.Font = f
+                SetBoldFont(Label3, a4)
                 Label3.Visible = True
                 Label3.BringToFront()
             End If
-
-            Dim h As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
 
             LinkLabel1.Visible = True
             LinkLabel2.Visible = True
@@ -219,7 +217,7 @@ Partial Public Class Form4
             LinkLabel3.Top = ListBox2.Top - 65
             LinkLabel4.Visible = False
 
-            LinkLabel1.Font = h
+            SetBoldFont(LinkLabel1, 8)
             LinkLabel1.Text = "Intraday charts"
             LinkLabel1.BringToFront()
             LinkLabel2.BringToFront()
