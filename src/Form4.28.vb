@@ -133,6 +133,8 @@ Partial Public Class Form4
 
     Private Sub ToolStripButton41_Click(sender As Object, e As EventArgs) Handles ToolStripButton41.Click
         Dim errornumber = 0
+        Dim rawsymbol As String = currentsymbol
+        Dim rawname As String = currentname
         Try
 
 
@@ -174,16 +176,15 @@ Partial Public Class Form4
                 Dim mdate As Date = ichart.datelst(ichart.countlist(0) - 1)
                 Dim mprice As Object = ichart.lowlst(ichart.countlist(0) - 1)
                 Dim inputvalue As String
-                inputvalue = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to buylist", mdate & "," & mprice)
+                inputvalue = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to buylist", mdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & Convert.ToString(mprice, System.Globalization.CultureInfo.InvariantCulture))
                 ' An empty reply aborts without writing. InputBox also returns an empty string
                 ' when Cancel is pressed.
                 If inputvalue = "" Then
                     Exit Sub
                 End If
-                ' Any character other than digits, '/', ',' or '.' rejects the input. The scan
-                ' starts at position 1, so the first character is not checked.
+                ' Any character other than digits, '/', ',' or '.' rejects the input.
                 Dim rgx As New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
-                Dim mr As System.Text.RegularExpressions.Match = rgx.Match(inputvalue, 1)
+                Dim mr As System.Text.RegularExpressions.Match = rgx.Match(inputvalue)
 
                 If mr.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number")
@@ -208,8 +209,8 @@ Partial Public Class Form4
                     Exit Sub
                 End If
                 ''check for invalid characters in symbol and name 20161216
-                currentsymbol = currentsymbol.Replace("&", "&amp;")
-                currentname = currentname.Replace("&", "&amp;")
+                currentsymbol = System.Security.SecurityElement.Escape(currentsymbol)
+                currentname = System.Security.SecurityElement.Escape(currentname)
                 Dim xcontent As String
                 ' Each record is one element holding symbol, name, date and price children. It is
                 ' appended under the document root at 219.
@@ -225,8 +226,8 @@ Partial Public Class Form4
                 ' Undoes the escaping after the save, so the in-memory lists and the list box hold
                 ' the raw text. The duplicate check at 162 also compares raw text against
                 ' InnerText, which is unescaped.
-                currentsymbol = currentsymbol.Replace("&amp;", "&")
-                currentname = currentname.Replace("&amp;", "&")
+                currentsymbol = rawsymbol
+                currentname = rawname
                 buylist.Add(currentsymbol)
                 buyname.Add(currentname)
                 ListBox2.Items.Add(currentname)
@@ -242,6 +243,8 @@ Partial Public Class Form4
         Catch ex As Exception
             ' Every exception in this handler lands here, including input that splits badly, so
             ' this message covers more than file corruption.
+            currentsymbol = rawsymbol
+            currentname = rawname
             MsgBox("Error! Unable to edit buylist. The data is likely corrupted", MsgBoxStyle.Critical)
         End Try
     End Sub
