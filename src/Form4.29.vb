@@ -289,6 +289,8 @@ Partial Public Class Form4
                 ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
             End If
         Catch ex As Exception
+            ToolStripProgressBar2.Value = 100
+            ToolStripProgressBar2.Visible = False
         End Try
     End Sub
     ''' <summary>
