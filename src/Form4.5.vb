@@ -76,14 +76,14 @@ Partial Public Class Form4
             With Panel4
                 .Left = SplitContainer3.Left + 89
                 .Top = XyChartNETCtl3.Top
-                .Width = SplitContainer5.SplitterDistance / 4
+                .Width = SplitContainer4.SplitterDistance / 4
                 .Height = 24
             End With
 
             With Panel5
                 .Left = XyChartNETCtl2.Left + 215
                 .Top = XyChartNETCtl4.Top
-                .Width = SplitContainer5.SplitterDistance / 4
+                .Width = SplitContainer4.SplitterDistance / 4
                 .Height = 24
             End With
 
