@@ -87,7 +87,7 @@ Partial Public Class Form4
                 With .XAxis(0).Scale
                     .LabelColor = Color.Black
                     .TicksColor = Color.Black
-                    .FormatStyle = XYChartNET.XYChartNETCtl.FormatStyles.PERCENT
+                    .FormatStyle = XYChartNET.XYChartNETCtl.FormatStyles.DateTime
                     .DateTimeFormat = "dd-MMM-yy"
                     .Label = " "
                     .ScaleMode = XYChartNET.XYChartNETCtl.ScaleModes.AUTO

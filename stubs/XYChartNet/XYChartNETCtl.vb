@@ -31,7 +31,7 @@ Namespace XYChartNet
             Manual = 1 : smManual = 1 : modeManual = 1 : msdManual = 1 : SCALEMODE_MANUAL = 1 : ManualRange = 1 : ManualScale = 1
         End Enum
         Public Enum FormatStyles
-            General = 0 : [Decimal] = 0 : Standard = 0 : PlainFormat = 0 : sfAuto = 0 : enNumberH = 0 : Notation = 0 : PERCENT = 0
+            General = 0 : [Decimal] = 0 : Standard = 0 : PlainFormat = 0 : sfAuto = 0 : enNumberH = 0 : Notation = 0
             DateTime = 1 : FORMAT_DATETIME = 1 : fsDateTime = 1 : FS_HorMinSec = 1 : formatLinDay = 1 : almDateTime = 1
             YYMMDD = 1 : dtfHours = 1 : DateByOleDate = 1
         End Enum
