@@ -28,6 +28,7 @@ Partial Public Class Form4
     Private prate1 As Double
     Private cmflow As Double
     Private cmflow1 As Double
+    Private arrowFont As Font
 
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
@@ -215,17 +216,24 @@ Partial Public Class Form4
 
             Dim y As New Font("Wingdings 3", 11, FontStyle.Regular)
             Dim nz As New Font("Arial", 8, FontStyle.Bold)
+            nz.Dispose()
+            Dim oldArrow As Font = arrowFont
 
             ' When havewings is 0, the first private font family is tried. If that fails, the
             ' installed Wingdings 3 font is used.
             If ichart.havewings = 0 Then
                 Try
                     Label7.Font = New Font(_privateFonts.Families(0), 11, FontStyle.Regular)
+                    y.Dispose()
                 Catch ex As Exception
                     Label7.Font = y
                 End Try
             Else
                 Label7.Font = y
+            End If
+            arrowFont = Label7.Font
+            If oldArrow IsNot Nothing AndAlso oldArrow IsNot arrowFont Then
+                oldArrow.Dispose()
             End If
             ' Colours default to red. Each case below switches to green only when its test passes.
             ' The letter "p" is always shown green and "q" red.
