@@ -70,7 +70,7 @@ Partial Public Class Form4
             ToolStripTextBox5.AutoCompleteCustomSource.Clear()
             ' The EOD folder is preferred. The intraday folder fills the main list only when the
             ' EOD folder is not a MetaStock directory.
-            If Not _metaLib.IsMetaStockDirectory(eoddir) Then
+            If Not _metaLib.IsMetaStockDirectory(eoddir) AndAlso _metaLib.IsMetaStockDirectory(realdir) Then
                 If _metaLib.IsMetaStockDirectory(realdir) Then
                     _metaLib.OpenDirectory(realdir, FileAccess.ReadWrite)
                     For Each s As Security In _metaLib.Securities
@@ -278,7 +278,7 @@ Partial Public Class Form4
             YearsToolStripMenuItem1.Text = "Intraday"
             Dim mLib As New MetaLib
             mLib.OpenDirectory(eoddir, FileAccess.ReadWrite)
-            mLib.OpenSecuritySymbol(currentsymbol)
+            mLib.OpenSecuritySymbol(symbol)
             ' With fewer than 90 price records the indicator pass is skipped and EODchart draws
             ' the chart instead.
             If mLib.PriceRecordsLeft < 90 Then
@@ -290,6 +290,7 @@ Partial Public Class Form4
                 EODchart()
                 Exit Function
             End If
+            mLib.CloseDirectory()
             ToolStripStatusLabel2.Text = ""
             ToolStripProgressBar2.Minimum = 0
             ToolStripProgressBar2.Maximum = 100
@@ -315,7 +316,6 @@ Partial Public Class Form4
             ' resampled it to timeinterval.
             If ichart.countlist(0) < 90 Then
                 ichart.clear()
-                mLib.CloseDirectory()
                 XyChartNETCtl.Title.Label = name
                 currentsymbol = symbol
                 currentname = name
@@ -454,6 +454,7 @@ Partial Public Class Form4
 
             End If
             e.Graphics.DrawString(ListBox2.Items(e.Index).ToString(), Font, Brush, e.Bounds.X, e.Bounds.Y)
+            If Not Font Is e.Font Then Font.Dispose()
         Catch ex As Exception
         End Try
 
