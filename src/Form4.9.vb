@@ -24,24 +24,22 @@ Partial Public Class Form4
             drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
 
             For Each ts As Object In portsymbol
-                ' The item text is the regex pattern and the portfolio symbol is the input. A
-                ' match is therefore any case-insensitive occurrence of the item text inside the
-                ' symbol, with regex metacharacters in the item taken as pattern syntax.
-                Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(CStr(ts), drawString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                matchfound = m.Success
+                ' The item text must equal the portfolio symbol, compared case-insensitively.
+                matchfound = String.Equals(CStr(ts), drawString, StringComparison.OrdinalIgnoreCase)
                 If matchfound = True Then
                     'play sound
                     Try
                         Dim count As Integer = 0
                         For count = 0 To 100
                             Beep()
-                            count += 1
                         Next count
                     Catch ex As Exception
                     End Try
 
                     myBrush = Brushes.Red
-                    drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
+                    Dim oldFont As Font = drawFont
+                    drawFont = New Font(oldFont.FontFamily, oldFont.Size, FontStyle.Regular)
+                    oldFont.Dispose()
                     ' Only the first matching portfolio symbol counts, so this list beeps at most
                     ' once per draw. A stock held in both lists beeps twice.
                     Exit For
@@ -49,21 +47,21 @@ Partial Public Class Form4
             Next
 
             For Each watch As Object In watchsymbol
-                Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(CStr(watch), drawString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                matchfound = m.Success
+                matchfound = String.Equals(CStr(watch), drawString, StringComparison.OrdinalIgnoreCase)
                 If matchfound = True Then
                     'play sound
                     Try
                         Dim count As Integer = 0
                         For count = 0 To 100
                             Beep()
-                            count += 1
                         Next count
                     Catch ex As Exception
                     End Try
 
                     myBrush = Brushes.Red
-                    drawFont = New Font(drawFont.FontFamily, drawFont.Size, FontStyle.Regular)
+                    Dim oldFont As Font = drawFont
+                    drawFont = New Font(oldFont.FontFamily, oldFont.Size, FontStyle.Regular)
+                    oldFont.Dispose()
                     Exit For
                 End If
             Next
@@ -74,6 +72,7 @@ Partial Public Class Form4
                 myBrush = SystemBrushes.HighlightText
             End If
             e.Graphics.DrawString(ListBox3.Items(e.Index).ToString, drawFont, myBrush, e.Bounds.X, e.Bounds.Y)
+            drawFont.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -122,6 +121,7 @@ Partial Public Class Form4
                 End If
             End If
             e.Graphics.DrawString(ListBox1.Items(e.Index).ToString, drawFont, myBrush, e.Bounds.X, e.Bounds.Y)
+            If drawFont IsNot e.Font Then drawFont.Dispose()
         Catch ex As Exception
         End Try
 
@@ -208,6 +208,7 @@ Partial Public Class Form4
     End Sub
 
     Private Sub ListBox4_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox4.SelectedIndexChanged
+        Dim timerStates() As Boolean = Nothing
         Try
             If news = 1 Then WebBrowser1.Stop()
             ' A nonzero filter progress bar means the stock filter is running. Switching or
@@ -220,6 +221,7 @@ Partial Public Class Form4
             ' database list, so database and ListBox4 items must stay aligned.
             If ListBox4.SelectedIndex = 0 Then
                 'stop and reload
+                timerStates = New Boolean() {Timer1.Enabled, Timer2.Enabled, Timer3.Enabled, Timer4.Enabled, Timer5.Enabled, Timer6.Enabled}
                 Timer1.Enabled = False
                 Timer2.Enabled = False
                 Timer3.Enabled = False
@@ -307,6 +309,16 @@ Partial Public Class Form4
                 Form5.BringToFront()
             End If
         Catch ex As Exception
+            If timerStates IsNot Nothing Then
+                Timer1.Enabled = timerStates(0)
+                Timer2.Enabled = timerStates(1)
+                Timer3.Enabled = timerStates(2)
+                Timer4.Enabled = timerStates(3)
+                Timer5.Enabled = timerStates(4)
+                Timer6.Enabled = timerStates(5)
+                ToolStripProgressBar2.Visible = False
+            End If
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -325,15 +337,18 @@ Partial Public Class Form4
                 ' The symbol is looked up in realdir, opened read-only. If the symbol is found
                 ' there, the intraday chart is shown; otherwise the daily chart is built.
                 _metaLib.OpenDirectory(realdir, IO.FileAccess.Read)
-                If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
-                    Dim result = createintradaycharts()
-                    If result = 1 Then plotintraday(2, 0, 1)
-                Else
-                    createcharts(currentsymbol, currentname)
-                End If
-                ' The directory is opened and closed within each selection, so it is not left open
-                ' between picks.
-                _metaLib.CloseDirectory()
+                Try
+                    If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
+                        Dim result = createintradaycharts()
+                        If result = 1 Then plotintraday(2, 0, 1)
+                    Else
+                        createcharts(currentsymbol, currentname)
+                    End If
+                Finally
+                    ' The directory is opened and closed within each selection, so it is not left open
+                    ' between picks.
+                    _metaLib.CloseDirectory()
+                End Try
             End If
         Catch ex As Exception
         End Try
@@ -352,13 +367,16 @@ Partial Public Class Form4
                 currentsymbol = watchsymbol.Item(ListBox6.SelectedIndex)
                 currentname = watchname.Item(ListBox6.SelectedIndex)
                 _metaLib.OpenDirectory(realdir, IO.FileAccess.Read)
-                If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
-                    Dim result = createintradaycharts()
-                    If result = 1 Then plotintraday(2, 0, 1)
-                Else
-                    createcharts(currentsymbol, currentname)
-                End If
-                _metaLib.CloseDirectory()
+                Try
+                    If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
+                        Dim result = createintradaycharts()
+                        If result = 1 Then plotintraday(2, 0, 1)
+                    Else
+                        createcharts(currentsymbol, currentname)
+                    End If
+                Finally
+                    _metaLib.CloseDirectory()
+                End Try
             End If
         Catch ex As Exception
         End Try
@@ -378,13 +396,16 @@ Partial Public Class Form4
                 currentsymbol = ListBox7.SelectedItem
                 currentname = tname(ListBox7.SelectedIndex)
                 _metaLib.OpenDirectory(realdir, IO.FileAccess.Read)
-                If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
-                    Dim result = createintradaycharts()
-                    If result = 1 Then plotintraday(2, 0, 1)
-                Else
-                    createcharts(currentsymbol, currentname)
-                End If
-                _metaLib.CloseDirectory()
+                Try
+                    If _metaLib.OpenSecuritySymbol(currentsymbol) = True Then
+                        Dim result = createintradaycharts()
+                        If result = 1 Then plotintraday(2, 0, 1)
+                    Else
+                        createcharts(currentsymbol, currentname)
+                    End If
+                Finally
+                    _metaLib.CloseDirectory()
+                End Try
             End If
         Catch ex As Exception
         End Try
