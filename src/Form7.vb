@@ -1,5 +1,6 @@
 Imports System.Xml
 Imports System.Text.RegularExpressions
+Imports System.Security
 
 Public Class Form7
     ' news reader channel settings
@@ -60,9 +61,9 @@ Public Class Form7
                         Me.xd.Save("news.xml")
                         listCount -= 1
                     End While
-                    ' replace '&' with '&amp'
-                    Dim sectionText As String = Replace(CStr(DataGridView1.Rows(row).Cells(1).Value), "&", "&amp;")
-                    Dim linkValue As String = Replace(CStr(DataGridView1.Rows(row).Cells(2).Value), "&", "&amp;")
+                    ' escape markup characters
+                    Dim sectionText As String = SecurityElement.Escape(CStr(DataGridView1.Rows(row).Cells(1).Value))
+                    Dim linkValue As String = SecurityElement.Escape(CStr(DataGridView1.Rows(row).Cells(2).Value))
                     'append new node
                     Dim InsertNewsLink = "<" + dbase + ">" + vbCrLf + vbTab + "<section>" & sectionText & "</section>" & vbCrLf & vbTab & "<link>" & linkValue & "</link>" & vbCrLf & vbTab & "  </" & dbase & ">"
                     listi = row
@@ -115,13 +116,13 @@ Public Class Form7
                 Me.xd.Save("news.xml")
                 listCount -= 1
             End While
-            ' replace '&' with '&amp'
+            ' escape markup characters
             For row = 0 To Me.DataGridView1.RowCount - 1
                 If DataGridView1.Rows(row).Cells(1).Value <> " " And DataGridView1.Rows(row).Cells(1).Value <> "" Then
                     Dim s As Object = DataGridView1.Rows(row).Cells(1).Value
                     Dim s2 As Object = DataGridView1.Rows(row).Cells(2).Value
-                    s = s.Replace("&", "&amp;")
-                    s2 = s2.Replace("&", "&amp;")
+                    s = SecurityElement.Escape(CStr(s))
+                    s2 = SecurityElement.Escape(CStr(s2))
                     'append news channels to xml file
                     Dim InsertNewsLink = "<channel>" + vbCrLf + vbTab + "<section>" & s & "</section>" & vbCrLf & vbTab & "<link>" & s2 & "</link>" & vbCrLf & vbTab & "  </channel>"
                     Dim n As XmlDocumentFragment = Me.xd.CreateDocumentFragment
@@ -136,7 +137,7 @@ Public Class Form7
             Me.Close()
             Form4.SplitContainer1.Enabled = 1
         Catch ex As Exception
-
+            MsgBox("Unable to save the news channel list.", MsgBoxStyle.Exclamation, "News channels")
         End Try
     End Sub
     Public Function checkurl(url As String)
@@ -192,7 +193,7 @@ Public Class Form7
             Me.Close()
             Form4.SplitContainer1.Enabled = 1
         Catch ex As Exception
-
+            MsgBox("Unable to delete the selected news channel.", MsgBoxStyle.Exclamation, "News channels")
         End Try
     End Sub
 End Class
