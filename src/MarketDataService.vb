@@ -348,7 +348,7 @@ Module MarketDataService
             Return statcode
 
         Catch ex As Exception
-
+            If wresponse IsNot Nothing Then wresponse.Close()
         End Try
 
     End Function
@@ -450,7 +450,7 @@ Module MarketDataService
             If closeList.Count < 100 Then statcode = 500
             Return statcode
         Catch ex As Exception
-
+            If wresponse IsNot Nothing Then wresponse.Close()
         End Try
     End Function
     Public Function latestdownload(stock As String)
@@ -496,7 +496,7 @@ Module MarketDataService
 
             End If
         Catch ex As Exception
-
+            If wresponse IsNot Nothing Then wresponse.Close()
         End Try
     End Function
 
@@ -707,8 +707,8 @@ Module MarketDataService
                         openList.Add(node.InnerText)
                     Else
                         ' closeList is complete by now, so gaps in opens, highs and lows take the
-                        ' series' final close, not the same bar's close.
-                        openList.Add(closeList(closeList.Count - 1))
+                        ' same bar's close.
+                        openList.Add(closeList(openList.Count))
 
                     End If
                 Next
@@ -717,7 +717,7 @@ Module MarketDataService
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
 
                     End If
                 Next
@@ -726,7 +726,7 @@ Module MarketDataService
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
 
@@ -750,6 +750,7 @@ Module MarketDataService
             If closeList.Count < 100 Then statcode = 500
             Return statcode
         Catch ex As Exception
+            If wresponse IsNot Nothing Then wresponse.Close()
             badresults = badresults + 1
         End Try
     End Function
@@ -813,6 +814,7 @@ Module MarketDataService
 
             Return statcode
         Catch ex As Exception
+            If wresponse IsNot Nothing Then wresponse.Close()
             Return 501
         End Try
     End Function
@@ -886,6 +888,7 @@ Module MarketDataService
             If closeList.Count < 10 Then statcode = 500
             Return statcode
         Catch ex As Exception
+            If wresponse IsNot Nothing Then wresponse.Close()
             Return 501
         End Try
     End Function
