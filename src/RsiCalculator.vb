@@ -85,7 +85,7 @@ Module RsiCalculator
             ' Smoothing then uses fixed 14-period weights from slot 15.
             If m = 15 Then
                 Dim lpp As Integer = 0
-                Dim addna As Integer = 0
+                Dim addna As Double = 0
                 Do Until plus >= 13
                     tempplus.Add(0)
                     tempminus.Add(0)
