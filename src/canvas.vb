@@ -144,7 +144,7 @@ Module canvas
             ' Multiplier for the full drawing height: 1.05 plus the share left after the price
             ' pane. With bigwindow 80 it is 1.25, so an emitted height of 460 gives height2 = 575,
             ' and the navigator scale y2 runs from 575 up to 460 + 25 = 485.
-            Dim bbsmaldistance As String = 1.05 + (1 - (bigwindow / 100))
+            Dim bbsmaldistance As String = (1.05 + (1 - (bigwindow / 100))).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             ' Top edge of the brush, taken 38 pixels above the price-pane figure before the
             ' margins are removed. 500 gives 462, two pixels below the emitted height of 460. The
