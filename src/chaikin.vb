@@ -30,7 +30,7 @@ Module chaikin
                     ' high 10, low 8, close 9.5 gives 0.5, so volume 1000 yields 500.
                     moneyFlowVolume = ((((closeValue - low) - (high - closeValue)) / (high - low)) * volumeValue)
                 Else
-                    moneyFlowVolume = 0.5 * volumeValue
+                    moneyFlowVolume = 0
                 End If
                 vd.Add(moneyFlowVolume)
                 e += 1
@@ -61,7 +61,7 @@ Module chaikin
             End While
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
