@@ -390,11 +390,11 @@ Module functions
                     If Form13.pdata = "Daily" Then
                         ' These factors are pasted in as number literals and, like the levels,
                         ' must render with a '.' decimal point.
-                        brushstart = 0.92
-                        brushdomain = 1.08
+                        brushstart = "0.92"
+                        brushdomain = "1.08"
                     Else
-                        brushstart = 0.997
-                        brushdomain = 1.003
+                        brushstart = "0.997"
+                        brushdomain = "1.003"
                     End If
                     ' window.name survives across redraws, so it stores the previous view start.
                     ' If the stored start is greater than the current one, the view has moved back
@@ -644,11 +644,11 @@ Module functions
                     Dim brushstart As Object
                     Dim brushdomain As Object
                     If Form13.pdata = "Daily" Then
-                        brushstart = 0.92
-                        brushdomain = 1.08
+                        brushstart = "0.92"
+                        brushdomain = "1.08"
                     Else
-                        brushstart = 0.997
-                        brushdomain = 1.003
+                        brushstart = "0.997"
+                        brushdomain = "1.003"
                     End If
                     brushretp = "
         var ichimokuData = ichimokuIndicator(data);  
@@ -726,9 +726,9 @@ Module functions
                     ' RSI output starts 14 records after its input, so raw index i maps to
                     ' myData[i-14]. That mapping needs the embedded JSON already in ascending date
                     ' order, because i walks the unsorted records while myData is built from the
-                    ' sorted copy. For the first 14 records there is no RSI entry at the negative
-                    ' index.
-                    getdata2 = "return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
+                    ' sorted copy. For the first 14 records there is no RSI entry, so only the
+                    ' date is returned.
+                    getdata2 = "if (i < 14) {return date;} return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
                 ElseIf Form13.indicator1 = 3 Then
                     chart1 = "var fam = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.fast; });
         var som = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.slow; });
@@ -794,9 +794,9 @@ Module functions
 		var start = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
         var end = d3.max(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
 		if (start > 33) {
-		macdData = techan.indicator.macd()(data.slice(start-33,end));}	
+		macdData = techan.indicator.macd()(data.slice(start-33,end+2));}	
 		else {
-		macdData = techan.indicator.macd()(data.slice(0,end));}	
+		macdData = techan.indicator.macd()(data.slice(0,end+2));}	
 		y1.domain([Math.min(d3.min(macdData, function (d) { return d.macd; }), d3.min(macdData, function (d) { return d.signal; }), d3.min(macdData, function (d) { return d.difference; })), Math.max(d3.max(macdData, function (d) { return d.macd; }), d3.max(macdData, function (d) { return d.signal; }), d3.max(macdData, function (d) { return d.difference; })) ]);
 		svg.selectAll('g.macd').datum(macdData).attr('clip-path', 'url(#clip1)').call(macd);
         indicatorvalue = macdData[macdData.length-1].macd.toFixed(2);"
@@ -1178,11 +1178,11 @@ Module functions
                     Dim brushstart As Object
                     Dim brushdomain As Object
                     If Form13.pdata = "Daily" Then
-                        brushstart = 0.92
-                        brushdomain = 1.08
+                        brushstart = "0.92"
+                        brushdomain = "1.08"
                     Else
-                        brushstart = 0.997
-                        brushdomain = 1.003
+                        brushstart = "0.997"
+                        brushdomain = "1.003"
                     End If
                     brushretp = "
         var ichimokuData = ichimokuIndicator(data);  
@@ -1242,7 +1242,7 @@ Module functions
         }).sort(function(a, b) { return d3.ascending(accessorx.d(a), accessorx.d(b)); });       
          var myData = techan.indicator.rsi()(rsidata);
 "
-                    getdata1 = "return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
+                    getdata1 = "if (i < 14) {return date;} return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
                 ElseIf Form13.indicator1 = 3 Then
                     ' This branch also draws the zero line and momentum arrows. Those read
                     ' d.franklin, d.zero and d.zeroup, not the fast and slow fields shown in the
@@ -1273,8 +1273,8 @@ Module functions
         var stomax = [fam,som];
         y1.domain([d3.min(stomin), d3.max(stomax)]);
         indicator1.attr('d', valueline1(data));      
-        zeroline(data);   
-        momentumarrows(data); 
+        //zeroline(data);   
+        //momentumarrows(data); 
         //indicator11.attr('d', valueline11(data));"
                         getdata1 = "return (date + ' Line1: ' + data[i].Custom1 + ' Line2: ' + data[i].Custom2);"
                     End If
@@ -1303,9 +1303,9 @@ Module functions
 		var start = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
         var end = d3.max(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
 		if (start > 33) {
-		macdData = techan.indicator.macd()(data.slice(start-33,end));}	
+		macdData = techan.indicator.macd()(data.slice(start-33,end+2));}	
 		else {
-		macdData = techan.indicator.macd()(data.slice(0,end));}	
+		macdData = techan.indicator.macd()(data.slice(0,end+2));}	
 		y1.domain([Math.min(d3.min(macdData, function (d) { return d.macd; }), d3.min(macdData, function (d) { return d.signal; }), d3.min(macdData, function (d) { return d.difference; })), Math.max(d3.max(macdData, function (d) { return d.macd; }), d3.max(macdData, function (d) { return d.signal; }), d3.max(macdData, function (d) { return d.difference; })) ]);
 		svg.selectAll('g.macd').datum(macdData).attr('clip-path', 'url(#clip1)').call(macd);
         indicatorvalue1 = macdData[macdData.length-1].macd.toFixed(2);"
@@ -1399,7 +1399,7 @@ Module functions
         }).sort(function(a, b) { return d3.ascending(accessorx.d(a), accessorx.d(b)); });       
          var myData = techan.indicator.rsi()(rsidata);
 "
-                    getdata0 = "return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
+                    getdata0 = "if (i < 14) {return date;} return (date + ' RSI(14): ' + myData[i-14].rsi.toFixed(2));"
                 ElseIf Form13.indicator2 = 3 Then
                     chart0 = "var fam = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.fast; });
         var som = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.slow; });
@@ -1454,9 +1454,9 @@ Module functions
 		var start = d3.min(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
         var end = d3.max(data.slice.apply(data, x.zoomable().domain()), function (d) { return d.id; });
 		if (start > 33) {
-		macdData = techan.indicator.macd()(data.slice(start-33,end));}	
+		macdData = techan.indicator.macd()(data.slice(start-33,end+2));}	
 		else {
-		macdData = techan.indicator.macd()(data.slice(0,end));}	
+		macdData = techan.indicator.macd()(data.slice(0,end+2));}	
 		y0.domain([Math.min(d3.min(macdData, function (d) { return d.macd; }), d3.min(macdData, function (d) { return d.signal; }), d3.min(macdData, function (d) { return d.difference; })), Math.max(d3.max(macdData, function (d) { return d.macd; }), d3.max(macdData, function (d) { return d.signal; }), d3.max(macdData, function (d) { return d.difference; })) ]);
 		svg.selectAll('g.macd').datum(macdData).attr('clip-path', 'url(#clip0)').call(macd);
         indicatorvalue0 = macdData[macdData.length-1].macd.toFixed(2);"
