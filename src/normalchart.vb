@@ -144,7 +144,7 @@ Module normalchart
                         If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim nodes3 As XmlNodeList = doc.GetElementsByTagName("high")
@@ -152,7 +152,7 @@ Module normalchart
                         If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim nodes4 As XmlNodeList = doc.GetElementsByTagName("low")
@@ -160,12 +160,12 @@ Module normalchart
                         If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim nodes5 As XmlNodeList = doc.GetElementsByTagName("volume")
                     For Each node As XmlNode In nodes5
-                        If node.InnerText IsNot Nothing Then
+                        If node.InnerText <> "" Then
                         volList.Add(node.InnerText)
                     Else
                         volList.Add(0)
@@ -204,6 +204,7 @@ Module normalchart
                     loaddata = httpStatusCode
                 End If
         Catch ex As Exception
+            If httpWebResponse IsNot Nothing Then httpWebResponse.Close()
             loaddata = 0
         End Try
     End Function
@@ -246,6 +247,7 @@ Module normalchart
                     If period = "4d" Then rangetp = 4
                     vald = seekStart(stock, realdir, rangetp)
                     If vald = 0 Then
+                        metaStock.CloseDirectory()
                         errorcall = 1
                         metaday = 0
                     Else
@@ -295,6 +297,10 @@ Module normalchart
                 End If
             End If
         Catch ex As Exception
+            Try
+                metaStock.CloseDirectory()
+            Catch ex2 As Exception
+            End Try
             errorcall = 1
             metaday = 0
         End Try
@@ -356,6 +362,11 @@ Module normalchart
             Loop
         Catch ex As Exception
 
+        Finally
+            Try
+                metaStock.CloseDirectory()
+            Catch ex2 As Exception
+            End Try
         End Try
     End Function
 
@@ -432,6 +443,10 @@ Module normalchart
             End If
 
         Catch ex As Exception
+            Try
+                metaStock.CloseDirectory()
+            Catch ex2 As Exception
+            End Try
             errorcall = 1
             metadaily = 0
         End Try
@@ -606,6 +621,12 @@ Module normalchart
 
     End Function
 
+    Private Function seriesname(ByVal sym As String) As String
+        Dim headerlen As Integer = sym.IndexOf(".")
+        If headerlen > 0 Then sym = sym.Remove(headerlen)
+        Return sym.Replace(" ", "").Replace("&", "").Replace(".", "").Replace("^", "")
+    End Function
+
     ''' <summary>
     ''' Keeps one point out of every period: the last point of each group. Example with 12 points
     ''' and period 5: indices 4 and 9 are kept, then the last group shrinks to 2 and index 11 is
@@ -661,7 +682,7 @@ Module normalchart
                 newdateList.Add(dateList(gap))
                 itd = dateList(gap)
                 Dim noday As String() = itd.Split(New Char() {"-"c})
-                Dim date3 As Date = noday(2) & "-" & noday(1) & "-" & noday(0)
+                Dim date3 As String = noday(2) & "-" & noday(1) & "-" & noday(0)
                 newd3dateList.Add(date3)
                 newtimeList.Add(timeList(gap))
                 newcloseList.Add(closeList(gap))
@@ -750,10 +771,9 @@ Module normalchart
 
                 End If
 
-                ' The symbol is used as a case-insensitive regular expression pattern, so
-                ' characters such as "." or "^" keep their regex meaning. Any match in the
-                ' existing text skips appending.
-                Dim m As Match = Regex.Match(ndata, currentsymbol, RegexOptions.IgnoreCase)
+                ' The shortened symbol is matched, case-insensitively, against the symbol fields
+                ' already in the text. Any match skips appending.
+                Dim m As Match = Regex.Match(ndata, "symbol:'" & Regex.Escape(seriesname(currentsymbol)) & "'", RegexOptions.IgnoreCase)
                 If m.Success Then
                     GetJsonString = ndata
                 Else
@@ -866,7 +886,7 @@ Module normalchart
                     timeList.Clear()
                     currentsymbol = item
                     Try
-                        httpWebRequest2 = CType(httpWebRequest.Create("https://partner-query.finance.yahoo.com/v7/finance/spark?symbols=" & item & "&range=" & period & "&interval=" & interval & "&indicators=close&includeTimestamps=false&includePrePost=false&corsDomain=finance.yahoo.com"), HttpWebRequest)
+                        httpWebRequest2 = CType(httpWebRequest.Create("https://partner-query.finance.yahoo.com/v7/finance/spark?symbols=" & Uri.EscapeDataString(CStr(item)) & "&range=" & period & "&interval=" & interval & "&indicators=close&includeTimestamps=false&includePrePost=false&corsDomain=finance.yahoo.com"), HttpWebRequest)
                         httpWebRequest2.CookieContainer = cookiejar
                         httpWebRequest2.UserAgent = "Mozilla/5.0 (Windows NT 5.1; rv:2.0.1) Gecko/20100101 Firefox/4.0.1"
                         httpWebRequest2.Accept = "*/*"
@@ -878,7 +898,7 @@ Module normalchart
 
                         Catch ex As Exception
                             httpWebRequest2.Abort()
-                            httpWebRequest2 = CType(httpWebRequest.Create("https://query1.finance.yahoo.com/v7/finance/spark?symbols=" & item & "&range=" & period & "&interval=" & interval & "&indicators=close&includeTimestamps=false&includePrePost=false&corsDomain=finance.yahoo.com&.tsrc=finance"), HttpWebRequest)
+                            httpWebRequest2 = CType(httpWebRequest.Create("https://query1.finance.yahoo.com/v7/finance/spark?symbols=" & Uri.EscapeDataString(CStr(item)) & "&range=" & period & "&interval=" & interval & "&indicators=close&includeTimestamps=false&includePrePost=false&corsDomain=finance.yahoo.com&.tsrc=finance"), HttpWebRequest)
                             httpWebRequest2.CookieContainer = cookiejar
                             httpWebRequest2.UserAgent = "Mozilla/5.0 (Windows NT 5.1; rv:2.0.1) Gecko/20100101 Firefox/4.0.1"
                             httpWebRequest2.Accept = "*/*"
@@ -951,7 +971,8 @@ Module normalchart
                             getJson = GetJsonString(2)
                         End If
                     Catch ex As Exception
-
+                        If httpWebResponse2 IsNot Nothing Then httpWebResponse2.Close()
+                        If httpWebRequest2 IsNot Nothing Then httpWebRequest2.Abort()
                     End Try
                 Next
                 peerCompare = getJson
@@ -1111,7 +1132,7 @@ Module normalchart
                     End If
                 End If
                 ' Matches against the previous ndata, before it is reset below.
-                Dim m As Match = Regex.Match(ndata, currentsymbol, RegexOptions.IgnoreCase)
+                Dim m As Match = Regex.Match(ndata, "symbol:'" & Regex.Escape(currentsymbol) & "'", RegexOptions.IgnoreCase)
                 If m.Success Then
                     GetNormalString = ""
                 Else
