@@ -127,14 +127,13 @@ Module splitchart1
                     End If
                 Next
                 ' datel holds the open elements. Closes are all loaded before this point, so a
-                ' missing open, high or low takes the final close of the series, not the close of
-                ' its own bar.
+                ' missing open, high or low takes the close of its own bar.
                 Dim datel As XmlNodeList = yxml.GetElementsByTagName("open")
                 For Each nodex As XmlNode In datel
                     If IsNumeric(nodex.InnerText) Then
                         openList.Add(nodex.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim openl As XmlNodeList = yxml.GetElementsByTagName("high")
@@ -142,7 +141,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         highList.Add(nodex.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim highl As XmlNodeList = yxml.GetElementsByTagName("low")
@@ -150,12 +149,12 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         lowList.Add(nodex.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim lowl As XmlNodeList = yxml.GetElementsByTagName("volume")
                 For Each nodex As XmlNode In lowl
-                    If nodex.InnerText IsNot Nothing Then
+                    If nodex.InnerText <> "" Then
                         volList.Add(nodex.InnerText)
                     Else
                         volList.Add(0)
@@ -757,7 +756,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         openList.Add(nodex.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim openl As XmlNodeList = yxml.GetElementsByTagName("unadjhigh")
@@ -765,7 +764,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         highList.Add(nodex.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim highl As XmlNodeList = yxml.GetElementsByTagName("unadjlow")
@@ -773,7 +772,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         lowList.Add(nodex.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim volumel As XmlNodeList = yxml.GetElementsByTagName("timestamp")
@@ -925,7 +924,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         openList.Add(nodex.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim openl As XmlNodeList = yxml.GetElementsByTagName("high")
@@ -933,7 +932,7 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         highList.Add(nodex.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim highl As XmlNodeList = yxml.GetElementsByTagName("low")
@@ -941,12 +940,12 @@ Module splitchart1
                     If IsNumeric(nodex.InnerText) Then
                         lowList.Add(nodex.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim lowl As XmlNodeList = yxml.GetElementsByTagName("volume")
                 For Each nodex As XmlNode In lowl
-                    If nodex.InnerText IsNot Nothing Then
+                    If nodex.InnerText <> "" Then
                         volList.Add(nodex.InnerText)
                     Else
                         volList.Add(0)

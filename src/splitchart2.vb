@@ -135,7 +135,7 @@ Module splitchart2
                     If IsNumeric(open.InnerText) Then
                         openList.Add(open.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim highnodes As XmlNodeList = doc.GetElementsByTagName("high")
@@ -143,7 +143,7 @@ Module splitchart2
                     If IsNumeric(high.InnerText) Then
                         highList.Add(high.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim lownodes As XmlNodeList = doc.GetElementsByTagName("low")
@@ -151,12 +151,12 @@ Module splitchart2
                     If IsNumeric(low.InnerText) Then
                         lowList.Add(low.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim volnodes As XmlNodeList = doc.GetElementsByTagName("volume")
                 For Each vol As XmlNode In volnodes
-                    If vol.InnerText IsNot Nothing Then
+                    If vol.InnerText <> "" Then
                         volList.Add(vol.InnerText)
                     Else
                         volList.Add(0)
@@ -732,7 +732,7 @@ Module splitchart2
                     If IsNumeric(open.InnerText) Then
                         openList.Add(open.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim highnodes As XmlNodeList = doc.GetElementsByTagName("unadjhigh")
@@ -740,7 +740,7 @@ Module splitchart2
                     If IsNumeric(high.InnerText) Then
                         highList.Add(high.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim lownodes As XmlNodeList = doc.GetElementsByTagName("unadjlow")
@@ -748,7 +748,7 @@ Module splitchart2
                     If IsNumeric(low.InnerText) Then
                         lowList.Add(low.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim timestampes As XmlNodeList = doc.GetElementsByTagName("timestamp")
@@ -916,7 +916,7 @@ Module splitchart2
                     If IsNumeric(open.InnerText) Then
                         openList.Add(open.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim highnodes As XmlNodeList = doc.GetElementsByTagName("high")
@@ -925,7 +925,7 @@ Module splitchart2
                     If IsNumeric(high.InnerText) Then
                         highList.Add(high.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim lownodes As XmlNodeList = doc.GetElementsByTagName("low")
@@ -933,12 +933,12 @@ Module splitchart2
                     If IsNumeric(low.InnerText) Then
                         lowList.Add(low.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim volnodes As XmlNodeList = doc.GetElementsByTagName("volume")
                 For Each vol As XmlNode In volnodes
-                    If vol.InnerText IsNot Nothing Then
+                    If vol.InnerText <> "" Then
                         volList.Add(vol.InnerText)
                     Else
                         volList.Add(0)

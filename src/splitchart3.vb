@@ -143,15 +143,14 @@ Module splitchart3
                         End If
                     Next
 
-                    ' Closes must load first. A non-numeric open, high or low takes the last
-                    ' element of closeList, which is complete by now, so the fill is the final
-                    ' close of the series.
+                    ' Closes must load first. A non-numeric open, high or low takes the close of
+                    ' its own bar from closeList, which is complete by now.
                     Dim openlistX As XmlNodeList = doc.GetElementsByTagName("open")
                     For Each node As XmlNode In openlistX
                         If IsNumeric(node.InnerText) Then
                             openList.Add(node.InnerText)
                         Else
-                            openList.Add(closeList.Item(closeList.Count - 1))
+                            openList.Add(closeList.Item(openList.Count))
                         End If
                     Next
 
@@ -160,7 +159,7 @@ Module splitchart3
                         If IsNumeric(node.InnerText) Then
                             highList.Add(node.InnerText)
                         Else
-                            highList.Add(closeList.Item(closeList.Count - 1))
+                            highList.Add(closeList.Item(highList.Count))
                         End If
                     Next
 
@@ -169,13 +168,13 @@ Module splitchart3
                         If IsNumeric(node.InnerText) Then
                             lowList.Add(node.InnerText)
                         Else
-                            lowList.Add(closeList.Item(closeList.Count - 1))
+                            lowList.Add(closeList.Item(lowList.Count))
                         End If
                     Next
 
                     Dim volumelistx As XmlNodeList = doc.GetElementsByTagName("volume")
                     For Each node As XmlNode In volumelistx
-                        If Not node.InnerText Is Nothing Then
+                        If node.InnerText <> "" Then
                             volList.Add(node.InnerText)
                         Else
                             volList.Add(0)
@@ -797,7 +796,7 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList.Item(closeList.Count - 1))
+                        openList.Add(closeList.Item(openList.Count))
                     End If
                 Next
 
@@ -806,7 +805,7 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList.Item(closeList.Count - 1))
+                        highList.Add(closeList.Item(highList.Count))
                     End If
                 Next
 
@@ -815,7 +814,7 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList.Item(closeList.Count - 1))
+                        lowList.Add(closeList.Item(lowList.Count))
                     End If
                 Next
 
@@ -989,7 +988,7 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList.Item(closeList.Count - 1))
+                        openList.Add(closeList.Item(openList.Count))
                     End If
                 Next
 
@@ -998,7 +997,7 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList.Item(closeList.Count - 1))
+                        highList.Add(closeList.Item(highList.Count))
                     End If
                 Next
 
@@ -1007,13 +1006,13 @@ Module splitchart3
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList.Item(closeList.Count - 1))
+                        lowList.Add(closeList.Item(lowList.Count))
                     End If
                 Next
 
                 Dim volumelistx As XmlNodeList = doc.GetElementsByTagName("volume")
                 For Each node As XmlNode In volumelistx
-                    If Not node.InnerText Is Nothing Then
+                    If node.InnerText <> "" Then
                         volList.Add(node.InnerText)
                     Else
                         volList.Add(0)

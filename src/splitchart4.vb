@@ -125,7 +125,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim high = hi.GetElementsByTagName("high")
@@ -133,7 +133,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim low = hi.GetElementsByTagName("low")
@@ -141,12 +141,12 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim vol = hi.GetElementsByTagName("volume")
                 For Each node As XmlNode In vol
-                    If node.InnerText IsNot Nothing Then
+                    If node.InnerText <> "" Then
                         volList.Add(node.InnerText)
                     Else
                         volList.Add(0)
@@ -657,7 +657,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim high = hi.GetElementsByTagName("unadjhigh")
@@ -665,7 +665,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim low = hi.GetElementsByTagName("unadjlow")
@@ -673,7 +673,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim unix = hi.GetElementsByTagName("timestamp")
@@ -809,7 +809,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         openList.Add(node.InnerText)
                     Else
-                        openList.Add(closeList(closeList.Count - 1))
+                        openList.Add(closeList(openList.Count))
                     End If
                 Next
                 Dim high = hi.GetElementsByTagName("high")
@@ -817,7 +817,7 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         highList.Add(node.InnerText)
                     Else
-                        highList.Add(closeList(closeList.Count - 1))
+                        highList.Add(closeList(highList.Count))
                     End If
                 Next
                 Dim low = hi.GetElementsByTagName("low")
@@ -825,12 +825,12 @@ Module splitchart4
                     If IsNumeric(node.InnerText) Then
                         lowList.Add(node.InnerText)
                     Else
-                        lowList.Add(closeList(closeList.Count - 1))
+                        lowList.Add(closeList(lowList.Count))
                     End If
                 Next
                 Dim vol = hi.GetElementsByTagName("volume")
                 For Each node As XmlNode In vol
-                    If node.InnerText IsNot Nothing Then
+                    If node.InnerText <> "" Then
                         volList.Add(node.InnerText)
                     Else
                         volList.Add(0)
