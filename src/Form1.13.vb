@@ -113,7 +113,7 @@ Partial Public Class Form1
                             Exit Sub
                         End If
                         Dim regexcheck1 As New Regex("[^/,\.0-9]")
-                        Dim match = regexcheck1.Match(sellquantity, 1)
+                        Dim match = regexcheck1.Match(sellquantity)
                         If match.Success = True Then
                             MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                             ToolStripProgressBar2.Value = 100

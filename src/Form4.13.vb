@@ -39,7 +39,7 @@ Partial Public Class Form4
                     Exit Sub
                 End If
                 Dim r As New Regex("[^/,\.0-9]")
-                Dim bq As Match = r.Match(ss, 1)
+                Dim bq As Match = r.Match(ss)
                 If bq.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                     ' Retrying calls this handler again, which reloads the file and refills the
@@ -159,7 +159,7 @@ Partial Public Class Form4
                     Exit Sub
                 End If
                 Dim r As New Regex("[^/,\.0-9]")
-                Dim bq As Match = r.Match(ss, 1)
+                Dim bq As Match = r.Match(ss)
                 If bq.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format and price should be a decimal number.")
                     AddToWatchlistToolStripMenuItem_Click(Me, e)
