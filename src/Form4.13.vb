@@ -154,7 +154,7 @@ Partial Public Class Form4
                 Dim ss As String
                 ' CStr formats the date with the current culture, so the suggested date is not
                 ' always in MM/dd/yyyy order.
-                ss = InputBox("Enter the purchase date in MM/dd/yyyy format and purchase price separated by commas", "Add " + currentname + " to watchlist", CStr(actualDate) & "," & actualPrice)
+                ss = InputBox("Enter the purchase date in MM/dd/yyyy format and purchase price separated by commas", "Add " + currentname + " to watchlist", actualDate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & actualPrice)
                 If ss = "" Then
                     Exit Sub
                 End If
@@ -208,6 +208,8 @@ Partial Public Class Form4
                 watchname.Add(node1.Item("name").InnerText)
             Next
         Catch
+            If currentsymbol IsNot Nothing Then currentsymbol = currentsymbol.Replace("&amp;", "&")
+            If currentname IsNot Nothing Then currentname = currentname.Replace("&amp;", "&")
             MsgBox("Unable to add this stock to watchlist! The data is likely corrupted", MsgBoxStyle.Critical)
         End Try
     End Sub
