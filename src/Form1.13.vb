@@ -141,6 +141,13 @@ Partial Public Class Form1
                             DataGridView1.Enabled = True
                             Exit Sub
                         End If
+                        If IsNumeric(values(2)) = False Then
+                            MsgBox("Invalid input. The quantity should be an integer.")
+                            ToolStripProgressBar2.Value = 100
+                            ToolStripProgressBar2.Visible = False
+                            DataGridView1.Enabled = True
+                            Exit Sub
+                        End If
                         symbol = symbol.Replace("&", "&amp;")
                         ' An unescaped & would make the fragment's InnerXml fail to parse.
                         purchasename = purchasename.Replace("&", "&amp;")
@@ -237,8 +244,8 @@ Partial Public Class Form1
 
                     Next
                     ' The count checked here is the one taken before this deletion. The in-memory
-                    ' lists are rebuilt only when it exceeded one.
-                    If buylist.Count > 1 Then
+                    ' lists are rebuilt when it held at least one entry.
+                    If buylist.Count > 0 Then
                         buylist.Clear()
                         buyname.Clear()
                         buydate.Clear()
