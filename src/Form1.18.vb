@@ -695,7 +695,7 @@ Partial Public Class Form1
 
                 Dim fs As Integer
                 ' Example: a 960-pixel-wide form on a 1920-pixel screen gives a font size of 7.
-                fs = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+                fs = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
                 Dim fx As New Font("Microsoft Sans Serif", fs, FontStyle.Bold)
                 If ss > 0 Then
                     Label3.Top = XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75

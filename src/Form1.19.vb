@@ -162,8 +162,9 @@ Partial Public Class Form1
 
 
                 ' Scales the overlay font with the form's share of screen width, truncated by Int;
-                ' a 960 wide form on a 1920 screen gives 7. Font needs a size above zero.
-                cm = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+                ' a 960 wide form on a 1920 screen gives 7. Font needs a size above zero, so it is
+                ' kept at 1 or more.
+                cm = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
                 Dim intfont As New Font("Microsoft Sans Serif", cm, FontStyle.Bold)
 
                 ' Equal max and min volume means a flat volume line, so the text overlay replaces

@@ -326,9 +326,9 @@ Partial Public Class Form1
 
 
             ' The label font scales with form width over screen width, e.g. 960 / 1920 gives
-            ' Int(7) = 7 pt. A form narrower than 1/14 of the screen gives 0 pt, which Font
-            ' rejects, so the outer Catch handles it.
-            Dim newpt As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+            ' Int(7) = 7 pt. A form narrower than 1/14 of the screen would give 0 pt, which Font
+            ' rejects, so the size is kept at 1 or more.
+            Dim newpt As Integer = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
             Dim newfont As Font = New Font("Microsoft Sans Serif", newpt, FontStyle.Bold)
 
             If qq > 0 Then
