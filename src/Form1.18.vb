@@ -237,11 +237,11 @@ Partial Public Class Form1
                 Try
                     If timeinterval = 1 Then
                         If ti = 2 Then
-                            uselist.AddRange(wmalst.GetRange(nodintra, clslst.Count - nodintra - 1))
+                            uselist.AddRange(wmalst.GetRange(nodintra - cc, clslst.Count - nodintra))
                         ElseIf ti = 6 Then
-                            uselist.AddRange(macdlst.GetRange(nodintra, clslst.Count - nodintra - 1))
+                            uselist.AddRange(macdlst.GetRange(nodintra - cc, clslst.Count - nodintra))
                         ElseIf ti = 8 Then
-                            uselist.AddRange(roclst.GetRange(nodintra, clslst.Count - nodintra - 1))
+                            uselist.AddRange(roclst.GetRange(nodintra - cc, clslst.Count - nodintra))
                         End If
 
                     Else
@@ -301,11 +301,11 @@ Partial Public Class Form1
                         Dim dt As String
                         Dim min2, omin, oma, curmax As Object
                         ' Times are HMMSS or HHMMSS strings. Example: "102500" gives min2 = (10 -
-                        ' 9) * 3600 + 25 * 30 = 4350.
+                        ' 9) * 3600 + 25 * 60 = 5100.
                         If timelast.Length = 6 Then
-                            min2 = (CDbl(timelast.Substring(0, 2)) - 9) * 3600 + CDbl(timelast.Substring(2, 2)) * 30
+                            min2 = (CDbl(timelast.Substring(0, 2)) - 9) * 3600 + CDbl(timelast.Substring(2, 2)) * 60
                         Else
-                            min2 = (CDbl(timelast.Substring(0, 1)) - 9) * 3600 + CDbl(timelast.Substring(1, 2)) * 30
+                            min2 = (CDbl(timelast.Substring(0, 1)) - 9) * 3600 + CDbl(timelast.Substring(1, 2)) * 60
                         End If
                         ' Padding makes "93000" read as 09:30:00. lastdate must hold the year at
                         ' positions 0 to 3, the month at 5 to 6 and the day at 8 to 9.
@@ -337,12 +337,12 @@ Partial Public Class Form1
                                 min0 = CDbl(timelast.Substring(0, 2)) * 3600 + CDbl(timelast.Substring(2, 2)) * 30
                                 mi = timelast.Substring(0, 2)
                                 mn = timelast.Substring(2, 2)
-                                ts = (mi - 9) * 3600 + (mn - 15) * 30
+                                ts = (mi - 9) * 3600 + (mn - 15) * 60
                             Else
                                 min0 = CDbl(timelast.Substring(0, 1)) * 3600 + CDbl(timelast.Substring(1, 2)) * 30
                                 mi = timelast.Substring(0, 1)
                                 mn = timelast.Substring(1, 2)
-                                ts = (mi - 9) * 3600 + (mn - 15) * 30
+                                ts = (mi - 9) * 3600 + (mn - 15) * 60
                             End If
 
                             Dim mina As Object = DateTimeToUnixTimestamp(New DateTime(CType(lastdate.Substring(0, 4), Integer), CType(lastdate.Substring(5, 2), Integer), CType(lastdate.Substring(8, 2), Integer), CType(mi, Integer), CType(mn, Integer), CType("00", Integer)).ToString)
@@ -390,7 +390,7 @@ Partial Public Class Form1
                                 End If
                             ElseIf ti = 6 Or ti = 8 Then
                                 .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.smManual
-                                .ScaleManualMax = 1.1 * uselist(uselist.Count - 1)
+                                .ScaleManualMax = uselist(uselist.Count - 1) + 0.1 * Math.Abs(uselist(uselist.Count - 1))
                                 .ScaleManualMin = uselist(0)
                             Else
                                 ' Other indicators build no uselist and so use an automatic scale.
