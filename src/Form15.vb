@@ -112,8 +112,8 @@ Public Class Form15
                 Form13.currentsymbol = name
             End If
             Form13.RefreshCSV()
-            ' RefreshCSV rewrites the file only when at least two rows parse.
-            If IO.File.ReadAllLines(file).Length < 3 Then
+            ' RefreshCSV rewrites the file only when at least one row parses.
+            If IO.File.ReadAllLines(file).Length < 2 Then
                 MsgBox("No rows of " & source & " could be read with these settings.", MsgBoxStyle.Exclamation, "Import CSV")
             Else
                 Me.Close()

@@ -138,6 +138,7 @@ Public Class Form2
             End While
             FileClose(1)
         Catch ex As Exception
+            FileClose(1)
             MsgBox("Unable to open file stock.txt. Possibly some error in the list.")
         End Try
     End Function
@@ -203,6 +204,7 @@ Public Class Form2
                 Form13.Refresh()
             End If
         Catch ex As Exception
+            FileClose(1)
             MsgBox("Unable to open file stock.txt. Possibly some error in the list.")
             Me.Close()
         End Try
@@ -482,6 +484,7 @@ Public Class Form2
             DataGridView2.ClearSelection()
 
         Catch ex As Exception
+            FileClose(1)
             MsgBox("Unable to open file stock.txt. Possibly some error in the list.")
         End Try
 

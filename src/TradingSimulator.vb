@@ -7,6 +7,9 @@ Imports XYChartNet
 ''' the avgclose buffer and the result levels. Calls are not independent, so runs must not overlap.
 ''' </summary>
 Module TradingSimulator
+    ' One generator for every simulated step; generators made within the same clock tick share
+    ' a seed and pick the same steps.
+    Dim prcRnd As New Random
     Dim wmalist As New ArrayList
     Dim wmaema As New ArrayList
     Dim frankema As New ArrayList
@@ -547,7 +550,7 @@ Module TradingSimulator
                 lossclose = 0.01
                 Exit Function
             End If
-            Dim prc As New Random
+            Dim prc As Random = prcRnd
             Dim lastdata = smalllist.Count - 1
             Dim randpercent() = {"-0.25", "-0.15", "-0.05", "0.15", "0.25", "0.35", "0.45", "0.55", "0.65", "0.75", "0.85", "0.95"}
             Dim lastdiffval = franklin(ichart.countlist(0) - 1)
@@ -712,7 +715,7 @@ Module TradingSimulator
             ' simulation.
             Dim lastdiffval = franklin(ichart.countlist(0) - 1)
             Dim lastdiffval2 = franklin(ichart.countlist(0) - 2)
-            Dim prc As New Random
+            Dim prc As Random = prcRnd
             Dim lastdata = smalllist.Count - 1
             Dim randpercent() = {"-0.05", "-0.04", "-0.02", "0.06", "0.08", "0.12", "0.14", "0.16", "0.18", "0.2", "0.22"}
             Dim randpercent1() = {"-0.05", "-0.03", "-0.02", "0.05", "0.07", "0.09", "0.1", "0.11", "0.12", "0.14", "0.16"}
