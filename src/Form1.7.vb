@@ -261,7 +261,6 @@ Partial Public Class Form1
         Dim n As Integer = 0
         Try
             e.DrawBackground()
-            Dim m As Text.RegularExpressions.Match
             Dim myBrush As Brush = System.Drawing.SystemBrushes.ControlText
             ' This is read before the Count check, so an index past the end of selllist throws and
             ' the item is not drawn.
@@ -272,10 +271,8 @@ Partial Public Class Form1
             Else
                 If selllist.Count > 0 Then
                     For Each p In portsymbol
-                        ' The sell symbol is used as a case-insensitive regex pattern. Any held
-                        ' symbol that contains it counts as a match.
-                        m = System.Text.RegularExpressions.Regex.Match(p, matchString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        If m.Success Then
+                        ' The sell symbol must equal the held symbol, compared case-insensitively.
+                        If String.Equals(CStr(p), matchString, StringComparison.OrdinalIgnoreCase) Then
                             Try
                                 Dim i As Integer = 0
                                 For i = 0 To 100
@@ -290,8 +287,7 @@ Partial Public Class Form1
                         End If
                     Next
                     For Each w In watchsymbol
-                        m = System.Text.RegularExpressions.Regex.Match(w, matchString, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                        If m.Success Then
+                        If String.Equals(CStr(w), matchString, StringComparison.OrdinalIgnoreCase) Then
                             Try
                                 Dim i As Integer = 0
                                 For i = 0 To 100
