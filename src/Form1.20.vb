@@ -42,12 +42,11 @@ Partial Public Class Form1
 
             Call ProcessRSSItem(rssURL)
 
-            ' The first item is appended again at the end of all four lists, so they stay aligned
-            ' by index. An empty feed makes Item(0) throw here, and the catch shows the connection
-            ' message.
-            titlelist.Add(titlelist.Item(0))
-            linklist.Add(linklist.Item(0))
-            descrip.Add(descrip.Item(0))
+            ' An empty feed makes Item(0) throw here, and the catch shows the connection message.
+            ' Only the dates get the first item again, so a one-item feed keeps two dates.
+            Dim firsttitle As Object = titlelist.Item(0)
+            Dim firstlink As Object = linklist.Item(0)
+            Dim firstdescrip As Object = descrip.Item(0)
             newsdate.Add(newsdate.Item(0))
             ToolStripStatusLabel2.Text = ""
             ' The address box takes 45% of the toolbar width, for example 360 px of an 800 px

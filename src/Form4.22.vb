@@ -445,11 +445,11 @@ Partial Public Class Form4
             ProcessRSSItem(rssURL)
 
             ' This throws when the feed gave no titles, which sends an empty or failed feed to
-            ' the catch message. Otherwise the first entry is appended again at the end of all
-            ' four lists, so the grid shows it twice.
-            titlelist.Add(titlelist.Item(0))
-            linklist.Add(linklist.Item(0))
-            descrip.Add(descrip.Item(0))
+            ' the catch message. Only the dates get the first entry again, so a one-item feed
+            ' keeps two dates.
+            Dim firsttitle As Object = titlelist.Item(0)
+            Dim firstlink As Object = linklist.Item(0)
+            Dim firstdescrip As Object = descrip.Item(0)
             newsdate.Add(newsdate.Item(0))
 
             ToolStripStatusLabel2.Text = ""
