@@ -170,9 +170,9 @@ Partial Public Class Form1
     Private Sub WebBrowser1_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles WebBrowser1.ProgressChanged
         Try
             ' Maximum is set before Value so the new value fits the range. An out-of-range value
-            ' throws, and that update is skipped.
+            ' is clamped to the bar's range.
             ToolStripProgressBar2.Maximum = e.MaximumProgress
-            ToolStripProgressBar2.Value = e.CurrentProgress
+            ToolStripProgressBar2.Value = Math.Min(Math.Max(e.CurrentProgress, ToolStripProgressBar2.Minimum), ToolStripProgressBar2.Maximum)
             ' A progress of 0 hides the bar.
             If ToolStripProgressBar2.Value = 0 Then
                 ToolStripProgressBar2.Visible = False
@@ -206,10 +206,9 @@ Partial Public Class Form1
                 _navigationMutex.WaitOne(10000, False)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
 
-                _navigationMutex.ReleaseMutex()
             Catch ex As Exception
-
-
+            Finally
+                _navigationMutex.ReleaseMutex()
             End Try
 
         Catch ex As Exception
@@ -249,9 +248,9 @@ Partial Public Class Form1
                 _navigationMutex.WaitOne(10000, False)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
 
-                _navigationMutex.ReleaseMutex()
             Catch ex As Exception
-
+            Finally
+                _navigationMutex.ReleaseMutex()
             End Try
 
         Catch ex As Exception
