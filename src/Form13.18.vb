@@ -358,7 +358,7 @@ Partial Public Class Form13
             ' 1080-pixel screen and 4 trades, line = 5 and Int((1080 - 110) / 22) = 44, so 45
             ' blank rows are added.
             If line * 22 <= Windows.Forms.Screen.PrimaryScreen.Bounds.Height Then
-                totalrows = Int((Windows.Forms.Screen.PrimaryScreen.Bounds.Height - (line * 22)) / 22)
+                totalrows = Math.Max(2, Int((Windows.Forms.Screen.PrimaryScreen.Bounds.Height - (line * 22)) / 22))
             Else
                 totalrows = 15
             End If
