@@ -85,6 +85,12 @@ Public Class Form1Tests
                 f.TableToolStripMenuItem2.PerformClick()
                 Dim rows = f.DataGridView1.Rows
                 Assert.Equal({"Total P/L", "150", "ROI", "10%"}, {rows(2).Cells(9).Value, rows(2).Cells(10).Value, rows(3).Cells(9).Value, rows(3).Cells(10).Value})
+                ' Trades that nearly fill the screen still leave room for the two total rows.
+                Dim trades = Screen.PrimaryScreen.Bounds.Height \ 22 - 1
+                Dim trade = XDocument.Load("tradebook.xml").Root.Elements.Last
+                File.WriteAllText("tradebook.xml", New XElement("tradebook", Enumerable.Repeat(trade, trades)).ToString)
+                Assert.Equal(0, LocalDatabaseTests.AnswerOk(Sub() f.TableToolStripMenuItem2.PerformClick()))
+                Assert.Equal({"Total P/L", CStr(150 * trades), "ROI", "10%"}, {rows(trades + 1).Cells(9).Value, rows(trades + 1).Cells(10).Value, rows(trades + 2).Cells(9).Value, rows(trades + 2).Cells(10).Value})
             End Using
         Finally
             File.WriteAllText("portfolio.xml", portfolio)

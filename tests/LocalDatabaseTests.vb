@@ -96,6 +96,13 @@ Public Class LocalDatabaseTests
                 Assert.Equal({"Total P/L", "Total Investment", "Current Value", "ROI"}, {1, 2, 3, 4}.Select(Function(i) rows(i).Cells(9).Value))
                 Assert.Equal({rows(0).Cells(10).Value, "1000", CStr(1000 + rows(0).Cells(10).Value)}, {1, 2, 3}.Select(Function(i) rows(i).Cells(10).Value))
                 Assert.Equal("portfolio.xml", form.filename)
+                ' Holdings that nearly fill the screen still leave room for the four total rows.
+                Dim n = Screen.PrimaryScreen.Bounds.Height \ 22
+                File.WriteAllText("portfolio.xml", "<portfolio>" & String.Concat(Enumerable.Repeat(XDocument.Load("portfolio.xml").Root.Elements.First.ToString, n)) & "</portfolio>")
+                form.createlist()
+                Assert.Equal(0, AnswerOk(Sub() form.ToolStripButton27.PerformClick()))
+                Assert.Equal({"Total P/L", "Total Investment", "Current Value", "ROI"}, {n, n + 1, n + 2, n + 3}.Select(Function(i) rows(i).Cells(9).Value))
+                Assert.Equal(CStr(1000 * n), rows(n + 1).Cells(10).Value)
             End Using
         Finally
             File.WriteAllText("portfolio.xml", saved)
@@ -139,6 +146,9 @@ Public Class LocalDatabaseTests
             Dim main = OpenLocalForm4()
             click.Invoke(main.LinkLabel1, {EventArgs.Empty})
             Assert.True(main.LinkLabel4.Visible)
+            ' The live chart plots the last day's 75 bars, from 09:15.
+            Assert.Equal(0, AnswerOk(Sub() main.plotlive()))
+            Assert.Equal({75, New Date(2024, 12, 31, 9, 15, 0).ToOADate}, {main.XyChartNETCtl.Profile(0).NumSamples, main.XyChartNETCtl.ChartData(0, 0)})
             click.Invoke(main.LinkLabel4, {EventArgs.Empty})
             main.SplitSearch("TCS", 2)
             main.SplitSearch("INFY", 3)

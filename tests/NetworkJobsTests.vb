@@ -44,7 +44,7 @@ Public Class NetworkJobsTests
             chart.Show()
             chart.ToolStripButton18.PerformClick()
             Dim shown = chart.DataGridView2.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)).ToArray
-            Assert.Equal(feed, shown.Take(feed.Length))
+            Assert.Equal(feed, shown)
 
             WaitFor(chart)
             chart.ListBox1.SelectedIndex = 1
@@ -119,6 +119,24 @@ Public Class NetworkJobsTests
             WaitFor(chart)
             Assert.Equal(LorveRio.ichart.countlist(0) - 80, chart.totalrecords)
             Assert.InRange(chart.totalrecords, 70, 200)
+        Finally
+            Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>EMA ticked with Bollinger Bands, which comes after it in the list, charts the Bollinger Bands.</summary>
+    <Fact>
+    Public Sub Form13ChartsBollingerBandsBesideTheEma()
+        Dim chart = OpenChart(1)
+        Try
+            chart.CheckedListBox1.SetItemChecked(0, False)
+            chart.CheckedListBox1.SetItemChecked(13, True)
+            LocalDatabaseTests.AnswerOk(Sub() chart.CheckedListBox1.SelectedIndex = 13, "12,26")
+            WaitFor(chart)
+            chart.CheckedListBox1.SetItemChecked(15, True)
+            chart.CheckedListBox1.SelectedIndex = 15
+            WaitFor(chart)
+            Assert.Equal(16, chart.indicator1)
         Finally
             Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
         End Try
