@@ -514,42 +514,46 @@ Partial Public Class Form1
 
                     tnode = linklst.Item(i).SelectSingleNode("title")
 
-                    If Not tnode.Equals(Nothing) = True Then
+                    If tnode IsNot Nothing Then
                         title = tnode.InnerText
                         titlelist.Add(title)
                     Else
                         title = ""
+                        titlelist.Add(title)
                     End If
 
                     tnode = linklst.Item(i).SelectSingleNode("link")
 
-                    If Not tnode.Equals(Nothing) = True Then
+                    If tnode IsNot Nothing Then
                         link = tnode.InnerText
                         linklist.Add(link)
                     Else
                         link = ""
+                        linklist.Add(link)
                     End If
 
                     tnode = linklst.Item(i).SelectSingleNode("description")
 
-                    If Not tnode.Equals(Nothing) = True Then
+                    If tnode IsNot Nothing Then
                         descr = tnode.InnerText
                         descrip.Add(descr)
                     Else
                         descr = ""
+                        descrip.Add(descr)
                     End If
 
 
                     tnode = linklst.Item(i).SelectSingleNode("pubDate")
 
-                    If Not tnode.Equals(Nothing) = True Then
+                    If tnode IsNot Nothing Then
                         ' pubDate goes through an implicit Date conversion; text that will not
                         ' convert raises and ends the loop in the Catch, keeping items added so
                         ' far.
                         pdate = tnode.InnerText
                         newsdate.Add(pdate)
                     Else
-                        pdate = ""
+                        pdate = Now.Date
+                        newsdate.Add(pdate)
                     End If
 
                     ToolStripProgressBar2.Value = 100

@@ -272,14 +272,14 @@ Partial Public Class Form4
                 Dim dt As DateTime
                 For i As Integer = 0 To nodes.Count - 1
                     Dim A As System.Xml.XmlNode = nodes.Item(i).SelectSingleNode("title")
-                    ' Each list gets an entry only when the item has that element, so an item
-                    ' missing one puts the lists out of step. Everything downstream pairs them
-                    ' by index.
+                    ' Each list gets an entry for every item, empty (today for the date) when the
+                    ' item lacks that element, because everything downstream pairs them by index.
                     If A IsNot Nothing Then
                         tstr = A.InnerText 'the real value :)
                         titlelist.Add(tstr)
                     Else
                         tstr = ""
+                        titlelist.Add(tstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("link")
                     If A IsNot Nothing Then
@@ -287,6 +287,7 @@ Partial Public Class Form4
                         linklist.Add(lstr)
                     Else
                         lstr = ""
+                        linklist.Add(lstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("description")
                     If A IsNot Nothing Then
@@ -294,6 +295,7 @@ Partial Public Class Form4
                         descrip.Add(dstr)
                     Else
                         dstr = ""
+                        descrip.Add(dstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("pubDate")
                     If A IsNot Nothing Then
@@ -302,7 +304,8 @@ Partial Public Class Form4
                         dt = A.InnerText 'the real value :)
                         newsdate.Add(dt)
                     Else
-                        dt = ""
+                        dt = Now.Date
+                        newsdate.Add(dt)
                     End If
                     ToolStripProgressBar2.Value = 100
                     ToolStripProgressBar2.Visible = False
