@@ -151,6 +151,8 @@ Partial Public Class Form1
         End If
     End Sub
 
+    Private addresssync As Boolean = False
+
     Private Sub WebBrowser1_DocumentTitleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WebBrowser1.DocumentTitleChanged
         Try
             Dim webpage As String
@@ -161,7 +163,9 @@ Partial Public Class Form1
             If Not ToolStripComboBox1.Items.Contains(webpage) Then
                 ToolStripComboBox1.Items.Add(webpage)
             End If
+            addresssync = True
             ToolStripComboBox1.SelectedItem = webpage
+            addresssync = False
         Catch ex As Exception
 
         End Try
@@ -187,7 +191,7 @@ Partial Public Class Form1
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
 
         Try
-            WebBrowser1.Stop()
+            If Not addresssync Then WebBrowser1.Stop()
             ' Back is enabled unless the first entry is selected, and forward unless the last is.
             If ToolStripComboBox1.SelectedIndex > 0 Then
                 ToolStripButton1.Enabled = True
@@ -200,6 +204,7 @@ Partial Public Class Form1
                 ToolStripButton2.Enabled = False
             End If
             WebBrowser1.ScriptErrorsSuppressed = True
+            If addresssync Then Exit Sub
             WebBrowser1.Stop()
 
             Try

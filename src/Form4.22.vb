@@ -555,6 +555,8 @@ Partial Public Class Form4
         End If
     End Sub
 
+    Private addresssync As Boolean = False
+
     Private Sub WebBrowser1_DocumentTitleChanged(sender As Object, e As EventArgs) Handles WebBrowser1.DocumentTitleChanged
         Try
             ' Each visited URL is kept once in the address combo. A document without a Url
@@ -563,7 +565,9 @@ Partial Public Class Form4
             If Not ToolStripComboBox1.Items.Contains(curUrl) Then
                 ToolStripComboBox1.Items.Add(curUrl)
             End If
+            addresssync = True
             ToolStripComboBox1.SelectedItem = curUrl
+            addresssync = False
         Catch ex As Exception
 
         End Try

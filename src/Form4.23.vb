@@ -33,7 +33,7 @@ Partial Public Class Form4
 
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         Try
-            WebBrowser1.Stop()
+            If Not addresssync Then WebBrowser1.Stop()
             ' Back is enabled only when an earlier item exists.
             If ToolStripComboBox1.SelectedIndex > 0 Then
                 ToolStripButton1.Enabled = True
@@ -51,6 +51,7 @@ Partial Public Class Form4
 
             ' Suppresses script error dialogs from the loaded page before navigating.
             WebBrowser1.ScriptErrorsSuppressed = True
+            If addresssync Then Exit Sub
             WebBrowser1.Stop()
             Try
                 ' Waits at most 10 seconds for the mutex, which is shared by every Form4. The
