@@ -113,7 +113,7 @@ Partial Public Class Form1
                             Exit Sub
                         End If
                         Dim regexcheck1 As New Regex("[^/,\.0-9]")
-                        Dim match = regexcheck1.Match(sellquantity, 1)
+                        Dim match = regexcheck1.Match(sellquantity)
                         If match.Success = True Then
                             MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                             ToolStripProgressBar2.Value = 100
@@ -136,6 +136,13 @@ Partial Public Class Form1
 
                         If IsDate(strFormattedDate) = False Then
                             MsgBox("The entered date is not valid. It should be in MM/dd/yyyy format")
+                            ToolStripProgressBar2.Value = 100
+                            ToolStripProgressBar2.Visible = False
+                            DataGridView1.Enabled = True
+                            Exit Sub
+                        End If
+                        If IsNumeric(values(2)) = False Then
+                            MsgBox("Invalid input. The quantity should be an integer.")
                             ToolStripProgressBar2.Value = 100
                             ToolStripProgressBar2.Visible = False
                             DataGridView1.Enabled = True
@@ -237,8 +244,8 @@ Partial Public Class Form1
 
                     Next
                     ' The count checked here is the one taken before this deletion. The in-memory
-                    ' lists are rebuilt only when it exceeded one.
-                    If buylist.Count > 1 Then
+                    ' lists are rebuilt when it held at least one entry.
+                    If buylist.Count > 0 Then
                         buylist.Clear()
                         buyname.Clear()
                         buydate.Clear()

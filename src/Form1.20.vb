@@ -42,12 +42,11 @@ Partial Public Class Form1
 
             Call ProcessRSSItem(rssURL)
 
-            ' The first item is appended again at the end of all four lists, so they stay aligned
-            ' by index. An empty feed makes Item(0) throw here, and the catch shows the connection
-            ' message.
-            titlelist.Add(titlelist.Item(0))
-            linklist.Add(linklist.Item(0))
-            descrip.Add(descrip.Item(0))
+            ' An empty feed makes Item(0) throw here, and the catch shows the connection message.
+            ' Only the dates get the first item again, so a one-item feed keeps two dates.
+            Dim firsttitle As Object = titlelist.Item(0)
+            Dim firstlink As Object = linklist.Item(0)
+            Dim firstdescrip As Object = descrip.Item(0)
             newsdate.Add(newsdate.Item(0))
             ToolStripStatusLabel2.Text = ""
             ' The address box takes 45% of the toolbar width, for example 360 px of an 800 px
@@ -152,6 +151,8 @@ Partial Public Class Form1
         End If
     End Sub
 
+    Private addresssync As Boolean = False
+
     Private Sub WebBrowser1_DocumentTitleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WebBrowser1.DocumentTitleChanged
         Try
             Dim webpage As String
@@ -162,7 +163,9 @@ Partial Public Class Form1
             If Not ToolStripComboBox1.Items.Contains(webpage) Then
                 ToolStripComboBox1.Items.Add(webpage)
             End If
+            addresssync = True
             ToolStripComboBox1.SelectedItem = webpage
+            addresssync = False
         Catch ex As Exception
 
         End Try
@@ -171,9 +174,9 @@ Partial Public Class Form1
     Private Sub WebBrowser1_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles WebBrowser1.ProgressChanged
         Try
             ' Maximum is set before Value so the new value fits the range. An out-of-range value
-            ' throws, and that update is skipped.
+            ' is clamped to the bar's range.
             ToolStripProgressBar2.Maximum = e.MaximumProgress
-            ToolStripProgressBar2.Value = e.CurrentProgress
+            ToolStripProgressBar2.Value = Math.Min(Math.Max(e.CurrentProgress, ToolStripProgressBar2.Minimum), ToolStripProgressBar2.Maximum)
             ' A progress of 0 hides the bar.
             If ToolStripProgressBar2.Value = 0 Then
                 ToolStripProgressBar2.Visible = False
@@ -188,7 +191,7 @@ Partial Public Class Form1
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
 
         Try
-            WebBrowser1.Stop()
+            If Not addresssync Then WebBrowser1.Stop()
             ' Back is enabled unless the first entry is selected, and forward unless the last is.
             If ToolStripComboBox1.SelectedIndex > 0 Then
                 ToolStripButton1.Enabled = True
@@ -201,16 +204,16 @@ Partial Public Class Form1
                 ToolStripButton2.Enabled = False
             End If
             WebBrowser1.ScriptErrorsSuppressed = True
+            If addresssync Then Exit Sub
             WebBrowser1.Stop()
 
             Try
                 _navigationMutex.WaitOne(10000, False)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
 
-                _navigationMutex.ReleaseMutex()
             Catch ex As Exception
-
-
+            Finally
+                _navigationMutex.ReleaseMutex()
             End Try
 
         Catch ex As Exception
@@ -250,9 +253,9 @@ Partial Public Class Form1
                 _navigationMutex.WaitOne(10000, False)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
 
-                _navigationMutex.ReleaseMutex()
             Catch ex As Exception
-
+            Finally
+                _navigationMutex.ReleaseMutex()
             End Try
 
         Catch ex As Exception

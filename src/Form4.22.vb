@@ -272,14 +272,14 @@ Partial Public Class Form4
                 Dim dt As DateTime
                 For i As Integer = 0 To nodes.Count - 1
                     Dim A As System.Xml.XmlNode = nodes.Item(i).SelectSingleNode("title")
-                    ' Each list gets an entry only when the item has that element, so an item
-                    ' missing one puts the lists out of step. Everything downstream pairs them
-                    ' by index.
+                    ' Each list gets an entry for every item, empty (today for the date) when the
+                    ' item lacks that element, because everything downstream pairs them by index.
                     If A IsNot Nothing Then
                         tstr = A.InnerText 'the real value :)
                         titlelist.Add(tstr)
                     Else
                         tstr = ""
+                        titlelist.Add(tstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("link")
                     If A IsNot Nothing Then
@@ -287,6 +287,7 @@ Partial Public Class Form4
                         linklist.Add(lstr)
                     Else
                         lstr = ""
+                        linklist.Add(lstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("description")
                     If A IsNot Nothing Then
@@ -294,6 +295,7 @@ Partial Public Class Form4
                         descrip.Add(dstr)
                     Else
                         dstr = ""
+                        descrip.Add(dstr)
                     End If
                     A = nodes.Item(i).SelectSingleNode("pubDate")
                     If A IsNot Nothing Then
@@ -302,7 +304,8 @@ Partial Public Class Form4
                         dt = A.InnerText 'the real value :)
                         newsdate.Add(dt)
                     Else
-                        dt = ""
+                        dt = Now.Date
+                        newsdate.Add(dt)
                     End If
                     ToolStripProgressBar2.Value = 100
                     ToolStripProgressBar2.Visible = False
@@ -445,11 +448,11 @@ Partial Public Class Form4
             ProcessRSSItem(rssURL)
 
             ' This throws when the feed gave no titles, which sends an empty or failed feed to
-            ' the catch message. Otherwise the first entry is appended again at the end of all
-            ' four lists, so the grid shows it twice.
-            titlelist.Add(titlelist.Item(0))
-            linklist.Add(linklist.Item(0))
-            descrip.Add(descrip.Item(0))
+            ' the catch message. Only the dates get the first entry again, so a one-item feed
+            ' keeps two dates.
+            Dim firsttitle As Object = titlelist.Item(0)
+            Dim firstlink As Object = linklist.Item(0)
+            Dim firstdescrip As Object = descrip.Item(0)
             newsdate.Add(newsdate.Item(0))
 
             ToolStripStatusLabel2.Text = ""
@@ -552,6 +555,8 @@ Partial Public Class Form4
         End If
     End Sub
 
+    Private addresssync As Boolean = False
+
     Private Sub WebBrowser1_DocumentTitleChanged(sender As Object, e As EventArgs) Handles WebBrowser1.DocumentTitleChanged
         Try
             ' Each visited URL is kept once in the address combo. A document without a Url
@@ -560,7 +565,9 @@ Partial Public Class Form4
             If Not ToolStripComboBox1.Items.Contains(curUrl) Then
                 ToolStripComboBox1.Items.Add(curUrl)
             End If
+            addresssync = True
             ToolStripComboBox1.SelectedItem = curUrl
+            addresssync = False
         Catch ex As Exception
 
         End Try

@@ -18,9 +18,9 @@ Partial Public Class Form4
     Private Sub WebBrowser1_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles WebBrowser1.ProgressChanged
         Try
             ' Maximum is set before Value so the new Value is checked against this page's range.
-            ' An out-of-range value throws and is swallowed.
+            ' An out-of-range value is clamped to the bar's range.
             ToolStripProgressBar2.Maximum = e.MaximumProgress
-            ToolStripProgressBar2.Value = e.CurrentProgress
+            ToolStripProgressBar2.Value = Math.Min(Math.Max(e.CurrentProgress, ToolStripProgressBar2.Minimum), ToolStripProgressBar2.Maximum)
             If ToolStripProgressBar2.Value = 0 Then
                 ToolStripProgressBar2.Visible = False
             Else
@@ -33,7 +33,7 @@ Partial Public Class Form4
 
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         Try
-            WebBrowser1.Stop()
+            If Not addresssync Then WebBrowser1.Stop()
             ' Back is enabled only when an earlier item exists.
             If ToolStripComboBox1.SelectedIndex > 0 Then
                 ToolStripButton1.Enabled = True
@@ -51,15 +51,17 @@ Partial Public Class Form4
 
             ' Suppresses script error dialogs from the loaded page before navigating.
             WebBrowser1.ScriptErrorsSuppressed = True
+            If addresssync Then Exit Sub
             WebBrowser1.Stop()
             Try
                 ' Waits at most 10 seconds for the mutex, which is shared by every Form4. The
-                ' result is not checked, so navigation also goes ahead after a timeout, and the
-                ' inner Catch swallows any error from the mutex calls.
+                ' result is not checked, so navigation also goes ahead after a timeout, and any
+                ' error from the mutex calls is swallowed.
                 _navigationMutex.WaitOne(10000)
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
-                _navigationMutex.releasemutex()
             Catch ex As Exception
+            Finally
+                _navigationMutex.releasemutex()
             End Try
         Catch ex As Exception
 
@@ -98,8 +100,9 @@ Partial Public Class Form4
                 _navigationMutex.WaitOne(10000)
                 ' Refresh navigates again to the selected item.
                 WebBrowser1.Navigate(ToolStripComboBox1.SelectedItem)
-                _navigationMutex.releasemutex()
             Catch ex As Exception
+            Finally
+                _navigationMutex.releasemutex()
             End Try
         Catch ex As Exception
         End Try
