@@ -8,8 +8,8 @@ Module aroon
             Dim i As Integer = 0
             Dim p As Integer = 0
             Dim q As Integer = 0
-            Dim corh
-            Dim corl
+            Dim highpos
+            Dim lowpos
             Dim low As Double = 100000000
             Dim high As Double = 0
             Dim h As New ArrayList
@@ -49,14 +49,14 @@ Module aroon
                     ' Exit For keeps the first match, so when a high repeats, its earliest
                     ' position in the window is used.
                     If high = s Then
-                        corh = p
+                        highpos = p
                         Exit For
                     End If
                     p += 1
                 Next
                 For Each s In lows
                     If low = s Then
-                        corl = q
+                        lowpos = q
                         Exit For
                     End If
                     q += 1
@@ -64,10 +64,10 @@ Module aroon
                 ' Reset the scan positions before the next window.
                 p = 0
                 q = 0
-                ' This simplifies to m-1-corh, the bars since the highest high. With m=14, a high
+                ' This simplifies to m-1-highpos, the bars since the highest high. With m=14, a high
                 ' at position 13 gives 0 and one at position 0 gives 13.
-                Dim highday = n + 1 - (corh + (n - m + 2))
-                Dim lowday = n + 1 - (corl + (n - m + 2))
+                Dim highday = n + 1 - (highpos + (n - m + 2))
+                Dim lowday = n + 1 - (lowpos + (n - m + 2))
                 h.Add(highday)
                 l.Add(lowday)
                 highs.Clear()

@@ -14,7 +14,7 @@ Module MacdIndicator
             signal9.Clear()
             Dim i As Integer = 0
             Dim j As Integer = 0
-            Dim sam As Double = 0
+            Dim macdsum As Double = 0
             While i < ichart.countlist(0)
 
                 Dim a As Object = MovingAverage.GetEmaValue(12, i) - MovingAverage.GetEmaValue(26, i)
@@ -28,9 +28,9 @@ Module MacdIndicator
             ' This needs at least 34 points. With fewer, GetRange throws, the signal list stays
             ' empty and create returns Nothing.
             For Each d In macdlist.GetRange(25, 9)
-                sam += d
+                macdsum += d
             Next
-            Dim siggg = sam / 9
+            Dim seedsignal = macdsum / 9
 
             While j < 33
                 ' 1.79E+308 marks points that have no signal yet.
@@ -39,7 +39,7 @@ Module MacdIndicator
             End While
             ' The seed sits at index 33, so smoothing starts at 34 and each signal index matches
             ' its MACD index.
-            signal9.Insert(33, siggg)
+            signal9.Insert(33, seedsignal)
             j = j + 1
 
 

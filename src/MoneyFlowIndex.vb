@@ -10,7 +10,7 @@ Module MoneyFlowIndex
     Public Function create(ByVal m As Integer)
         Try
             Dim typlist As New ArrayList
-            Dim tymfi As New ArrayList
+            Dim rawflows As New ArrayList
             Dim poslst As New ArrayList
             Dim neglst As New ArrayList
             Dim sumpos As New ArrayList
@@ -34,7 +34,7 @@ Module MoneyFlowIndex
                 typ = (high + low + close) / 3
                 typlist.Add(typ)
                 Dim e = typ * ichart.volume(countl)
-                tymfi.Add(e)
+                rawflows.Add(e)
                 countl = countl + 1
             End While
             poslst.Add(0)
@@ -44,11 +44,11 @@ Module MoneyFlowIndex
             While count < ichart.countlist(0)
                 ' A flat typical price counts as negative flow.
                 If typlist(count) > typlist(count - 1) Then
-                    poslst.Add(tymfi(count))
+                    poslst.Add(rawflows(count))
                     neglst.Add(0)
                 Else
                     poslst.Add(0)
-                    neglst.Add(tymfi(count))
+                    neglst.Add(rawflows(count))
                 End If
                 count = count + 1
             End While

@@ -84,8 +84,8 @@ Module RsiCalculator
             ' Here each close is compared with the mean of the 14 values closelists returns.
             ' Smoothing then uses fixed 14-period weights from slot 15.
             If m = 15 Then
-                Dim lpp As Integer = 0
-                Dim addna As Double = 0
+                Dim windowstart As Integer = 0
+                Dim closesum As Double = 0
                 Do Until plus >= 13
                     tempplus.Add(0)
                     tempminus.Add(0)
@@ -93,19 +93,19 @@ Module RsiCalculator
                 Loop
                 Do Until plus >= ichart.countlist(0)
                     Dim x
-                    For Each x In ichart.closelists(lpp, 14)
-                        addna += x
+                    For Each x In ichart.closelists(windowstart, 14)
+                        closesum += x
                     Next
-                    Dim xz = (ichart.closelst(plus) - (addna / 14))
-                    If xz > 0 Then
-                        tempplus.Add(xz)
+                    Dim deviation = (ichart.closelst(plus) - (closesum / 14))
+                    If deviation > 0 Then
+                        tempplus.Add(deviation)
                         tempminus.Add(0)
                     Else
-                        tempminus.Add(xz)
+                        tempminus.Add(deviation)
                         tempplus.Add(0)
                     End If
-                    addna = 0
-                    lpp += 1
+                    closesum = 0
+                    windowstart += 1
                     plus += 1
                 Loop
                 Do Until minus >= 15

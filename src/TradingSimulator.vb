@@ -884,30 +884,30 @@ Module TradingSimulator
         Dim pj As Integer = 0
         Dim pk As Integer = 1
         Dim pl As Integer = 1
-        Dim plaw_wma As Integer = 0
+        Dim wmaweightsum As Integer = 0
         Dim Numerator As Double = 0
 
         Dim ppi As Integer = 0
-        Dim plaw_ema As Double = 0
+        Dim emaseedsum As Double = 0
 
         Dim WMA_FirstEMA As Object
         Dim WMA_EMAAlpha As Object
-        Dim WMA_PrevWMA As Object
+        Dim WMA_CurrentWMA As Object
         Dim WMA_PresentEMA As Object
         Dim ppj As Integer = 0
         Dim pCalcSum As Integer
 
-        Dim currenthist As New ArrayList
+        Dim wmahist As New ArrayList
         Dim frankhist As New ArrayList
-        Dim drivingsum As New ArrayList
+        Dim emahist As New ArrayList
         Dim reversedome As New ArrayList
 
         Try
             smalllist.Add(newclose)
 
-            drivingsum.Clear()
+            emahist.Clear()
             frankhist.Clear()
-            currenthist.Clear()
+            wmahist.Clear()
             reversedome.Clear()
 
             ' 2 / 26 is about 0.0769 for the 25-period EMA; the WMA weights below sum to 1 + 2 +
@@ -916,13 +916,13 @@ Module TradingSimulator
 
             'Sum the weights of the WMA period
             While pl < WMAPeriod + 1
-                plaw_wma = plaw_wma + pl
+                wmaweightsum = wmaweightsum + pl
                 pl = pl + 1
             End While
 
             'Add the first WMAPeriod - 1 values (empty values)
             While pi < WMAPeriod - 1
-                currenthist.Add(1.79E+308)
+                wmahist.Add(1.79E+308)
                 pi = pi + 1
             End While
 
@@ -940,7 +940,7 @@ Module TradingSimulator
                     End If
                     pk = pk + 1
                 Next
-                currenthist.Add(Numerator / plaw_wma)
+                wmahist.Add(Numerator / wmaweightsum)
                 Numerator = 0
                 pk = 1
                 pi = pi + 1
@@ -949,34 +949,34 @@ Module TradingSimulator
 
             'Add the first values of the EMA list (empty values)
             While ppi < WMAPeriod - 1 + (EMAPeriod - 1)
-                drivingsum.Add(1.79E+308)
+                emahist.Add(1.79E+308)
                 ppi = ppi + 1
             End While
 
             'Add the first EMA value
-            For Each wmaitem In currenthist.GetRange(WMAPeriod - 1, EMAPeriod)
-                plaw_ema = plaw_ema + wmaitem
+            For Each wmaitem In wmahist.GetRange(WMAPeriod - 1, EMAPeriod)
+                emaseedsum = emaseedsum + wmaitem
             Next
-            WMA_FirstEMA = plaw_ema / EMAPeriod
-            drivingsum.Add(WMA_FirstEMA)
+            WMA_FirstEMA = emaseedsum / EMAPeriod
+            emahist.Add(WMA_FirstEMA)
             ppi = ppi + 1
 
             'Add the rest of the EMA list
-            While ppi < currenthist.Count
-                WMA_PrevWMA = currenthist(ppi)
-                WMA_PresentEMA = (WMA_PrevWMA * WMA_EMAAlpha) + (drivingsum(ppi - 1) * (1 - WMA_EMAAlpha))
-                drivingsum.Add(WMA_PresentEMA)
+            While ppi < wmahist.Count
+                WMA_CurrentWMA = wmahist(ppi)
+                WMA_PresentEMA = (WMA_CurrentWMA * WMA_EMAAlpha) + (emahist(ppi - 1) * (1 - WMA_EMAAlpha))
+                emahist.Add(WMA_PresentEMA)
                 ppi = ppi + 1
             End While
 
             'Compute the last two Franklin values
-            Dim prevdiff = currenthist.Count - 1
-            ' Both values come from the last two WMA indexes; with 80 entries drivingsum holds
+            Dim prevdiff = wmahist.Count - 1
+            ' Both values come from the last two WMA indexes; with 80 entries emahist holds
             ' real EMA values from index 73 on.
-            Dim EMAValue = ((currenthist(prevdiff) - drivingsum(prevdiff)) / currenthist(prevdiff)) * 100
-            Dim WMAValue = ((currenthist(prevdiff - 1) - drivingsum(prevdiff - 1)) / currenthist(prevdiff - 1)) * 100
+            Dim lastfranklin = ((wmahist(prevdiff) - emahist(prevdiff)) / wmahist(prevdiff)) * 100
+            Dim prevfranklin = ((wmahist(prevdiff - 1) - emahist(prevdiff - 1)) / wmahist(prevdiff - 1)) * 100
 
-            Return New KeyValuePair(Of Double, Double)(EMAValue, WMAValue)
+            Return New KeyValuePair(Of Double, Double)(lastfranklin, prevfranklin)
 
         Catch ex As StackOverflowException
         End Try

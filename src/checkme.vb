@@ -465,19 +465,19 @@ depth:
         Try
             Dim lastprice = MarketDataService.closelst()
             Dim lastsyvanix
-            Dim jk As Object
+            Dim rankvalue As Object
             If rankby = 0 Then
                 lastsyvanix = syvanix.Count - 1
-                jk = syvanix(lastsyvanix)
+                rankvalue = syvanix(lastsyvanix)
             Else
                 Dim listsyvanix As New ArrayList
                 listsyvanix.AddRange(syvanixintegral(0, syvanix.Count()))
-                jk = listsyvanix(listsyvanix.Count - 1)
+                rankvalue = listsyvanix(listsyvanix.Count - 1)
             End If
 
             ' Symbols whose last close is 1 or less are never ranked.
             If lastprice > 1 Then
-                StockList.Rows.Add(sym, name, jk)
+                StockList.Rows.Add(sym, name, rankvalue)
             End If
         Catch ex As Exception
 
@@ -492,30 +492,30 @@ depth:
     Public Function syvanixintegral(n As Integer, m As Integer)
         Try
 
-            Dim strm1 As Object
+            Dim prevsum As Object
             Dim integ As Object
             Dim list As New ArrayList
             Dim outlist As New ArrayList
             list.AddRange(syvanixlists(n, m))
 
-            strm1 = (list.Item(1) + list.Item(0)) / 2
-            integ = ((list.Item(2) + list.Item(1)) / 2) + strm1
+            prevsum = (list.Item(1) + list.Item(0)) / 2
+            integ = ((list.Item(2) + list.Item(1)) / 2) + prevsum
             outlist.Add(list.Item(0))
-            outlist.Add(strm1)
+            outlist.Add(prevsum)
             outlist.Add(integ)
-            strm1 = integ
-            Dim y1slopemplus1 As Integer = 3
-            Do While y1slopemplus1 < m
-                integ = ((list.Item(y1slopemplus1) + list.Item(y1slopemplus1 - 1)) / 2) + strm1
+            prevsum = integ
+            Dim idx As Integer = 3
+            Do While idx < m
+                integ = ((list.Item(idx) + list.Item(idx - 1)) / 2) + prevsum
                 outlist.Add(integ)
-                strm1 = integ
-                y1slopemplus1 = y1slopemplus1 + 1
+                prevsum = integ
+                idx = idx + 1
             Loop
 
-            Dim llr As Integer
-            llr = outlist.Count - 1
+            Dim lastindex As Integer
+            lastindex = outlist.Count - 1
             ' Side effect: lastintegral always ends as the final sum.
-            lastintegral = outlist.Item(llr)
+            lastintegral = outlist.Item(lastindex)
 
             Return outlist
         Catch
@@ -749,8 +749,8 @@ depth:
             ' Drops sell marks, and buy marks where q is positive, then marks integral peaks as 5.
             If tradetype = 5 Then
                 Dim nu As Integer = 1
-                Dim sint As New ArrayList
-                sint.AddRange(syvanixintegral(n, o))
+                Dim integralvalues As New ArrayList
+                integralvalues.AddRange(syvanixintegral(n, o))
                 Dim su As String
                 Dim s1() As String
                 For Each su In s
@@ -771,8 +771,8 @@ depth:
                     End Try
                 Next
                 Try
-                    Do While nu < sint.Count
-                        If sint.Item(nu - 1) < sint.Item(nu) And sint.Item(nu) > sint.Item(nu + 1) Then
+                    Do While nu < integralvalues.Count
+                        If integralvalues.Item(nu - 1) < integralvalues.Item(nu) And integralvalues.Item(nu) > integralvalues.Item(nu + 1) Then
                             t.RemoveAt(nu)
                             t.Insert(nu, "5")
                         End If

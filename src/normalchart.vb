@@ -224,7 +224,7 @@ Module normalchart
                 metaday = 0
             Else
 
-                Dim vald As Object
+                Dim startoffset As Object
                 Dim dates As New DateTime
                 dateList.Clear()
                 d3dateList.Clear()
@@ -245,23 +245,23 @@ Module normalchart
                     If period = "2d" Then rangetp = 2
                     If period = "3d" Then rangetp = 3
                     If period = "4d" Then rangetp = 4
-                    vald = seekStart(stock, realdir, rangetp)
-                    If vald = 0 Then
+                    startoffset = seekStart(stock, realdir, rangetp)
+                    If startoffset = 0 Then
                         metaStock.CloseDirectory()
                         errorcall = 1
                         metaday = 0
                     Else
-                        ' vald is the offset back from the last record where the earliest
+                        ' startoffset is the offset back from the last record where the earliest
                         ' requested day begins, so reading runs from there to the end of the file.
                         metaStock.SeekForLastRecord()
-                        metaStock.Seek(-vald)
+                        metaStock.Seek(-startoffset)
                         Do While (metaStock.PriceRecordsLeft > 0)
                             Dim r As TradingTools.PriceRecord = metaStock.ReadPriceRecord()
-                            Dim tod As String = r.Date.MLDate
-                            Dim noday As String() = {tod.Substring(0, 4), tod.Substring(4, 2), tod.Substring(6, 2)}
-                            Dim date1 As Date = CDate(Join(noday, "-"))
-                            Dim d3date As String = tod.Substring(6, 2) & "-" & tod.Substring(4, 2) & "-" & tod.Substring(0, 4)
-                            Dim realdate As String = Join(noday, "-")
+                            Dim mldatestr As String = r.Date.MLDate
+                            Dim dateparts As String() = {mldatestr.Substring(0, 4), mldatestr.Substring(4, 2), mldatestr.Substring(6, 2)}
+                            Dim date1 As Date = CDate(Join(dateparts, "-"))
+                            Dim d3date As String = mldatestr.Substring(6, 2) & "-" & mldatestr.Substring(4, 2) & "-" & mldatestr.Substring(0, 4)
+                            Dim realdate As String = Join(dateparts, "-")
                             Dim realtime As String = r.Time
                             ' A time before 10:00 can arrive as five digits; padding turns 93000
                             ' into "093000".
@@ -407,11 +407,11 @@ Module normalchart
                     metaStock.Seek(-rangetp)
                     Do While (metaStock.PriceRecordsLeft > 0)
                         Dim r As TradingTools.PriceRecord = metaStock.ReadPriceRecord()
-                        Dim tod As String = r.Date.MLDate
-                        Dim noday As String() = {tod.Substring(0, 4), tod.Substring(4, 2), tod.Substring(6, 2)}
-                        Dim date1 As Date = CDate(Join(noday, "-"))
-                        Dim d3date As String = tod.Substring(6, 2) & "-" & tod.Substring(4, 2) & "-" & tod.Substring(0, 4)
-                        Dim realdate As String = Join(noday, "-")
+                        Dim mldatestr As String = r.Date.MLDate
+                        Dim dateparts As String() = {mldatestr.Substring(0, 4), mldatestr.Substring(4, 2), mldatestr.Substring(6, 2)}
+                        Dim date1 As Date = CDate(Join(dateparts, "-"))
+                        Dim d3date As String = mldatestr.Substring(6, 2) & "-" & mldatestr.Substring(4, 2) & "-" & mldatestr.Substring(0, 4)
+                        Dim realdate As String = Join(dateparts, "-")
                         dateList.Add(realdate)
                         d3dateList.Add(d3date)
                         ' Daily records get a fixed time so timeList keeps six digits for the
@@ -681,8 +681,8 @@ Module normalchart
                 End If
                 newdateList.Add(dateList(gap))
                 itd = dateList(gap)
-                Dim noday As String() = itd.Split(New Char() {"-"c})
-                Dim date3 As String = noday(2) & "-" & noday(1) & "-" & noday(0)
+                Dim dateparts As String() = itd.Split(New Char() {"-"c})
+                Dim date3 As String = dateparts(2) & "-" & dateparts(1) & "-" & dateparts(0)
                 newd3dateList.Add(date3)
                 newtimeList.Add(timeList(gap))
                 newcloseList.Add(closeList(gap))

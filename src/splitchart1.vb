@@ -429,24 +429,24 @@ Module splitchart1
                     'Set DateTime format
                     .DateTimeFormat = "h:mm"
                     .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.ManualRange
-                    Dim scarde As String
-                    Dim wholed As Integer
-                    scarde = dateList(dateList.Count - 1)
-                    Dim mla As DateTime = New DateTime(CInt(scarde.Substring(0, 4)), CInt(scarde.Substring(5, 2)), CInt(scarde.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
+                    Dim lastdatestr As String
+                    Dim axisspan As Integer
+                    lastdatestr = dateList(dateList.Count - 1)
+                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
                     ' The default X range is 23700 seconds (6 h 35 min) from 09:00 on the last
                     ' date.
-                    wholed = 23700
-                    Dim scartime As String = timeList(timeList.Count - 1)
-                    Dim mla2 = New DateTime(CInt(scarde.Substring(0, 4)), CInt(scarde.Substring(5, 2)), CInt(scarde.Substring(8, 2)), CInt(scartime.Substring(0, 2)), CInt(scartime.Substring(2, 2)), CInt(scartime.Substring(4, 2))).ToString
+                    axisspan = 23700
+                    Dim lasttimestr As String = timeList(timeList.Count - 1)
+                    Dim lastbartime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString
                     ' A last bar later than that widens the range to the last bar plus 1000
                     ' seconds. Example: a last bar at 16:00 is 25200 s after 09:00, so the axis
                     ' spans 26200 s and ends at 16:16:40.
-                    If DateTimeToUnixTimestamp(mla2) - DateTimeToUnixTimestamp(mla) > 23700 Then
-                        wholed = DateTimeToUnixTimestamp(mla2) - DateTimeToUnixTimestamp(mla) + 1000
+                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > 23700 Then
+                        axisspan = DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) + 1000
                     End If
-                    .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla)).ToOADate
-                    .ScaleManualMax = UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla) + wholed).ToOADate
-                    .Label = "Intraday [" & UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla2)) & "]"
+                    .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart)).ToOADate
+                    .ScaleManualMax = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart) + axisspan).ToOADate
+                    .Label = "Intraday [" & UnixTimestampToDateTime(DateTimeToUnixTimestamp(lastbartime)) & "]"
                 End With
 
                 '----- X-Axis END -----
@@ -614,19 +614,19 @@ Module splitchart1
                     'Set DateTime format
                     .DateTimeFormat = "h:mm"
                     .ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.ManualRange
-                    Dim scarde As String
-                    Dim wholed As Integer
-                    scarde = dateList(dateList.Count - 1)
-                    Dim mla As DateTime = New DateTime(CInt(scarde.Substring(0, 4)), CInt(scarde.Substring(5, 2)), CInt(scarde.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
-                    wholed = 23700
-                    Dim scartime As String = timeList(timeList.Count - 1)
-                    Dim mla2 = New DateTime(CInt(scarde.Substring(0, 4)), CInt(scarde.Substring(5, 2)), CInt(scarde.Substring(8, 2)), CInt(scartime.Substring(0, 2)), CInt(scartime.Substring(2, 2)), CInt(scartime.Substring(4, 2))).ToString
-                    If DateTimeToUnixTimestamp(mla2) - DateTimeToUnixTimestamp(mla) > 23700 Then
-                        wholed = DateTimeToUnixTimestamp(mla2) - DateTimeToUnixTimestamp(mla) + 1000
+                    Dim lastdatestr As String
+                    Dim axisspan As Integer
+                    lastdatestr = dateList(dateList.Count - 1)
+                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
+                    axisspan = 23700
+                    Dim lasttimestr As String = timeList(timeList.Count - 1)
+                    Dim lastbartime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString
+                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > 23700 Then
+                        axisspan = DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) + 1000
                     End If
-                    .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla)).ToOADate
-                    .ScaleManualMax = UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla) + wholed).ToOADate
-                    .Label = "Intraday [" & UnixTimestampToDateTime(DateTimeToUnixTimestamp(mla2)) & "]"
+                    .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart)).ToOADate
+                    .ScaleManualMax = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart) + axisspan).ToOADate
+                    .Label = "Intraday [" & UnixTimestampToDateTime(DateTimeToUnixTimestamp(lastbartime)) & "]"
                 End With
 
                 '----- X-Axis END -----
@@ -1014,21 +1014,21 @@ Module splitchart1
             Do While counter <= countlist() - period
                 Dim lastos As Integer = counter + period - 1
                 If newList.Count > 0 And intra = 1 Then
-                    Dim dtañ1 As DateTime = newList(newList.Count - 1)
-                    Dim dtañ2 As DateTime = dateList(lastos)
-                    If dtañ2.ToOADate > dtañ1.ToOADate Then
-                        Dim retard As Integer = 0
+                    Dim prevbardate As DateTime = newList(newList.Count - 1)
+                    Dim groupdate As DateTime = dateList(lastos)
+                    If groupdate.ToOADate > prevbardate.ToOADate Then
+                        Dim backsteps As Integer = 0
 
-                        Do While dtañ2.ToOADate > dtañ1.ToOADate
-                            retard += 1
-                            dtañ2 = dateList(lastos - retard)
+                        Do While groupdate.ToOADate > prevbardate.ToOADate
+                            backsteps += 1
+                            groupdate = dateList(lastos - backsteps)
                         Loop
                         ' When intra = 1 and a group's last bar falls on a later date than the
                         ' previous output bar, the group is moved back so it ends on the first bar
                         ' of the new date. Example: with period 5 and a new date starting at index
-                        ' 7, the group at counter 5 has lastos 9 and retard 3, so it becomes bars
+                        ' 7, the group at counter 5 has lastos 9 and backsteps 3, so it becomes bars
                         ' 3..7. It then reuses bars 3 and 4 from the previous group.
-                        counter = counter - (retard - 1)
+                        counter = counter - (backsteps - 1)
                         lastos = counter + period - 1
                     End If
                 End If
@@ -1412,25 +1412,25 @@ Module splitchart1
             Dim rvalue2 As New ArrayList
             Dim rvalue3 As New ArrayList
             Dim rvalue4 As New ArrayList
-            Dim cuerda As String
-            Dim cuerda2 As String
-            Dim rightside As Object
-            Dim leftside As Object
-            Dim rightnow As Object
-            Dim leftnow As Object
-            Dim uppernow As Object
-            Dim zero As Object
-            Dim x2 As Object
-            Dim multvalue As Object
-            Dim but As Object
+            Dim buylabel As String
+            Dim selllabel As String
+            Dim windowmax As Object
+            Dim windowmin As Object
+            Dim halfwidth As Object
+            Dim lowerband As Object
+            Dim upperband As Object
+            Dim highvalue As Object
+            Dim highindex As Object
+            Dim lowvalue As Object
+            Dim lowindex As Object
             Dim sign As Integer = -1
             If Form13.tradetype = 2 Then
-                Dim sumprofits As New ArrayList
-                sumprofits.AddRange(franklinintegral(n, m))
+                Dim integralvalues As New ArrayList
+                integralvalues.AddRange(franklinintegral(n, m))
                 Do While x < m
-                    rvalue.Add(sumprofits(x))
-                    rvalue1.Add(sumprofits(x))
-                    rvalue2.Add(sumprofits(x))
+                    rvalue.Add(integralvalues(x))
+                    rvalue1.Add(integralvalues(x))
+                    rvalue2.Add(integralvalues(x))
                     x += 1
                 Loop
             ElseIf Form13.tradetype = 0 Then
@@ -1453,21 +1453,21 @@ Module splitchart1
             End If
             x = 0
             rvalue2.Sort()
-            leftside = rvalue2(0)
-            rightside = rvalue2(m - 1)
+            windowmin = rvalue2(0)
+            windowmax = rvalue2(m - 1)
             ' The starting band half-width is the window's value range times peakdetect. Example:
             ' with values between -2 and 3 and peakdetect 0.1, the half-width is 0.5.
-            rightnow = (rightside - leftside) * peakdetect
-            leftnow = rvalue(0) - rightnow
-            uppernow = rvalue(0) + rightnow
+            halfwidth = (windowmax - windowmin) * peakdetect
+            lowerband = rvalue(0) - halfwidth
+            upperband = rvalue(0) + halfwidth
             ' A peakdetect of exactly 0.01 produces labels 1 and 2, which go to the support data.
             ' Any other value produces 3 and 5, which go to the trade data.
             If peakdetect = 0.01 Then
-                cuerda = ",1"
-                cuerda2 = ",2"
+                buylabel = ",1"
+                selllabel = ",2"
             Else
-                cuerda = ",3"
-                cuerda2 = ",5"
+                buylabel = ",3"
+                selllabel = ",5"
             End If
             Do While x < m
                 Dim sortvalue As Object = rvalue(x)
@@ -1475,45 +1475,45 @@ Module splitchart1
                 ' values, and from the magnitude of the window minimum for values at or below
                 ' zero.
                 If sortvalue > 0 Then
-                    rightnow = rightside * peakdetect
+                    halfwidth = windowmax * peakdetect
                 Else
-                    rightnow = (0 - leftside) * peakdetect
+                    halfwidth = (0 - windowmin) * peakdetect
                 End If
-                ' Crossing above the band after a sell state emits a buy at `but`, the lowest
-                ' point seen since that sell. From here on, the highest point is tracked in zero
-                ' and x2.
-                If sortvalue > uppernow Then
+                ' Crossing above the band after a sell state emits a buy at `lowindex`, the lowest
+                ' point seen since that sell. From here on, the highest point is tracked in highvalue
+                ' and highindex.
+                If sortvalue > upperband Then
                     If sign = 1 Then
-                        Dim buytext As String = CStr(but & cuerda)
+                        Dim buytext As String = CStr(lowindex & buylabel)
                         rvalue3.Add(buytext)
                     End If
-                    leftnow = sortvalue - rightnow
-                    uppernow = sortvalue + rightnow
+                    lowerband = sortvalue - halfwidth
+                    upperband = sortvalue + halfwidth
                     sign = 0
-                    zero = sortvalue
-                    x2 = x
+                    highvalue = sortvalue
+                    highindex = x
                 End If
-                If zero <= sortvalue Then
-                    zero = sortvalue
-                    x2 = x
+                If highvalue <= sortvalue Then
+                    highvalue = sortvalue
+                    highindex = x
                 End If
-                ' Crossing below the band after a buy state emits a sell at x2, the highest point
-                ' seen since that buy. From here on, the lowest point is tracked in multvalue and
-                ' but.
-                If sortvalue < leftnow Then
+                ' Crossing below the band after a buy state emits a sell at highindex, the highest point
+                ' seen since that buy. From here on, the lowest point is tracked in lowvalue and
+                ' lowindex.
+                If sortvalue < lowerband Then
                     If sign = 0 Then
-                        Dim selltext As String = CStr(x2 & cuerda2)
+                        Dim selltext As String = CStr(highindex & selllabel)
                         rvalue3.Add(selltext)
                     End If
-                    uppernow = sortvalue + rightnow
-                    leftnow = sortvalue - rightnow
+                    upperband = sortvalue + halfwidth
+                    lowerband = sortvalue - halfwidth
                     sign = 1
-                    multvalue = sortvalue
-                    but = x
+                    lowvalue = sortvalue
+                    lowindex = x
                 End If
-                If multvalue >= sortvalue Then
-                    multvalue = sortvalue
-                    but = x
+                If lowvalue >= sortvalue Then
+                    lowvalue = sortvalue
+                    lowindex = x
                 End If
                 rvalue4.Add(0)
                 x += 1
@@ -1522,9 +1522,9 @@ Module splitchart1
             ' Each entry is "index,label". The zero at that index is swapped for the label text,
             ' so the list holds a mix of integer 0 and label strings.
             For Each values As String In rvalue3
-                Dim cuerda1() As String = values.Split(",")
-                rvalue4.RemoveAt(CInt(cuerda1(0)))
-                rvalue4.Insert(CInt(cuerda1(0)), cuerda1(1))
+                Dim parts() As String = values.Split(",")
+                rvalue4.RemoveAt(CInt(parts(0)))
+                rvalue4.Insert(CInt(parts(0)), parts(1))
             Next
 
             ' tradetype 0 discards the band labels and uses the EMA turning-point finders instead.
@@ -1596,16 +1596,16 @@ Module splitchart1
                 integral.AddRange(franklinintegral(n, m))
                 For Each values As String In rvalue3
                     Try
-                        Dim cuerda1() As String = values.Split(",")
-                        If CDbl(cuerda1(1)) = 3 Then
-                            If rvalue(CInt(cuerda1(0))) > 0 Then
-                                rvalue4.RemoveAt(CInt(cuerda1(0)))
-                                rvalue4.Insert(CInt(cuerda1(0)), "0")
+                        Dim parts() As String = values.Split(",")
+                        If CDbl(parts(1)) = 3 Then
+                            If rvalue(CInt(parts(0))) > 0 Then
+                                rvalue4.RemoveAt(CInt(parts(0)))
+                                rvalue4.Insert(CInt(parts(0)), "0")
                             End If
                         End If
-                        If CDbl(cuerda1(1)) = 5 Then
-                            rvalue4.RemoveAt(CInt(cuerda1(0)))
-                            rvalue4.Insert(CInt(cuerda1(0)), "0")
+                        If CDbl(parts(1)) = 5 Then
+                            rvalue4.RemoveAt(CInt(parts(0)))
+                            rvalue4.Insert(CInt(parts(0)), "0")
                         End If
                     Catch ex As Exception
                     End Try
@@ -1683,17 +1683,17 @@ Module splitchart1
             Dim rvalue2 As New ArrayList
             Dim rvalue3 As New ArrayList
             Dim rvalue4 As New ArrayList
-            Dim cuerda As String
-            Dim cuerda2 As String
-            Dim rightside As Object
-            Dim leftside As Object
-            Dim rightnow As Object
-            Dim leftnow As Object
-            Dim uppernow As Object
-            Dim zero As Object
-            Dim x2 As Object
-            Dim multvalue As Object
-            Dim but As Object
+            Dim buylabel As String
+            Dim selllabel As String
+            Dim windowmax As Object
+            Dim windowmin As Object
+            Dim halfwidth As Object
+            Dim lowerband As Object
+            Dim upperband As Object
+            Dim highvalue As Object
+            Dim highindex As Object
+            Dim lowvalue As Object
+            Dim lowindex As Object
             Dim sign As Integer = -1
             Do While x < m
                 rvalue.Add(franklin(n + x))
@@ -1703,54 +1703,54 @@ Module splitchart1
             Loop
             x = 0
             rvalue2.Sort()
-            leftside = rvalue2(0)
-            rightside = rvalue2(m - 1)
-            rightnow = (rightside - leftside) * peakdetect
-            leftnow = rvalue(0) - rightnow
-            uppernow = rvalue(0) + rightnow
+            windowmin = rvalue2(0)
+            windowmax = rvalue2(m - 1)
+            halfwidth = (windowmax - windowmin) * peakdetect
+            lowerband = rvalue(0) - halfwidth
+            upperband = rvalue(0) + halfwidth
             If peakdetect = 0.01 Then
-                cuerda = ",1"
-                cuerda2 = ",2"
+                buylabel = ",1"
+                selllabel = ",2"
             Else
-                cuerda = ",3"
-                cuerda2 = ",5"
+                buylabel = ",3"
+                selllabel = ",5"
             End If
             Do While x < m
                 Dim sortvalue As Object = rvalue(x)
                 If sortvalue > 0 Then
-                    rightnow = rightside * peakdetect
+                    halfwidth = windowmax * peakdetect
                 Else
-                    rightnow = (0 - leftside) * peakdetect
+                    halfwidth = (0 - windowmin) * peakdetect
                 End If
-                If sortvalue > uppernow Then
+                If sortvalue > upperband Then
                     If sign = 1 Then
-                        Dim buytext As String = CStr(but & cuerda)
+                        Dim buytext As String = CStr(lowindex & buylabel)
                         rvalue3.Add(buytext)
                     End If
-                    leftnow = sortvalue - rightnow
-                    uppernow = sortvalue + rightnow
+                    lowerband = sortvalue - halfwidth
+                    upperband = sortvalue + halfwidth
                     sign = 0
-                    zero = sortvalue
-                    x2 = x
+                    highvalue = sortvalue
+                    highindex = x
                 End If
-                If zero <= sortvalue Then
-                    zero = sortvalue
-                    x2 = x
+                If highvalue <= sortvalue Then
+                    highvalue = sortvalue
+                    highindex = x
                 End If
-                If sortvalue < leftnow Then
+                If sortvalue < lowerband Then
                     If sign = 0 Then
-                        Dim selltext As String = CStr(x2 & cuerda2)
+                        Dim selltext As String = CStr(highindex & selllabel)
                         rvalue3.Add(selltext)
                     End If
-                    uppernow = sortvalue + rightnow
-                    leftnow = sortvalue - rightnow
+                    upperband = sortvalue + halfwidth
+                    lowerband = sortvalue - halfwidth
                     sign = 1
-                    multvalue = sortvalue
-                    but = x
+                    lowvalue = sortvalue
+                    lowindex = x
                 End If
-                If multvalue >= sortvalue Then
-                    multvalue = sortvalue
-                    but = x
+                If lowvalue >= sortvalue Then
+                    lowvalue = sortvalue
+                    lowindex = x
                 End If
                 If x > 1 Then
                     sortvalue = rvalue1(x)
@@ -1807,9 +1807,9 @@ Module splitchart1
             End If
 
             For Each values As String In rvalue3
-                Dim cuerda1() As String = values.Split(",")
-                rvalue4.RemoveAt(CInt(cuerda1(0)))
-                rvalue4.Insert(CInt(cuerda1(0)), cuerda1(1))
+                Dim parts() As String = values.Split(",")
+                rvalue4.RemoveAt(CInt(parts(0)))
+                rvalue4.Insert(CInt(parts(0)), parts(1))
             Next
 
             counter = 1

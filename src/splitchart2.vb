@@ -1266,41 +1266,41 @@ Module splitchart2
     ''' index i refers to the bar at closeList(i).
     ''' </summary>
     Public Function create(ByVal m As Integer, ByVal n As Integer, ByVal p As Integer)
-        Dim wmaema1 As Integer = 0
-        Dim wmaquarter As Integer = 0
-        Dim wmaquarter1 As Integer = 1
-        Dim wmaema11 As Integer = 1
-        Dim wmaquarter2 As Integer = 0
+        Dim barindex As Integer = 0
+        Dim windowstart As Integer = 0
+        Dim barweight As Integer = 1
+        Dim weightno As Integer = 1
+        Dim weightsum As Integer = 0
         Dim weightedsum As Double = 0
-        Dim wmaema12 As Integer = 0
-        Dim wmaquarter3 As Double = 0
-        Dim wmamulti As Object
+        Dim emaindex As Integer = 0
+        Dim seedsum As Double = 0
+        Dim wmavalue As Object
         Dim wmaemavalue As Object
 
-        Dim zero As New ArrayList
-        Dim wmaquarter4 As Double = 0
-        Dim wmaema4 As Integer = 0
+        Dim gaplist As New ArrayList
+        Dim frankseedsum As Double = 0
+        Dim frankindex As Integer = 0
         Try
             wmalist.Clear()
             wmaema.Clear()
-            zero.Clear()
+            gaplist.Clear()
             frankema.Clear()
             frankarray.Clear()
 
             ' The EMA weight is 2 / (n + 1); for n = 9 it is 0.2, so each new value moves the
             ' average a fifth of the way toward it.
             Dim multiplier As Object = 2.0 / (n + 1)
-            ' wmaquarter2 ends as 1 + 2 + ... + m, the divisor for weights 1 to m; for m = 3 it is
+            ' weightsum ends as 1 + 2 + ... + m, the divisor for weights 1 to m; for m = 3 it is
             ' 6.
-            While wmaema11 < (m + 1)
-                wmaquarter2 += wmaema11
-                wmaema11 += 1
+            While weightno < (m + 1)
+                weightsum += weightno
+                weightno += 1
             End While
             ' m - 1 filler entries come first because the first full m-bar window ends at bar m -
             ' 1.
-            While wmaema1 < (m - 1)
+            While barindex < (m - 1)
                 wmalist.Add(1.79E+308)
-                wmaema1 += 1
+                barindex += 1
             End While
 
             Dim y As Integer = 1
@@ -1312,68 +1312,68 @@ Module splitchart2
 
             ' The oldest bar in the window has weight 1 and the newest weight m. Example with m =
             ' 3, closes 10, 11, 12 and scale 10: (10·1 + 11·2 + 12·3)·10 / 6 = 113.33.
-            While wmaema1 < countlist()
-                For Each y1 In closelists(wmaquarter, m)
-                    weightedsum += (y1 * wmaquarter1 * y)
-                    wmaquarter1 += 1
+            While barindex < countlist()
+                For Each y1 In closelists(windowstart, m)
+                    weightedsum += (y1 * barweight * y)
+                    barweight += 1
                 Next
-                wmalist.Add(weightedsum / wmaquarter2)
+                wmalist.Add(weightedsum / weightsum)
                 weightedsum = 0
-                wmaquarter1 = 1
-                wmaema1 += 1
-                wmaquarter += 1
+                barweight = 1
+                barindex += 1
+                windowstart += 1
             End While
             ' wmaema gets (m - 1) + (n - 1) fillers, so its seed lands at index m + n - 2, the
             ' last bar of the first n real averages.
-            While wmaema12 < (m - 1) + (n - 1)
+            While emaindex < (m - 1) + (n - 1)
                 wmaema.Add(1.79E+308)
-                zero.Add(1.79E+308)
-                wmaema12 += 1
+                gaplist.Add(1.79E+308)
+                emaindex += 1
             End While
             ' The seed is the plain mean of wmalist(m - 1) through wmalist(m + n - 2). This throws
             ' when fewer than m + n - 1 bars are loaded; the exception is swallowed and the lists
             ' stay partly filled.
             For Each x1 In wmalist.GetRange(m - 1, n)
-                wmaquarter3 += x1
+                seedsum += x1
             Next
-            Dim wmaavg As Object = wmaquarter3 / n
+            Dim wmaavg As Object = seedsum / n
             wmaema.Add(wmaavg)
-            zero.Add(1.79E+308)
-            wmaema12 += 1
-            While wmaema12 < (wmalist.Count)
-                wmamulti = wmalist(wmaema12)
-                wmaemavalue = (wmamulti * multiplier) + (wmaema(wmaema12 - 1) * (1 - multiplier))
+            gaplist.Add(1.79E+308)
+            emaindex += 1
+            While emaindex < (wmalist.Count)
+                wmavalue = wmalist(emaindex)
+                wmaemavalue = (wmavalue * multiplier) + (wmaema(emaindex - 1) * (1 - multiplier))
                 wmaema.Add(wmaemavalue)
                 ' This is the gap between the average and its EMA as a percentage of the average:
                 ' an average of 110 against an EMA of 100 gives (110 - 100) / 110 · 100 ≈ 9.09.
-                Dim wmaprice As Object = ((wmamulti - wmaemavalue) / (wmamulti)) * 100
-                zero.Add(wmaprice)
-                wmaema12 += 1
+                Dim gapvalue As Object = ((wmavalue - wmaemavalue) / (wmavalue)) * 100
+                gaplist.Add(gapvalue)
+                emaindex += 1
             End While
-            frankarray.AddRange(zero)
+            frankarray.AddRange(gaplist)
 
             ' frankema gets m + (n - 1) + (p - 1) fillers, then a seed equal to the mean of
-            ' zero(m + n - 1) through zero(m + n + p - 2).
-            While wmaema4 < m + (n - 1) + (p - 1)
+            ' gaplist(m + n - 1) through gaplist(m + n + p - 2).
+            While frankindex < m + (n - 1) + (p - 1)
                 frankema.Add(1.79E+308)
-                wmaema4 += 1
+                frankindex += 1
             End While
-            For Each x2 In zero.GetRange(m + n - 1, p)
-                wmaquarter4 += x2
+            For Each x2 In gaplist.GetRange(m + n - 1, p)
+                frankseedsum += x2
             Next
-            Dim wmaprice4 As Object = wmaquarter4 / p
+            Dim frankseed As Object = frankseedsum / p
 
-            frankema.Add(wmaprice4)
-            wmaema4 += 1
+            frankema.Add(frankseed)
+            frankindex += 1
 
             Dim multiplier2 As Object = 2.0 / (p + 1)
 
             ' frankema uses the weight 2 / (p + 1) the same way wmaema uses 2 / (n + 1).
-            While wmaema4 < zero.Count
-                Dim wmamulti2 As Object = zero(wmaema4)
-                Dim wmaema5 As Object = (wmamulti2 * multiplier2) + (frankema(wmaema4 - 1) * (1 - multiplier2))
-                frankema.Add(wmaema5)
-                wmaema4 += 1
+            While frankindex < gaplist.Count
+                Dim gapitem As Object = gaplist(frankindex)
+                Dim frankemavalue As Object = (gapitem * multiplier2) + (frankema(frankindex - 1) * (1 - multiplier2))
+                frankema.Add(frankemavalue)
+                frankindex += 1
             End While
         Catch ex As Exception
 
@@ -1419,12 +1419,12 @@ Module splitchart2
             ' tradetype 2 runs detection on the running sum from franklinintegral rather than on
             ' the raw percentages.
             If (Form13.tradetype = 2) Then ' data loaded for panchart
-                Dim panstorer As New ArrayList
-                panstorer.AddRange(franklinintegral(n, m))
+                Dim integralvalues As New ArrayList
+                integralvalues.AddRange(franklinintegral(n, m))
                 Do While z < m
-                    franklinlist.Add(panstorer(z))
-                    zfranklinlist.Add(panstorer(z))
-                    sortedvalues.Add(panstorer(z))
+                    franklinlist.Add(integralvalues(z))
+                    zfranklinlist.Add(integralvalues(z))
+                    sortedvalues.Add(integralvalues(z))
                     z += 1
                 Loop
             ElseIf (Form13.tradetype = 0) Then ' data loaded for window analyzer

@@ -1395,7 +1395,7 @@ Module splitchart3
         Dim nvalue As Integer = 1
         Dim nsum As Integer = 0
         Dim incarray As Double = 0
-        Dim piid As Double = 0
+        Dim seedsum As Double = 0
         Dim pivalue As Double = 0
         Dim newfrankarray As New ArrayList
         Dim frankcount As Integer = 0
@@ -1410,9 +1410,9 @@ Module splitchart3
 
             ' EMA smoothing factor. n = 9 gives 0.2, so each value is 0.2 * new + 0.8 * previous;
             ' 110 after 100 gives 102.
-            Dim wmaemasum As Double = 2 / (n + 1) '' Multiply
+            Dim alpha As Double = 2 / (n + 1) '' Multiply
 
-            Dim wmax As Integer
+            Dim multiplier As Integer
             ' nsum is the sum of the weights 1 to m, which is m(m+1)/2; m = 4 gives 10.
             While nvalue < (m + 1)
                 nsum = nsum + nvalue
@@ -1426,19 +1426,19 @@ Module splitchart3
                 mcount = mcount + 1
             End While
 
-            wmax = 1
+            multiplier = 1
 
             ' When the last close is under 100, every close is scaled by 10 before summing.
             ' The percent gap computed below does not depend on the scale.
             If closeList(countlist() - 1) < 100 Then
-                wmax = 10
+                multiplier = 10
             End If
 
             While mcount < countlist()
                 For Each vblist In closelists(mvalue, m)
-                    ' The oldest close gets weight 1 and the newest weight m. With m = 3, wmax = 1
+                    ' The oldest close gets weight 1 and the newest weight m. With m = 3, multiplier = 1
                     ' and closes 10, 11, 12 the result is (10 + 22 + 36) / 6 = 11.33.
-                    incarray = incarray + (vblist * valuecount * wmax) ' average * i * 1 + 0 * i * 2 + .......
+                    incarray = incarray + (vblist * valuecount * multiplier) ' average * i * 1 + 0 * i * 2 + .......
                     valuecount = valuecount + 1
                 Next
                 wmalist.Add(incarray / nsum)
@@ -1460,10 +1460,10 @@ Module splitchart3
 
             ' The EMA is seeded with the plain mean of the first n real WMA values.
             For Each wmalist1 In wmalist.GetRange(m - 1, n)
-                piid = piid + wmalist1
+                seedsum = seedsum + wmalist1
             Next
 
-            wmaema1 = piid / n
+            wmaema1 = seedsum / n
             wmaema.Add(wmaema1)
             newfrankarray.Add(1.79E+308)
 
@@ -1471,7 +1471,7 @@ Module splitchart3
 
             While incarray < wmalist.Count
                 Dim pid As Double = wmalist.Item(incarray)
-                pivalue = pid * wmaemasum + wmaema.Item(incarray - 1) * (1 - wmaemasum)
+                pivalue = pid * alpha + wmaema.Item(incarray - 1) * (1 - alpha)
                 wmaema.Add(pivalue)
                 ' This is the percent gap of the WMA above its own EMA. A WMA of 102 against an
                 ' EMA of 100 gives about 1.96.

@@ -391,21 +391,21 @@ Module splitchart4
                 With .XAxis(0).Scale
                     .DateTimeFormat = "h:mm"
                     .ScaleMode = XYChartNETCtl.ScaleModes.Manual
-                    Dim startdate As String = dateList(dateList.Count - 1)
+                    Dim lastdatestr As String = dateList(dateList.Count - 1)
                     ' The x range starts at 09:00 on the last row's date, and diff 23700 s (6 h 35
                     ' min) ends it at 15:35.
-                    Dim post1 = DateTimeToUnixTimestamp(New Date(CInt(startdate.Substring(0, 4)), CInt(startdate.Substring(5, 2)), CInt(startdate.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
+                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
                     Dim diff = 23700
-                    Dim starttime As String = timeList(timeList.Count - 1)
-                    Dim post2 = DateTimeToUnixTimestamp(New Date(CInt(startdate.Substring(0, 4)), CInt(startdate.Substring(5, 2)), CInt(startdate.Substring(8, 2)), CInt(starttime.Substring(0, 2)), CInt(starttime.Substring(2, 2)), CInt(starttime.Substring(4, 2))).ToString)
+                    Dim lasttimestr As String = timeList(timeList.Count - 1)
+                    Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
                     ' A later last bar ends the range 1000 s after it. A last bar at 16:00 is
                     ' 25200 s after 09:00, so diff becomes 26200 and the range ends at 16:16:40.
-                    If post2 - post1 > 23700 Then
-                        diff = post2 - post1 + 1000
+                    If lastbartime - sessionstart > 23700 Then
+                        diff = lastbartime - sessionstart + 1000
                     End If
-                    .ScaleManualMin = (UnixTimestampToDateTime(post1)).ToOADate()
-                    .ScaleManualMax = (UnixTimestampToDateTime(post1 + diff)).ToOADate()
-                    .Label = "Intraday [" & UnixTimestampToDateTime(post2) & "]"
+                    .ScaleManualMin = (UnixTimestampToDateTime(sessionstart)).ToOADate()
+                    .ScaleManualMax = (UnixTimestampToDateTime(sessionstart + diff)).ToOADate()
+                    .Label = "Intraday [" & UnixTimestampToDateTime(lastbartime) & "]"
                 End With
                 With .YAxis(0).Scale
                     .Visible = True
@@ -539,17 +539,17 @@ Module splitchart4
                 With .XAxis(0).Scale
                     .DateTimeFormat = "h:mm"
                     .ScaleMode = XYChartNETCtl.ScaleModes.Manual
-                    Dim startdate As String = dateList(dateList.Count - 1)
-                    Dim post1 = DateTimeToUnixTimestamp(New Date(CInt(startdate.Substring(0, 4)), CInt(startdate.Substring(5, 2)), CInt(startdate.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
+                    Dim lastdatestr As String = dateList(dateList.Count - 1)
+                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
                     Dim diff = 23700
-                    Dim starttime As String = timeList(timeList.Count - 1)
-                    Dim post2 = DateTimeToUnixTimestamp(New Date(CInt(startdate.Substring(0, 4)), CInt(startdate.Substring(5, 2)), CInt(startdate.Substring(8, 2)), CInt(starttime.Substring(0, 2)), CInt(starttime.Substring(2, 2)), CInt(starttime.Substring(4, 2))).ToString)
-                    If post2 - post1 > 23700 Then
-                        diff = post2 - post1 + 1000
+                    Dim lasttimestr As String = timeList(timeList.Count - 1)
+                    Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
+                    If lastbartime - sessionstart > 23700 Then
+                        diff = lastbartime - sessionstart + 1000
                     End If
-                    .ScaleManualMin = (UnixTimestampToDateTime(post1)).ToOADate()
-                    .ScaleManualMax = (UnixTimestampToDateTime(post1 + diff)).ToOADate()
-                    .Label = "Intraday [" & UnixTimestampToDateTime(post2) & "]"
+                    .ScaleManualMin = (UnixTimestampToDateTime(sessionstart)).ToOADate()
+                    .ScaleManualMax = (UnixTimestampToDateTime(sessionstart + diff)).ToOADate()
+                    .Label = "Intraday [" & UnixTimestampToDateTime(lastbartime) & "]"
                 End With
                 With .YAxis(0).Scale
                     .Visible = True
@@ -1271,7 +1271,7 @@ Module splitchart4
     Public Function findpeaks(n As Integer, m As Integer, peakdetect As Double)
         Try
             Dim count As Integer = 0
-            Dim howmanypeaks As New ArrayList
+            Dim oscvalues As New ArrayList
             Dim frankposlist As New ArrayList
             Dim histpos As New ArrayList
             Dim upperarray As New ArrayList
@@ -1285,7 +1285,7 @@ Module splitchart4
                 Dim findex As New ArrayList
                 findex.AddRange(franklinintegral(n, m))
                 While count < m
-                    howmanypeaks.Add(findex(count))
+                    oscvalues.Add(findex(count))
                     frankposlist.Add(findex(count))
                     histpos.Add(findex(count))
                     count += 1
@@ -1296,14 +1296,14 @@ Module splitchart4
                     ' by FindPeaksAndTroughs or its dynamic variant.
                     peakdetect = 1
                     While count < m
-                        howmanypeaks.Add(franklin(n + count))
+                        oscvalues.Add(franklin(n + count))
                         frankposlist.Add(franklinema(n + count))
                         histpos.Add(franklin(n + count))
                         count += 1
                     End While
                 Else
                     While count < m
-                        howmanypeaks.Add(franklin(n + count))
+                        oscvalues.Add(franklin(n + count))
                         frankposlist.Add(franklinema(n + count))
                         histpos.Add(franklin(n + count))
                         count += 1
@@ -1312,75 +1312,75 @@ Module splitchart4
             End If
             'Here is where the logic gets started.
             count = 0
-            ' Sorting this copy puts the minimum at 0 and the maximum at m - 1, while howmanypeaks
+            ' Sorting this copy puts the minimum at 0 and the maximum at m - 1, while oscvalues
             ' keeps time order.
             histpos.Sort() 'this makes sure that at the end of the 'n' the value is a postive or negative number
-            Dim histlowpos As Object = histpos(0) 'this gets the negative number
-            Dim histhighpos As Object = histpos(m - 1) 'this gets the positive number
+            Dim minvalue As Object = histpos(0) 'this gets the negative number
+            Dim maxvalue As Object = histpos(m - 1) 'this gets the positive number
             ' The band half-width is the oscillator's range times peakdetect; values from -2 to 3
             ' with peakdetect 0.1 give 0.5 on each side of the first value. Inside the loop it is
             ' recomputed from the highest value for positive points and from the lowest value
             ' otherwise.
-            Dim histint As Object = (histhighpos - histlowpos) * peakdetect
+            Dim halfwidth As Object = (maxvalue - minvalue) * peakdetect
             Dim t As Object
-            Dim b As Object = howmanypeaks(0) - histint
-            Dim s As Object = howmanypeaks(0) + histint
-            Dim sell As String
-            Dim buy As String
-            Dim buytot As Object
-            Dim selltot As Object
-            Dim bsin As Object
-            Dim ssin As Object
-            ' The code in sell (1 or 3) is placed at the lowest point after a downward break, and
-            ' GetJsonString draws 1 and 3 as buys. The code in buy (2 or 5) goes at the highest
+            Dim b As Object = oscvalues(0) - halfwidth
+            Dim s As Object = oscvalues(0) + halfwidth
+            Dim buylabel As String
+            Dim selllabel As String
+            Dim highvalue As Object
+            Dim lowvalue As Object
+            Dim highindex As Object
+            Dim lowindex As Object
+            ' The code in buylabel (1 or 3) is placed at the lowest point after a downward break, and
+            ' GetJsonString draws 1 and 3 as buys. The code in selllabel (2 or 5) goes at the highest
             ' point after an upward break and is drawn as a sell.
             If peakdetect = 0.01 Then
-                sell = ",1"
-                buy = ",2"
+                buylabel = ",1"
+                selllabel = ",2"
             Else
-                sell = ",3"
-                buy = ",5"
+                buylabel = ",3"
+                selllabel = ",5"
             End If
             While count < m
-                t = howmanypeaks(count)
+                t = oscvalues(count)
                 If t > 0 Then
-                    histint = histhighpos * peakdetect
+                    halfwidth = maxvalue * peakdetect
                 Else
-                    histint = ((0 - histlowpos) * peakdetect)
+                    halfwidth = ((0 - minvalue) * peakdetect)
                 End If
                 ' Rising above the upper band re-centres the band on this value and starts
-                ' tracking the running maximum (buytot, bsin) for the next marker.
+                ' tracking the running maximum (highvalue, highindex) for the next marker.
                 If t > s Then
                     If disabletallied = 1 Then
-                        Dim sellfill As String = ssin & sell
-                        upperarray.Add(sellfill)
+                        Dim buytext As String = lowindex & buylabel
+                        upperarray.Add(buytext)
                     End If
-                    b = t - histint
-                    s = t + histint
+                    b = t - halfwidth
+                    s = t + halfwidth
                     disabletallied = 0
-                    buytot = t
-                    bsin = count
+                    highvalue = t
+                    highindex = count
                 End If
-                If buytot <= t Then
-                    buytot = t
-                    bsin = count
+                If highvalue <= t Then
+                    highvalue = t
+                    highindex = count
                 End If
                 ' Falling below the lower band re-centres the band and starts tracking the running
-                ' minimum (selltot, ssin).
+                ' minimum (lowvalue, lowindex).
                 If t < b Then
                     If disabletallied = 0 Then
-                        Dim buyfill As String = bsin & buy
-                        upperarray.Add(buyfill)
+                        Dim selltext As String = highindex & selllabel
+                        upperarray.Add(selltext)
                     End If
-                    s = t + histint
-                    b = t - histint
+                    s = t + halfwidth
+                    b = t - halfwidth
                     disabletallied = 1
-                    selltot = t
-                    ssin = count
+                    lowvalue = t
+                    lowindex = count
                 End If
-                If selltot >= t Then
-                    selltot = t
-                    ssin = count
+                If lowvalue >= t Then
+                    lowvalue = t
+                    lowindex = count
                 End If
                 buysell.Add(0) 'sets up the array with 0's
                 count += 1
@@ -1399,9 +1399,9 @@ Module splitchart4
                 'bounces
                 buysell.Clear()
                 If Form13.pdata = "Daily" Then
-                    buysell.AddRange(FindPeaksAndTroughs(howmanypeaks))
+                    buysell.AddRange(FindPeaksAndTroughs(oscvalues))
                 Else
-                    buysell.AddRange(FindPeaksAndTroughsDynamic(howmanypeaks))
+                    buysell.AddRange(FindPeaksAndTroughsDynamic(oscvalues))
                 End If
             End If
             ' Sign crossings of the integral decide here: negative to positive gives 3 and
@@ -1472,7 +1472,7 @@ Module splitchart4
                     Try
                         splitcount = acc.Split(","c)
                         If CDbl(splitcount(1)) = 3 Then 'buy sell on macd
-                            If howmanypeaks(CInt(splitcount(0))) > 0 Then
+                            If oscvalues(CInt(splitcount(0))) > 0 Then
                                 buysell.RemoveAt(CInt(splitcount(0)))
                                 buysell.Insert(CInt(splitcount(0)), "0")
                             End If
