@@ -839,7 +839,7 @@ depth:
         Try
             Dim m As Integer = 0
             Dim dsc As Integer = 80
-            Dim n As Integer = syvanix.Count() - 80
+            Dim n As Integer = syvanix.Count() - dsc
             Dim p = 0.05
             Dim q As New ArrayList
             Dim r As New ArrayList
@@ -942,7 +942,7 @@ depth:
             If tradetype = 0 Then
                 Dim stdev = 51
                 Dim dev As New ArrayList
-                dev.AddRange(stdevline(80, n))
+                dev.AddRange(stdevline(dsc, n))
                 t.Clear()
                 Dim red = 0
                 ' The loop starts at 51 because dev(stdev - 50) and q(stdev - 1) must exist. An

@@ -441,7 +441,7 @@ Module splitchart1
                     ' A last bar later than that widens the range to the last bar plus 1000
                     ' seconds. Example: a last bar at 16:00 is 25200 s after 09:00, so the axis
                     ' spans 26200 s and ends at 16:16:40.
-                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > 23700 Then
+                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > axisspan Then
                         axisspan = DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) + 1000
                     End If
                     .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart)).ToOADate
@@ -621,7 +621,7 @@ Module splitchart1
                     axisspan = 23700
                     Dim lasttimestr As String = timeList(timeList.Count - 1)
                     Dim lastbartime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString
-                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > 23700 Then
+                    If DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) > axisspan Then
                         axisspan = DateTimeToUnixTimestamp(lastbartime) - DateTimeToUnixTimestamp(sessionstart) + 1000
                     End If
                     .ScaleManualMin = UnixTimestampToDateTime(DateTimeToUnixTimestamp(sessionstart)).ToOADate

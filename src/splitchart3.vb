@@ -480,7 +480,7 @@ Module splitchart3
                     Dim timeX As String = timeList(timeList.Count - 1)
                     Dim z As Int64 = ichart.DateTimeToUnixTimestamp(New DateTime(dateX.Substring(0, 4), dateX.Substring(5, 2), dateX.Substring(8, 2), timeX.Substring(0, 2), timeX.Substring(2, 2), timeX.Substring(4, 2)).ToString)
 
-                    If z - x > 23700 Then
+                    If z - x > y Then
                         y = z - x + 1000
                     End If
 
@@ -658,7 +658,7 @@ Module splitchart3
                     Dim timeX As String = timeList(timeList.Count - 1)
                     Dim z As Int64 = ichart.DateTimeToUnixTimestamp(New DateTime(dateX.Substring(0, 4), dateX.Substring(5, 2), dateX.Substring(8, 2), timeX.Substring(0, 2), timeX.Substring(2, 2), timeX.Substring(4, 2)).ToString)
 
-                    If z - x > 23700 Then
+                    If z - x > y Then
                         y = z - x + 1000
                     End If
 

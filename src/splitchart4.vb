@@ -400,7 +400,7 @@ Module splitchart4
                     Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
                     ' A later last bar ends the range 1000 s after it. A last bar at 16:00 is
                     ' 25200 s after 09:00, so diff becomes 26200 and the range ends at 16:16:40.
-                    If lastbartime - sessionstart > 23700 Then
+                    If lastbartime - sessionstart > diff Then
                         diff = lastbartime - sessionstart + 1000
                     End If
                     .ScaleManualMin = (UnixTimestampToDateTime(sessionstart)).ToOADate()
@@ -544,7 +544,7 @@ Module splitchart4
                     Dim diff = 23700
                     Dim lasttimestr As String = timeList(timeList.Count - 1)
                     Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
-                    If lastbartime - sessionstart > 23700 Then
+                    If lastbartime - sessionstart > diff Then
                         diff = lastbartime - sessionstart + 1000
                     End If
                     .ScaleManualMin = (UnixTimestampToDateTime(sessionstart)).ToOADate()
