@@ -541,8 +541,7 @@ Module MarketDataService
     ''' </summary>
     Public Function closelists(m As Integer, n As Integer)
         Try
-            Dim liststr As ArrayList = closeList.GetRange(m, n)
-            Return liststr
+            Return closeList.GetRange(m, n)
         Catch ex As Exception
 
         End Try
@@ -569,8 +568,7 @@ Module MarketDataService
             Dim x As DateTime = dateList(dateList.Count - 1)
             ' The date is returned as M/D/Y text without zero padding; on any failure today's date
             ' is returned as a Date instead of text.
-            Dim tt As String = x.Month & "/" & x.Day & "/" & x.Year
-            Return tt
+            Return x.Month & "/" & x.Day & "/" & x.Year
         Catch ex As Exception
             Return Date.Now.Date
         End Try

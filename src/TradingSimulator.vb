@@ -175,8 +175,7 @@ Module TradingSimulator
             ' An index outside the lists throws, the catch swallows it and the function returns
             ' Nothing; tradesignals and trendreversal test for that. Where both lists still hold
             ' the pad the result is 0.
-            Dim f = ((wmalist(n) - wmaema(n)) / (wmalist(n))) * 100
-            Return f
+            Return ((wmalist(n) - wmaema(n)) / (wmalist(n))) * 100
         Catch ex As Exception
         End Try
     End Function
@@ -302,8 +301,7 @@ Module TradingSimulator
             ' Calculate the variance
             Dim variance As Double = sumOfSquaredDifferences / data.Count
             ' Calculate the standard deviation
-            Dim standardDeviation As Double = Math.Sqrt(variance)
-            Return standardDeviation
+            Return Math.Sqrt(variance)
         Catch ex As Exception
         End Try
     End Function

@@ -339,8 +339,7 @@ Module intraday
     Function datelists(m As Integer, n As Integer)
 
         Try
-            Dim s = dateList.GetRange(m, n)
-            Return s
+            Return dateList.GetRange(m, n)
         Catch ex As Exception
 
         End Try
@@ -507,8 +506,7 @@ Module intraday
 
     Function vollists(m As Integer, n As Integer)
         Try
-            Dim s = volList.GetRange(m, n)
-            Return s
+            Return volList.GetRange(m, n)
         Catch ex As Exception
 
         End Try

@@ -1124,8 +1124,7 @@ Module splitchart1
     ''' </summary>
     Public Function datelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = dateList.GetRange(m, n)
-            Return list
+            Return dateList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1196,8 +1195,7 @@ Module splitchart1
 
     Public Function timelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = timeList.GetRange(m, n)
-            Return list
+            Return timeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1226,43 +1224,37 @@ Module splitchart1
 
     Public Function openlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = openList.GetRange(m, n)
-            Return list
+            Return openList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function closelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = closeList.GetRange(m, n)
-            Return list
+            Return closeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function highlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = highList.GetRange(m, n)
-            Return list
+            Return highList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function lowlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = lowList.GetRange(m, n)
-            Return list
+            Return lowList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function endlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = endList.GetRange(m, n)
-            Return list
+            Return endList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function vollists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim list As ArrayList = volList.GetRange(m, n)
-            Return list
+            Return volList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1386,8 +1378,7 @@ Module splitchart1
             ' Recomputes the percent gap between wmalist and wmaema at bar n. It is only
             ' meaningful after create has run on the current lists. An out-of-range n falls into
             ' the Catch and returns Nothing.
-            Dim wvalue1 = ((wmalist(n) - wmaema(n)) / wmalist(n)) * 100
-            Return wvalue1
+            Return ((wmalist(n) - wmaema(n)) / wmalist(n)) * 100
         Catch ex As Exception
         End Try
     End Function

@@ -1116,8 +1116,7 @@ Module splitchart2
     ''' </summary>
     Public Function datelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = dateList.GetRange(m, n)
-            Return (tempdate)
+            Return dateList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1185,8 +1184,7 @@ Module splitchart2
     End Function
     Public Function timelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = timeList.GetRange(m, n)
-            Return (tempdate)
+            Return timeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1216,45 +1214,39 @@ Module splitchart2
 
     Public Function openlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = openList.GetRange(m, n)
-            Return (tempdate)
+            Return openList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function closelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = closeList.GetRange(m, n)
-            Return (tempdate)
+            Return closeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function highlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = highList.GetRange(m, n)
-            Return (tempdate)
+            Return highList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
     Public Function lowlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = lowList.GetRange(m, n)
-            Return (tempdate)
+            Return lowList.GetRange(m, n)
 
         Catch ex As Exception
         End Try
     End Function
     Public Function endlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = endList.GetRange(m, n)
-            Return (tempdate)
+            Return endList.GetRange(m, n)
 
         Catch ex As Exception
         End Try
     End Function
     Public Function vollists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim tempdate As ArrayList = volList.GetRange(m, n)
-            Return (tempdate)
+            Return volList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1386,8 +1378,7 @@ Module splitchart2
     ''' </summary>
     Public Function franklin(ByVal n As Integer)
         Try
-            Dim res As Object = ((wmalist(n) - wmaema(n)) / (wmalist(n))) * 100
-            Return (res)
+            Return ((wmalist(n) - wmaema(n)) / (wmalist(n))) * 100
         Catch ex As Exception
         End Try
     End Function

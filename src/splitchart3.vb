@@ -1220,8 +1220,7 @@ Module splitchart3
     ''' </summary>
     Public Function datelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim datelist2 As ArrayList = dateList.GetRange(m, n)
-            Return datelist2
+            Return dateList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1297,8 +1296,7 @@ Module splitchart3
 
     Public Function timelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim timeList2 As ArrayList = timeList.GetRange(m, n)
-            Return timeList2
+            Return timeList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1330,8 +1328,7 @@ Module splitchart3
 
     Public Function openlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim openlist2 As ArrayList = openList.GetRange(m, n)
-            Return openlist2
+            Return openList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1339,8 +1336,7 @@ Module splitchart3
 
     Public Function closelists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim closelist2 As ArrayList = closeList.GetRange(m, n)
-            Return closelist2
+            Return closeList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1348,8 +1344,7 @@ Module splitchart3
 
     Public Function highlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim highlist2 As ArrayList = highList.GetRange(m, n)
-            Return highlist2
+            Return highList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1357,8 +1352,7 @@ Module splitchart3
 
     Public Function lowlists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim lowlist2 As ArrayList = lowList.GetRange(m, n)
-            Return lowlist2
+            Return lowList.GetRange(m, n)
         Catch e As Exception
 
         End Try
@@ -1367,16 +1361,14 @@ Module splitchart3
     Public Function endlists(ByVal m As Integer, ByVal n As Integer)
 
         Try
-            Dim endlist2 As ArrayList = endList.GetRange(m, n)
-            Return endlist2
+            Return endList.GetRange(m, n)
         Catch e As Exception
         End Try
     End Function
 
     Public Function vollists(ByVal m As Integer, ByVal n As Integer)
         Try
-            Dim vollist2 As ArrayList = volList.GetRange(m, n)
-            Return vollist2
+            Return volList.GetRange(m, n)
         Catch e As Exception
         End Try
     End Function
@@ -1522,8 +1514,7 @@ Module splitchart3
     Public Function franklin(ByVal n As Integer)
         Try
 
-            Dim frankx = (((wmalist.Item(n) - wmaema.Item(n)) / wmalist.Item(n)) * 100)
-            Return frankx
+            Return (((wmalist.Item(n) - wmaema.Item(n)) / wmalist.Item(n)) * 100)
 
         Catch ex As Exception
 
@@ -1536,8 +1527,7 @@ Module splitchart3
     Public Function franklinema(ByVal n As Integer)
 
         Try
-            Dim frankxema = frankema.Item(n)
-            Return frankxema
+            Return frankema.Item(n)
 
         Catch ex As Exception
 

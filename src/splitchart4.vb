@@ -991,8 +991,7 @@ Module splitchart4
     ''' </summary>
     Public Function datelists(m As Integer, n As Integer)
         Try
-            Dim results = dateList.GetRange(m, n)
-            Return results
+            Return dateList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1058,8 +1057,7 @@ Module splitchart4
 
     Public Function timelists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = timeList.GetRange(m, n)
-            Return results
+            Return timeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1089,48 +1087,42 @@ Module splitchart4
 
     Public Function openlists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = openList.GetRange(m, n)
-            Return results
+            Return openList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function closelists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = closeList.GetRange(m, n)
-            Return results
+            Return closeList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function highlists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = highList.GetRange(m, n)
-            Return results
+            Return highList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function lowlists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = lowList.GetRange(m, n)
-            Return results
+            Return lowList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function endlists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = endList.GetRange(m, n)
-            Return results
+            Return endList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function vollists(m As Integer, n As Integer)
         Try
-            Dim results As ArrayList = volList.GetRange(m, n)
-            Return results
+            Return volList.GetRange(m, n)
         Catch ex As Exception
         End Try
     End Function
@@ -1254,16 +1246,14 @@ Module splitchart4
     ''' </summary>
     Public Function franklin(n As Integer)
         Try
-            Dim result = (((wmalist(n) - wmaema(n)) / wmalist(n)) * 100)
-            Return result
+            Return (((wmalist(n) - wmaema(n)) / wmalist(n)) * 100)
         Catch ex As Exception
         End Try
     End Function
 
     Public Function franklinema(n As Integer)
         Try
-            Dim result = frankema(n)
-            Return result
+            Return frankema(n)
         Catch ex As Exception
         End Try
     End Function
