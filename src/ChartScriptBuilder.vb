@@ -13,7 +13,6 @@ Module ChartScriptBuilder
         ' Baseline of the symbol label in the top-left corner. It moves down to 25 when the
         ' browser is narrower than 630 pixels.
         Dim ystart As Integer = 15
-        Dim xstart As String = ""
         Dim movestart As Integer
         If Form13.WebBrowser2.Width < 630 Then
             ystart = 25

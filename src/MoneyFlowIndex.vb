@@ -18,7 +18,6 @@ Module MoneyFlowIndex
             Dim posl As Double = 0
             Dim negl As Double = 0
             Dim posm As Integer = 1
-            Dim negm As Integer = 1
             Dim count As Integer = 0
             Dim countl As Integer = 0
             Dim countr As Integer = 0

@@ -470,15 +470,10 @@ Module TradingSimulator
         Dim AvgOfValues As Decimal
         Dim dsum As Decimal
         Dim allval As Decimal
-        Dim intcount As Decimal
-        Dim sumsubs As Decimal
-        Dim eachfrank
         Dim variance
         Dim stdev
-        Dim newarr() As Decimal
         AvgOfValues = (ArrayOfValues(0) + ArrayOfValues(1) + ArrayOfValues(2) _
                     + ArrayOfValues(3) + ArrayOfValues(4)) / ArrayOfValues.Length
-        sumsubs = Decimal.Zero
         For Each allval In ArrayOfValues
             dsum += New Decimal((Math.Pow(CDbl(allval - AvgOfValues), 2.0)))
         Next
@@ -876,7 +871,6 @@ Module TradingSimulator
         'Set the relevant variables
         Dim WMAPeriod As Integer = 50
         Dim EMAPeriod As Integer = 25
-        Dim FrankEMAPeriod As Integer = 5
 
         Dim pi As Integer = 0
         Dim pj As Integer = 0
@@ -892,21 +886,15 @@ Module TradingSimulator
         Dim WMA_EMAAlpha As Object
         Dim WMA_CurrentWMA As Object
         Dim WMA_PresentEMA As Object
-        Dim ppj As Integer = 0
-        Dim pCalcSum As Integer
 
         Dim wmahist As New ArrayList
-        Dim frankhist As New ArrayList
         Dim emahist As New ArrayList
-        Dim reversedome As New ArrayList
 
         Try
             smalllist.Add(newclose)
 
             emahist.Clear()
-            frankhist.Clear()
             wmahist.Clear()
-            reversedome.Clear()
 
             ' 2 / 26 is about 0.0769 for the 25-period EMA; the WMA weights below sum to 1 + 2 +
             ' ... + 50 = 1275.

@@ -24,7 +24,6 @@ Module canvas
         ' bbsmaldistance, so lowering it to 70 raises the height2 multiplier to 1.35.
         Dim bigwindow As Integer = 80
         Dim crosshair As String = ""
-        Dim broosh2 As String
         Dim firsttickgap As String
         Dim secondtickgap As String
         Dim heightmargin As String
@@ -49,7 +48,6 @@ Module canvas
         '#############################
         windowsheight = Form13.WebBrowser2.Height - 75
 
-        broosh2 = (Form13.WebBrowser2.Top + (Form13.WebBrowser2.Width / 2))
 
         '##################################################
         '## Setting time for the data source plot base on#

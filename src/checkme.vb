@@ -274,7 +274,6 @@ Module checkme
     ''' must have filled it; otherwise Item throws and Nothing is returned.
     ''' </summary>
     Public Function result()
-        Dim g As Integer = 1
         Dim o As Integer = 0
         Dim ak As Integer = 0
         Try

@@ -215,7 +215,6 @@ Module normalchart
     ''' with errorcall = 1 on any failure.
     ''' </summary>
     Function metaday(stock As String, realdir As String, type As String, period As String)
-        Dim dateStart As DateTime
         Dim rangetp As Integer
         Dim metaStock As New TradingTools.MetaLib
         Try
@@ -644,22 +643,11 @@ Module normalchart
         Dim newcloseList As ArrayList = New ArrayList()
         Dim newvolList As ArrayList = New ArrayList()
         Dim row As Integer = 0
-        Dim highset As Integer = 0
         Dim h As Double
-        Dim l As Double
-        Dim op As Double
-        Dim vl As Double
         Dim gap As Integer
         Dim itd As String
         Dim newdate As String
-        Dim newd3 As String
         Dim newtime As String
-        Dim newhigh As String
-        Dim newlow As String
-        Dim newopen As String
-        Dim newclose As String
-        Dim newvol As String
-        Dim newitd As String
         Try
             While row <= countlist() - period
                 gap = row + (period - 1)

@@ -432,7 +432,7 @@ Module splitchart1
                     Dim lastdatestr As String
                     Dim axisspan As Integer
                     lastdatestr = dateList(dateList.Count - 1)
-                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
+                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), 9, 0, 0).ToString
                     ' The default X range is 23700 seconds (6 h 35 min) from 09:00 on the last
                     ' date.
                     axisspan = 23700
@@ -617,7 +617,7 @@ Module splitchart1
                     Dim lastdatestr As String
                     Dim axisspan As Integer
                     lastdatestr = dateList(dateList.Count - 1)
-                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString
+                    Dim sessionstart As DateTime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), 9, 0, 0).ToString
                     axisspan = 23700
                     Dim lasttimestr As String = timeList(timeList.Count - 1)
                     Dim lastbartime = New DateTime(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString
@@ -835,7 +835,6 @@ Module splitchart1
         Dim lastDate As Date = Date.Today
         Dim currentdate As Double = lastDate.ToOADate
         Dim year As Integer = lastDate.Year
-        Dim day2 As Integer = lastDate.DayOfYear
         Dim period As String = "1d"
         Dim periodnum As Integer
         If interval = 2 Then
@@ -861,8 +860,8 @@ Module splitchart1
         periodnum = Math.Round(whole / 365, 0)
         ' The start is 01:00 on the first day and the end is 22:00 today. These are used only by
         ' the second-host retry.
-        startdate = DateTimeToUnixTimestamp(New DateTime(year2, month2, day, CInt("01"), CInt("00"), CInt("00")).ToString())
-        enddate = DateTimeToUnixTimestamp(New DateTime(year, month, day1, CInt("22"), CInt("00"), CInt("00")).ToString())
+        startdate = DateTimeToUnixTimestamp(New DateTime(year2, month2, day, 1, 0, 0).ToString())
+        enddate = DateTimeToUnixTimestamp(New DateTime(year, month, day1, 22, 0, 0).ToString())
         dateList.Clear()
         d3dateList.Clear()
         timeList.Clear()

@@ -826,7 +826,6 @@ Module splitchart2
         Dim dayoffset As Object
         Dim xstart As Date
         Dim totalyears As Integer
-        Dim currday As Integer = dte.DayOfYear
         If interval = 2 Then
             interv = "5d"
         ElseIf interval = 5 Then

@@ -394,7 +394,7 @@ Module splitchart4
                     Dim lastdatestr As String = dateList(dateList.Count - 1)
                     ' The x range starts at 09:00 on the last row's date, and diff 23700 s (6 h 35
                     ' min) ends it at 15:35.
-                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
+                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), 9, 0, 0).ToString)
                     Dim diff = 23700
                     Dim lasttimestr As String = timeList(timeList.Count - 1)
                     Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
@@ -540,7 +540,7 @@ Module splitchart4
                     .DateTimeFormat = "h:mm"
                     .ScaleMode = XYChartNETCtl.ScaleModes.Manual
                     Dim lastdatestr As String = dateList(dateList.Count - 1)
-                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt("09"), CInt("00"), CInt("00")).ToString)
+                    Dim sessionstart = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), 9, 0, 0).ToString)
                     Dim diff = 23700
                     Dim lasttimestr As String = timeList(timeList.Count - 1)
                     Dim lastbartime = DateTimeToUnixTimestamp(New Date(CInt(lastdatestr.Substring(0, 4)), CInt(lastdatestr.Substring(5, 2)), CInt(lastdatestr.Substring(8, 2)), CInt(lasttimestr.Substring(0, 2)), CInt(lasttimestr.Substring(2, 2)), CInt(lasttimestr.Substring(4, 2))).ToString)
@@ -725,8 +725,6 @@ Module splitchart4
         Dim status As Integer = 0
         Dim todaydate As Date = DateTime.Today
         Dim today = todaydate.ToOADate
-        Dim currentyear As Integer = todaydate.Year
-        Dim currentday As Integer = todaydate.DayOfYear
         Dim period As String = "1d"
         If interval = 2 Then
             period = "5d"
@@ -750,8 +748,8 @@ Module splitchart4
         ' 183 gives "0y".
         Dim yeardif As Integer = CInt(Math.Round(dayadd / 365, 0))
         ' The fallback window runs from 01:00 local on the start date to 22:00 local today.
-        startdate = DateTimeToUnixTimestamp(New Date(yr1, mo1, da1, CInt("01"), CInt("00"), CInt("00")).ToString)
-        enddate = DateTimeToUnixTimestamp(New Date(yr2, mo2, da2, CInt("22"), CInt("00"), CInt("00")).ToString)
+        startdate = DateTimeToUnixTimestamp(New Date(yr1, mo1, da1, 1, 0, 0).ToString)
+        enddate = DateTimeToUnixTimestamp(New Date(yr2, mo2, da2, 22, 0, 0).ToString)
         dateList.Clear()
         d3dateList.Clear()
         timeList.Clear()
