@@ -62,8 +62,8 @@ Partial Public Class Form1
                     tcount += 1
                 Loop
                 tcount = 0
-                Dim red As Random
-                red = New Random
+                Dim rand As Random
+                rand = New Random
                 Dim colorNames() As String = {"blue", "red", "green", "black", "brown", "deepskyblue", "indigo", "lime", "magenta", "gray", "cyan", "pink", "tan", "yellow", "orange", "olive", "lavender", "gold", "purple", "lightgreen", "orchid", "khaki", "turquoise", "darkblue", "darkcyan", "darkgray", "darkmagenta", "darkorange", "darkred"}
                 Do While (tcount < portsymbol.Count)
                     ' Profiles from index 27 on get a random opaque color. A new Random is created
@@ -71,7 +71,7 @@ Partial Public Class Form1
                     If (tcount < 27) Then
                         .Profile(tcount).LineColor = Color.FromName(colorNames(tcount))
                     Else
-                        .Profile(tcount).LineColor = Color.FromArgb(255, red.Next(0, 255), red.Next(0, 255), red.Next(0, 255))
+                        .Profile(tcount).LineColor = Color.FromArgb(255, rand.Next(0, 255), rand.Next(0, 255), rand.Next(0, 255))
                     End If
                     tcount += 1
                 Loop
@@ -201,8 +201,8 @@ Partial Public Class Form1
             ' Only the first entry with a matching symbol is read. The same rule applies to the
             ' write below.
             For Each entry As Xml.XmlNode In itemlist
-                Dim series As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
-                If series Then
+                Dim matched As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
+                If matched Then
                     i = 1
                     date2 = entry.Item("date").InnerText
                     prevprice = entry.Item("price").InnerText
@@ -249,8 +249,8 @@ Partial Public Class Form1
                 _xmlDocument.Load("portfolio.xml")
                 itemlist = _xmlDocument.GetElementsByTagName(database(numbase))
                 For Each entry As Xml.XmlNode In itemlist
-                    Dim series As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
-                    If series Then
+                    Dim matched As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
+                    If matched Then
                         entry.Item("date").InnerText = pin(0)
                         entry.Item("price").InnerText = pin(1)
                         entry.Item("quantity").InnerText = pin(2)
@@ -296,8 +296,8 @@ Partial Public Class Form1
             Dim itemlist As Xml.XmlNodeList
             itemlist = _xmlDocument.GetElementsByTagName(database(numbase))
             For Each entry As Xml.XmlNode In itemlist
-                Dim series As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
-                If series Then
+                Dim matched As Boolean = String.Equals(currentsymbol, entry.Item("symbol").InnerText)
+                If matched Then
                     MsgBox("This stock " & currentname & " already exists in your watchlist")
                     count = 1
                     Return
@@ -309,12 +309,12 @@ Partial Public Class Form1
                 ' Defaults come from the last entry of the current quote lists: its date and its
                 ' low.
                 Dim date1 = CDate(ichart.datelst(ichart.countlist(0) - 1))
-                Dim last = ichart.lowlst(ichart.countlist(0) - 1)
+                Dim lowprice = ichart.lowlst(ichart.countlist(0) - 1)
                 ' Cut to 7 characters, e.g. 123.456789 becomes "123.456".
-                If last.ToString.Length > 7 Then
-                    last = last.ToString.Substring(0, 7)
+                If lowprice.ToString.Length > 7 Then
+                    lowprice = lowprice.ToString.Substring(0, 7)
                 End If
-                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", CDate(date1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & last)
+                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", CDate(date1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & lowprice)
                 If str = "" Then Return
                 Dim validate As New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
                 Dim vmatch = validate.Match(str)

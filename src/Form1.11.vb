@@ -12,9 +12,9 @@ Partial Public Class Form1
             Dim xmln As XmlNodeList =
            _xmlDocument.GetElementsByTagName(database(numbase))
             For Each node As XmlNode In xmln
-                Dim nodesymbol As Boolean = String.Equals(currentsymbol, node.Item("symbol").InnerText)
+                Dim matched As Boolean = String.Equals(currentsymbol, node.Item("symbol").InnerText)
 
-                If nodesymbol = True Then
+                If matched = True Then
                     check = 1
                     Exit For
                 End If
@@ -48,8 +48,8 @@ Partial Public Class Form1
 
                 For Each node As XmlNode In xmln1
 
-                    Dim nodesymbol As Boolean = String.Equals(currentsymbol, node.Item("symbol").InnerText)
-                    If nodesymbol = True Then
+                    Dim matched As Boolean = String.Equals(currentsymbol, node.Item("symbol").InnerText)
+                    If matched = True Then
                         ' Only the first node with a matching symbol is removed and saved.
                         ' Duplicates of the same symbol stay.
                         node.ParentNode.RemoveChild(node)
@@ -214,14 +214,14 @@ Partial Public Class Form1
                     ' missing or malformed, today's date is used instead.
                     datex = CDate(dateofadd(2) & "-" & dateofadd(0) & "-" & dateofadd(1))
                 Catch ex As Exception
-                    Dim crrentyear As String
+                    Dim currentyear As String
                     Dim currentmonth As String
-                    Dim currentdate As String
+                    Dim currentday As String
 
-                    crrentyear = CStr(Now.Year)
+                    currentyear = CStr(Now.Year)
                     currentmonth = CStr(Now.Month)
-                    currentdate = CStr(Now.Day)
-                    datex = CDate(crrentyear & "-" & currentmonth & "-" & currentdate)
+                    currentday = CStr(Now.Day)
+                    datex = CDate(currentyear & "-" & currentmonth & "-" & currentday)
                 End Try
 
                 pricex = node.Item("price").InnerText
@@ -230,17 +230,17 @@ Partial Public Class Form1
                 DataArray(0, mi + 1) = 0
 
 
-                Dim yahtrans As Object
+                Dim respcode As Object
 
                 ' The one-month request is made only when ichart.yahooresponse is True and fewer
                 ' than six stocks are watched. Otherwise the request uses "5d" and "1d".
                 If ichart.yahooresponse = True And watchsymbol.Count < 6 Then
-                    yahtrans = ichart.Onemonth(symbolx)
+                    respcode = ichart.Onemonth(symbolx)
                 Else
-                    yahtrans = ichart.YahooPartner(symbolx, "5d", "1d")
+                    respcode = ichart.YahooPartner(symbolx, "5d", "1d")
                 End If
 
-                If yahtrans = 200 Then
+                If respcode = 200 Then
                     Dim delta As Object
                     ' The last entry of the returned lists is the latest quote. Its date and close
                     ' give this stock's point.
@@ -252,12 +252,12 @@ Partial Public Class Form1
                         ' quote date is plotted at x = 11.
                         delta = enddate.ToOADate - datex.ToOADate + 1
 
-                        Dim dbyd = ichart.closelst(lastindex)
+                        Dim lastclose = ichart.closelst(lastindex)
 
 
                         ' Rounded to three decimals before scaling, so the percent keeps one
                         ' decimal. Added at 50, last close 55.6: 0.112 * 100 = 11.2.
-                        Dim totalpercentage = Math.Round(((dbyd - pricex) / pricex), 3) * 100
+                        Dim totalpercentage = Math.Round(((lastclose - pricex) / pricex), 3) * 100
 
                         DataArray(1, mi) = CDbl(delta)
                         DataArray(1, mi + 1) = CDbl(totalpercentage)

@@ -14,8 +14,8 @@ Partial Public Class Form1
     Dim filename As String
 
     Private Sub DataGridView1_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellValueChanged
-        Dim columnnumber As Object
-        Dim columncount As Integer = 2
+        Dim colend As Object
+        Dim colindex As Integer = 2
         Try
             ' Edits in column 0 are ignored, because the symbol is the key used to find the XML
             ' node.
@@ -23,15 +23,15 @@ Partial Public Class Form1
                 ' Flags any character other than a digit, '/' or '.'; a successful match means the
                 ' cell is invalid. Matching starts at index 0, so every character is checked.
                 Dim reg As New Regex("[^/\.0-9]")
-                If filename = "portfolio.xml" Then columnnumber = 5 'portfolio
-                If filename = "watchlist.xml" Then columnnumber = 5 'watchlist
-                If filename = "tradebook.xml" Then columnnumber = 8 'tradebook
-                ' Checks columns 2 up to columnnumber - 1: columns 2-4 for the portfolio and
+                If filename = "portfolio.xml" Then colend = 5 'portfolio
+                If filename = "watchlist.xml" Then colend = 5 'watchlist
+                If filename = "tradebook.xml" Then colend = 8 'tradebook
+                ' Checks columns 2 up to colend - 1: columns 2-4 for the portfolio and
                 ' watchlist, columns 2-7 for the tradebook.
-                While columncount < columnnumber
+                While colindex < colend
                     Dim match As Match
-                    If DataGridView1.CurrentRow.Cells(columncount).Value <> "N/A" Then
-                        match = reg.Match(CStr(DataGridView1.CurrentRow.Cells(columncount).Value))
+                    If DataGridView1.CurrentRow.Cells(colindex).Value <> "N/A" Then
+                        match = reg.Match(CStr(DataGridView1.CurrentRow.Cells(colindex).Value))
                     Else
                         match = reg.Match("0", 1)
                     End If
@@ -44,14 +44,14 @@ Partial Public Class Form1
                         DataGridView1.CurrentCell.Selected = False
                         Exit Sub
                     End If
-                    columncount = columncount + 1
+                    colindex = colindex + 1
                 End While
 
                 ' Turns MM/dd/yyyy into yyyy-MM-dd before IsDate, e.g. "03/15/2021" becomes
                 ' "2021-03-15". A value with fewer than two slashes throws here and ends in the
                 ' catch-all message.
-                Dim xyz As String() = DataGridView1.CurrentRow.Cells(2).Value.Split("/")
-                Dim given_date As String = xyz(2) + "-" + xyz(0) + "-" + xyz(1)
+                Dim dateparts As String() = DataGridView1.CurrentRow.Cells(2).Value.Split("/")
+                Dim given_date As String = dateparts(2) + "-" + dateparts(0) + "-" + dateparts(1)
 
                 If Not IsDate(given_date) Then
 
@@ -70,10 +70,10 @@ Partial Public Class Form1
                             TableToolStripMenuItem2_Click(Me, e)
                             Exit Sub
                         End If
-                        Dim xyz2 As String() = DataGridView1.CurrentRow.Cells(5).Value.Split("/")
-                        Dim g2date As String = xyz2(2) + "-" + xyz2(0) + "-" + xyz2(1)
+                        Dim selldateparts As String() = DataGridView1.CurrentRow.Cells(5).Value.Split("/")
+                        Dim sell_date As String = selldateparts(2) + "-" + selldateparts(0) + "-" + selldateparts(1)
 
-                        If Not IsDate(g2date) Then
+                        If Not IsDate(sell_date) Then
                             MsgBox("The date should be in MM/dd/yyyy format")
                             TableToolStripMenuItem2_Click(Me, e)
                             Exit Sub

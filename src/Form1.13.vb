@@ -16,10 +16,10 @@ Partial Public Class Form1
         Dim purchaseprice As String
         Dim purchasequantity As String
         Dim delete As Integer = 0
-        Dim count As Integer
+        Dim respcode As Integer
         Dim count1 As Integer = 0
-        Dim count2 As Integer = 0
-        Dim sellquantity As String
+        Dim found As Integer = 0
+        Dim sellinput As String
         Dim str As String
         Dim i1 As Integer = 100
         Try
@@ -29,17 +29,17 @@ Partial Public Class Form1
             _xmlDocument.Load(filename)
             Dim nodelist As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
             Dim listcount As Integer
-            ' count2 becomes 1 only when the selected row's symbol is present in the open file.
+            ' found becomes 1 only when the selected row's symbol is present in the open file.
             ' Otherwise the user is asked to select a stock.
             For Each node As XmlNode In nodelist
 
                 If Equals(DataGridView1.CurrentRow.Cells(0).Value, node.Item("symbol").InnerText) = True Then
-                    count2 = 1
+                    found = 1
                     Exit For
                 End If
             Next
             listcount = nodelist.Count
-            If count2 = 1 Then
+            If found = 1 Then
                 ' The watchlist is handled by its own delete routine. The file is reloaded
                 ' afterwards, and the table is refreshed only if the node count dropped, meaning
                 ' something was removed.
@@ -87,10 +87,10 @@ Partial Public Class Form1
                     ToolStripProgressBar2.Visible = True
                     ToolStripProgressBar2.Value = 10
                     symbol = symbol.Replace("&", "%26")
-                    count = ichart.Onemonth(symbol)
+                    respcode = ichart.Onemonth(symbol)
                     ' Only a return value of 200 continues to the sale prompt. Any other value
                     ' shows the retry message.
-                    If count = 200 Then
+                    If respcode = 200 Then
                         Dim date1 As Date
                         Dim date2 As String
                         ' The last entry, at index countlist(0) - 1, supplies the newest date and
@@ -102,10 +102,10 @@ Partial Public Class Form1
                         ToolStripProgressBar2.Value = 50
                         ' The defaults are the latest date and close plus the full held quantity,
                         ' so accepting them records a sale of the whole holding.
-                        sellquantity = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete from portfolio", date2 & "," & lastprice & "," & purchasequantity)
+                        sellinput = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete from portfolio", date2 & "," & lastprice & "," & purchasequantity)
 
                         ' InputBox returns an empty string on Cancel.
-                        If sellquantity = "" Then
+                        If sellinput = "" Then
                             ContextMenuStrip2.Items(1).Enabled = False
                             ToolStripProgressBar2.Value = 100
                             ToolStripProgressBar2.Visible = False
@@ -113,7 +113,7 @@ Partial Public Class Form1
                             Exit Sub
                         End If
                         Dim regexcheck1 As New Regex("[^/,\.0-9]")
-                        Dim match = regexcheck1.Match(sellquantity)
+                        Dim match = regexcheck1.Match(sellinput)
                         If match.Success = True Then
                             MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                             ToolStripProgressBar2.Value = 100
@@ -124,7 +124,7 @@ Partial Public Class Form1
                         Dim values As String() = {}
                         ' The input must be in the order date, price, quantity. With fewer than
                         ' three fields, the index access throws and ends in the catch block.
-                        values = sellquantity.Split(New Char() {","c})
+                        values = sellinput.Split(New Char() {","c})
                         values(1) = System.Text.RegularExpressions.Regex.Replace(values(1), "/", "")
                         values(2) = System.Text.RegularExpressions.Regex.Replace(values(2), "/", "")
                         Dim strDate As String() = {}
@@ -158,8 +158,8 @@ Partial Public Class Form1
                         Dim xfrag As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment
                         ' Markup that does not parse throws and lands in the catch block.
                         xfrag.InnerXml = str
-                        Dim nodes As XmlNode = _xmlDocument.DocumentElement
-                        nodes.AppendChild(xfrag)
+                        Dim root As XmlNode = _xmlDocument.DocumentElement
+                        root.AppendChild(xfrag)
                         _xmlDocument.Save("tradebook.xml")
                         ToolStripProgressBar2.Value = 100
                         ' This compares the quantity text exactly. A full sale is taken only when

@@ -17,9 +17,9 @@ Partial Public Class Form1
         ' Totals are Integer, so each added amount is rounded to a whole number as it is added,
         ' and a total past the Integer range throws into the outer Catch, which shows the
         ' connection message.
-        Dim sum, suminvestment, sumcurrentvalue, sumroi As Integer
+        Dim sumprofit, suminvestment, sumcurrentvalue, sumroi As Integer
 
-        Dim linklist As New List(Of Stringvalue1)()
+        Dim tablerows As New List(Of Stringvalue1)()
 
         Try
 
@@ -41,10 +41,10 @@ Partial Public Class Form1
                 Dim rowlimit As Object = Int(Screen.PrimaryScreen.Bounds.Height / 22)
                 Dim blankrow As Integer = 0
                 While blankrow < rowlimit + 1
-                    linklist.Add(New Stringvalue1(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
+                    tablerows.Add(New Stringvalue1(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
                     blankrow += 1
                 End While
-                DataGridView1.DataSource = linklist
+                DataGridView1.DataSource = tablerows
                 DataGridView1.CurrentCell.Selected = False
                 filename = "portfolio.xml"
                 XyChartNETCtl.BringToFront()
@@ -72,7 +72,7 @@ Partial Public Class Form1
 
             _xmlDocument.Load("portfolio.xml")
             Dim xmllist As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim namex, symbolx, pricex, quantityx, changex, percentx, highx, lowx, volx, timex As Object
+            Dim namex, symbolx, pricex, quantityx, changex, percentx, highx, lowx, volx, respcode As Object
 
             For Each i As XmlNode In xmllist
                 ' Progress is taken before the current holding is processed and is measured
@@ -100,13 +100,13 @@ Partial Public Class Form1
                 ' requested.
                 Dim datecheck As Boolean = ichart.yahooresponse And portsymbol.Count < 6
                 If datecheck = True Then
-                    timex = ichart.Onemonth(symbolx)
+                    respcode = ichart.Onemonth(symbolx)
                 Else
-                    timex = ichart.YahooPartner(symbolx, "5d", "1d")
+                    respcode = ichart.YahooPartner(symbolx, "5d", "1d")
                 End If
                 ' Only a result of 200 fills the price columns. Any other result gives a row of
                 ' N/A values that adds nothing to the totals.
-                Dim obj1 As Boolean = timex = 200
+                Dim obj1 As Boolean = respcode = 200
                 If obj1 = True Then
                     ' The newest point in the fetched series supplies the quote date, time and
                     ' last price.
@@ -143,15 +143,15 @@ Partial Public Class Form1
                         changex = "N/A"
                         profit = 0
                     End Try
-                    sum += profit
+                    sumprofit += profit
                     suminvestment += pricex * quantityx
                     sumcurrentvalue += lastprice * quantityx
                     ' The colour loops below depend on this column order: 8 is the daily change, 9
                     ' is the gain with "%", and 10 is the profit.
-                    linklist.Add(New Stringvalue1(symbolx, namex, datex, pricex, quantityx, currtime, lastprice, days, percentx, changex & "%", profit))
+                    tablerows.Add(New Stringvalue1(symbolx, namex, datex, pricex, quantityx, currtime, lastprice, days, percentx, changex & "%", profit))
 
                 Else
-                    linklist.Add(New Stringvalue1(symbolx, namex, datex, pricex, quantityx, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
+                    tablerows.Add(New Stringvalue1(symbolx, namex, datex, pricex, quantityx, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
                 End If
                 row += 1
             Next i
@@ -160,24 +160,24 @@ Partial Public Class Form1
             ' Filler rows are sized at 22 pixels each to reach screen height. Once the holdings
             ' alone exceed the screen, 15 filler rows are added instead.
             Dim obj As Boolean = (row * 22) <= Screen.PrimaryScreen.Bounds.Height
-            Dim lastrow
+            Dim fillercount
             If obj = True Then
-                lastrow = Int((Screen.PrimaryScreen.Bounds.Height - row * 22) / 22)
+                fillercount = Int((Screen.PrimaryScreen.Bounds.Height - row * 22) / 22)
             Else
-                lastrow = 15
+                fillercount = 15
             End If
-            If lastrow < 3 Then lastrow = 3
+            If fillercount < 3 Then fillercount = 3
             Dim fillrow As Integer = 0
-            While fillrow < lastrow + 1
-                linklist.Add(New Stringvalue1(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
+            While fillrow < fillercount + 1
+                tablerows.Add(New Stringvalue1(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
                 fillrow += 1
             End While
-            DataGridView1.DataSource = linklist
+            DataGridView1.DataSource = tablerows
             DataGridView1.CurrentCell.Selected = False
             ' The four total rows are written into the first filler rows that follow the holdings,
             ' in columns 9 and 10.
             DataGridView1.Rows(row).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(row).Cells(10).Value = sum & ""
+            DataGridView1.Rows(row).Cells(10).Value = sumprofit & ""
             DataGridView1.Rows(row + 1).Cells(9).Value = "Total Investment"
             DataGridView1.Rows(row + 1).Cells(10).Value = suminvestment & ""
             DataGridView1.Rows(row + 2).Cells(9).Value = "Current Value"
@@ -185,7 +185,7 @@ Partial Public Class Form1
             DataGridView1.Rows(row + 3).Cells(9).Value = "ROI"
             ' Integer / yields a Double, so zero investment shows NaN% or Infinity% here instead
             ' of throwing.
-            DataGridView1.Rows(row + 3).Cells(10).Value = Round(sum / suminvestment * 100, 1) & "%"
+            DataGridView1.Rows(row + 3).Cells(10).Value = Round(sumprofit / suminvestment * 100, 1) & "%"
             Dim f As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
             DataGridView1.Rows(row).Cells(9).Style.Font = f
             DataGridView1.Rows(row).Cells(10).Style.Font = f

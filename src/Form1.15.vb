@@ -71,7 +71,7 @@ Partial Public Class Form1
             ToolStripProgressBar2.Maximum = 100
             ToolStripProgressBar2.Value = 0
             ToolStripProgressBar2.Visible = True
-            Dim dow As Integer = 0
+            Dim rowcount As Integer = 0
             _xmlDocument.Load("watchlist.xml")  'open watchlist file to read the name, symbol and price entered earlier by user
             ' Every element with this tag must have symbol, name, date and price children. A
             ' missing one makes Item return Nothing, InnerText throws, and the whole load ends in
@@ -83,7 +83,7 @@ Partial Public Class Form1
                 ' 37.5, stored as 38). If the file holds more matching elements than
                 ' watchsymbol.Count, the value passes Maximum 100, the bar throws, and the outer
                 ' Catch shows the connection message.
-                ToolStripProgressBar2.Value = dow / watchsymbol.Count * 100
+                ToolStripProgressBar2.Value = rowcount / watchsymbol.Count * 100
                 Dim symbolst As Object = element.Item("symbol").InnerText
                 Dim name As Object = element.Item("name").InnerText
                 Dim addedondst = element.Item("date").InnerText
@@ -97,32 +97,32 @@ Partial Public Class Form1
                     addedon = CDate(Date.Today.Year & "-" & Date.Today.Month & "-" & Date.Today.Day)
                 End Try
                 Dim price As Object = element.Item("price").InnerText
-                Dim close As Object
+                Dim respcode As Object
                 ' Onemonth is used only when ichart.yahooresponse is True and the watchlist has
                 ' fewer than 6 symbols. Otherwise YahooPartner is called with "5d" and "1d".
                 If ichart.yahooresponse = True And watchsymbol.Count < 6 Then
-                    close = ichart.Onemonth(symbolst)
+                    respcode = ichart.Onemonth(symbolst)
                 Else
-                    close = ichart.YahooPartner(symbolst, "5d", "1d")
+                    respcode = ichart.YahooPartner(symbolst, "5d", "1d")
                 End If
                 ' Only a return of 200 counts as success. Any other value gives a row with "N/A"
                 ' quote fields and "0%" changes.
-                If close = 200 Then
+                If respcode = 200 Then
                     ' datelst, timelst, closelst, highlst and lowlst are all read at this same
                     ' index.
                     Dim mostrecent As Integer = ichart.countlist(0) - 1 'latest date available on yahoo
-                    Dim timeday As Date = CDate(ichart.datelst(mostrecent))
-                    Dim timelimit As Date
+                    Dim quotedate As Date = CDate(ichart.datelst(mostrecent))
+                    Dim quotetime As Date
                     Try
-                        timelimit = CDate(ichart.timelst(mostrecent))
+                        quotetime = CDate(ichart.timelst(mostrecent))
                     Catch ex As Exception
-                        timelimit = timeday
+                        quotetime = quotedate
                     End Try
                     Dim noofdays As Object
                     Try
                         ' Days held count both ends, so a stock added on the latest quote date
                         ' shows 1 and one added the day before shows 2.
-                        noofdays = timeday.ToOADate() - addedon.ToOADate() + 1
+                        noofdays = quotedate.ToOADate() - addedon.ToOADate() + 1
                     Catch ex As Exception
                         noofdays = 1
                     End Try
@@ -145,26 +145,26 @@ Partial Public Class Form1
                         percentageChange = "0"
                     End Try
 
-                    list.Add(New Stringvalue6(symbolst, name, addedon, price, noofdays, timelimit, recentclose, highprice, lowprice, pchan, percentageChange & "%"))
+                    list.Add(New Stringvalue6(symbolst, name, addedon, price, noofdays, quotetime, recentclose, highprice, lowprice, pchan, percentageChange & "%"))
                 Else
                     list.Add(New Stringvalue6(symbolst, name, addedon, price, "N/A", "N/A", "N/A", "N/A", "N/A", "0%", "0%"))
                 End If
-                dow = dow + 1
+                rowcount = rowcount + 1
             Next
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
-            Dim tablb As Object
+            Dim fillercount As Object
 
             ' Padding fills the rest of the screen at 22 px per row. With height 1080 and 10
             ' stocks, Int(860/22) = 39, and the inclusive loop adds 40 rows. Once the stocks alone
             ' are taller than the screen, 16 blank rows are added.
-            If dow * 22 <= Screen.PrimaryScreen.Bounds.Height Then
-                tablb = Int((Screen.PrimaryScreen.Bounds.Height - dow * 22) / 22)
+            If rowcount * 22 <= Screen.PrimaryScreen.Bounds.Height Then
+                fillercount = Int((Screen.PrimaryScreen.Bounds.Height - rowcount * 22) / 22)
             Else
-                tablb = 15
+                fillercount = 15
             End If
 
-            For y = 0 To tablb
+            For y = 0 To fillercount
                 list.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
             Next
 
@@ -190,8 +190,8 @@ Partial Public Class Form1
             ' Row colour comes from column 10, read as a number once "%" is removed: from -5 up to
             ' 0 (both exclusive) is pale yellow, -5 or lower is pale red, 0 or more is pale green.
             ' "N/A" or other text fails the conversion, and the row keeps the default colour. Only
-            ' the first dow rows are coloured, so padding rows are skipped.
-            For y = 0 To dow - 1
+            ' the first rowcount rows are coloured, so padding rows are skipped.
+            For y = 0 To rowcount - 1
                 Dim pchval As String = DataGridView1.Rows(y).Cells(10).Value
                 Try
                     If pchval.Replace("%", "") < 0 And pchval.Replace("%", "") > -5 Then
@@ -206,7 +206,7 @@ Partial Public Class Form1
                 End Try
             Next
 
-            For y = 0 To dow - 1
+            For y = 0 To rowcount - 1
                 ' Column 9 is coloured the same way. When previousopen was Nothing, pchan is
                 ' "N/A", so this cell stays uncoloured.
                 Dim pchval As String = DataGridView1.Rows(y).Cells(9).Value
@@ -223,7 +223,7 @@ Partial Public Class Form1
 
             ' This cuts the text and does not round it: "123.4567" becomes "123.45". Cells shorter
             ' than 7 characters are left alone.
-            For rc = 0 To dow - 1
+            For rc = 0 To rowcount - 1
                 Try
                     If DataGridView1.Rows(rc).Cells(6).Value.ToString.Length > 6 Then
                         DataGridView1.Rows(rc).Cells(6).Value = DataGridView1.Rows(rc).Cells(6).Value.ToString.Substring(0, 6)

@@ -74,8 +74,8 @@ Partial Public Class Form1
             End With
 
             ''creating array of the data profiles
-            Dim d1, d2 As DateTime, buydate_ As Object, sellprice_ As Object, buyprice_ As Object, daystraded_ As Object
-            Dim list1_ As New ArrayList, list2_ As New ArrayList
+            Dim d1, d2 As DateTime, percgain_ As Object, sellprice_ As Object, buyprice_ As Object, daystraded_ As Object
+            Dim dayslist_ As New ArrayList, gainlist_ As New ArrayList
             ''extracting the xml data
             _xmlDocument.Load("tradebook.xml")
             Dim mainnodelist As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
@@ -92,13 +92,12 @@ Partial Public Class Form1
                 daystraded_ = d2.ToOADate - d1.ToOADate + 1
                 buyprice_ = CType(Node("buyprice").InnerText, Object)
                 sellprice_ = CType(Node("sellprice").InnerText, Object)
-                ' buydate_ holds the percentage gain here, not a date. It is rounded to one
-                ' decimal: a buy at 50 and a sell at 55 give 10.0. The prices are text held in
+                ' percgain_ is rounded to one decimal: a buy at 50 and a sell at 55 give 10.0. The prices are text held in
                 ' Object, so the arithmetic relies on late-bound conversion to numbers.
-                buydate_ = Math.Round(((sellprice_ - buyprice_) / buyprice_) * 100, 1)
+                percgain_ = Math.Round(((sellprice_ - buyprice_) / buyprice_) * 100, 1)
                 ''adding the values to the list
-                list1_.Add(daystraded_)
-                list2_.Add(buydate_)
+                dayslist_.Add(daystraded_)
+                gainlist_.Add(percgain_)
             Next
 
             ''-----------------setting the first value to 0-----------------------------
@@ -117,18 +116,18 @@ Partial Public Class Form1
             Dim k_, l_ As Integer
             k_ = 0
             l_ = 0
-            ' This loop reads list1_ and list2_ by tradebook position, so the XML must hold at
+            ' This loop reads dayslist_ and gainlist_ by tradebook position, so the XML must hold at
             ' least tbook.Count trade nodes. With fewer nodes the lookup throws and the catch
             ' shows the error message.
             While (k_ < tbook.Count)
                 ' A trade whose sell date comes before its buy date, or whose gain is above 200%,
                 ' is drawn at 0,0 instead of its real values.
-                If (list1_(k_) < 1 Or list2_(k_) > 200) Then
+                If (dayslist_(k_) < 1 Or gainlist_(k_) > 200) Then
                     DataArray(1, l_) = 0
                     DataArray(1, l_ + 1) = 0
                 Else
-                    DataArray(1, l_) = list1_(k_)
-                    DataArray(1, l_ + 1) = list2_(k_)
+                    DataArray(1, l_) = dayslist_(k_)
+                    DataArray(1, l_ + 1) = gainlist_(k_)
                 End If
                 l_ = l_ + 2
                 k_ = k_ + 1
@@ -173,9 +172,9 @@ Partial Public Class Form1
             ' count_ starts at 1, so after the loop it is one more than the number of trades. With
             ' 3 trades it is 4: rows 0-2 hold the trades, row 3 stays blank, row 4 gets "Total
             ' P/L" and row 5 gets "ROI".
-            Dim count_ As Integer = 1, total_buy_short As Integer = 0, investment_short As Integer = 0
+            Dim count_ As Integer = 1, total_profit As Integer = 0, investment_short As Integer = 0
             Dim daystraded_ As Double
-            Dim buyprice_, sellprice_, percgain_, ppershare_, buyquant_, sellquant_ As Object
+            Dim buyprice_, sellprice_, percgain_, profit_, buyquant_, sellquant_ As Object
             Dim c1 As New List(Of Stringvalue)
             news = 0
             Timer1.Enabled = False
@@ -204,13 +203,13 @@ Partial Public Class Form1
                 percgain_ = Math.Round(((sellprice_ - buyprice_) / buyprice_) * 100, 1)
                 ' Profit uses the sell quantity: a buy at 50, a sell at 55 and 100 shares sold
                 ' give 500.
-                ppershare_ = Math.Round(((sellprice_ - buyprice_) * sellquant_), 0)
+                profit_ = Math.Round(((sellprice_ - buyprice_) * sellquant_), 0)
                 ' Both totals are Integer, so each amount added is rounded to a whole number.
-                total_buy_short += ppershare_
+                total_profit += profit_
                 ' Investment uses the buy quantity, not the sell quantity.
                 investment_short += (buyprice_ * buyquant_)
                 c1.Add(New Stringvalue(Node("symbol").InnerText, Node("name").InnerText, Node("buydate").InnerText, _
-                      buyprice_, buyquant_, Node("selldate").InnerText, sellprice_, sellquant_, daystraded_, percgain_ & "%", ppershare_))
+                      buyprice_, buyquant_, Node("selldate").InnerText, sellprice_, sellquant_, daystraded_, percgain_ & "%", profit_))
                 count_ += 1
 
             Next
@@ -234,10 +233,10 @@ Partial Public Class Form1
             DataGridView1.CurrentCell.Selected = False
 
             DataGridView1.Rows(count_).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(count_).Cells(10).Value = total_buy_short & ""
+            DataGridView1.Rows(count_).Cells(10).Value = total_profit & ""
             DataGridView1.Rows(count_ + 1).Cells(9).Value = "ROI"
             ' ROI is total profit divided by total investment: 500 on 5000 shows "10%".
-            DataGridView1.Rows(count_ + 1).Cells(10).Value = Math.Round((total_buy_short / investment_short) * 100, 1) & "%"
+            DataGridView1.Rows(count_ + 1).Cells(10).Value = Math.Round((total_profit / investment_short) * 100, 1) & "%"
             Dim newFontb As New System.Drawing.Font("Microsoft Sans Serif", 8, FontStyle.Bold)
             DataGridView1.Rows(count_).Cells(9).Style.Font = newFontb
             DataGridView1.Rows(count_).Cells(10).Style.Font = newFontb

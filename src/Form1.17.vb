@@ -15,7 +15,7 @@ Partial Public Class Form1
         Dim b1 = 0 'Start index for the moving average lists
         Dim enddate As Date
         Dim prevdate As Date
-        Dim margin As Integer
+        Dim fontsize As Integer
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim k As Integer = 0
@@ -27,7 +27,7 @@ Partial Public Class Form1
 
         Dim f As Font
         Dim x As Integer = 0
-        Dim s1, s2, s3, s4, s5
+        Dim ema1, ema2, hgt, vsbl, simu
 
         Try
             Try
@@ -40,31 +40,31 @@ Partial Public Class Form1
                 ' back to the defaults.
                 If nodeCount1 = 1 Then
                     For Each node1 As XmlNode In nodelist1
-                        s1 = node1.Item("ema1").InnerText
-                        s2 = node1.Item("ema2").InnerText
-                        s3 = node1.Item("height").InnerText
-                        s4 = node1.Item("visible").InnerText
-                        s5 = node1.Item("simulate").InnerText
+                        ema1 = node1.Item("ema1").InnerText
+                        ema2 = node1.Item("ema2").InnerText
+                        hgt = node1.Item("height").InnerText
+                        vsbl = node1.Item("visible").InnerText
+                        simu = node1.Item("simulate").InnerText
                     Next
                 Else
                     ' These defaults match the ones used when reading the file fails.
-                    s1 = 12
-                    s2 = 26
-                    s3 = 50
-                    s4 = "True"
-                    s5 = "True"
+                    ema1 = 12
+                    ema2 = 26
+                    hgt = 50
+                    vsbl = "True"
+                    simu = "True"
                 End If
             Catch ex As Exception
-                s1 = 12
-                s2 = 26
-                s3 = 50
-                s4 = "True"
-                s5 = "True"
+                ema1 = 12
+                ema2 = 26
+                hgt = 50
+                vsbl = "True"
+                simu = "True"
             End Try
 
             ' A height value that is not a number throws here, and the outer handler reports it as
             ' a download failure.
-            heloc = CInt(s3)
+            heloc = CInt(hgt)
             ' The scroll bar sits just under the upper pane. Example: a chart 1000 high with
             ' height 60 gives 600 + 10 - 10 = 600.
             HScrollBar1.Top = CInt((XyChartNETCtl.Height * (heloc / 100)) + (10 + (50 - heloc)))
@@ -85,9 +85,9 @@ Partial Public Class Form1
 
                 .YStacking = True
                 .NumYStacks = 2
-                .YStack(0).HeightPercentage = CSng(s3)
+                .YStack(0).HeightPercentage = CSng(hgt)
                 ' The two stacks always add up to 100 percent of the chart height.
-                .YStack(1).HeightPercentage = 100 - s3
+                .YStack(1).HeightPercentage = 100 - hgt
                 .YStack(0).NumYScales = 1
                 .YStack(1).NumYScales = 1
 
@@ -177,13 +177,13 @@ Partial Public Class Form1
                     .LineColor = Color.White
                 End With
                 .Profile(0).Label = "close value"
-                .Profile(1).Label = "EMA(" & s1 & ")"
-                .Profile(2).Label = "EMA(" & s2 & ")"
+                .Profile(1).Label = "EMA(" & ema1 & ")"
+                .Profile(2).Label = "EMA(" & ema2 & ")"
 
                 ' The visible setting must be text that converts to a Boolean. Anything else
                 ' throws, and the outer handler shows the failure message.
-                .Profile(1).Visible = s4
-                .Profile(2).Visible = s4
+                .Profile(1).Visible = vsbl
+                .Profile(2).Visible = vsbl
             End With
 
             ' emax is the list index of the first plotted day. At least 80 earlier points are kept
@@ -376,8 +376,8 @@ Partial Public Class Form1
 
             ' The warning font scales with how much of the screen the form covers. Example: a
             ' 960-wide form on a 1920-wide screen gives Int(7) = 7 point.
-            margin = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
-            f = New Font("Microsoft Sans Serif", margin, FontStyle.Bold)
+            fontsize = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
+            f = New Font("Microsoft Sans Serif", fontsize, FontStyle.Bold)
 
             If x > 0 Then
                 Label3.Top = CInt(XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75)
@@ -420,7 +420,7 @@ Partial Public Class Form1
             ' RunWorkerAsync throws if the worker is already running, hence the IsBusy check. And
             ' does not short-circuit, so all three conditions are evaluated. When the simulation
             ' is not started, any running one is asked to stop.
-            If Not BackgroundWorker2.IsBusy And entry = 0 And s5 = True Then
+            If Not BackgroundWorker2.IsBusy And entry = 0 And simu = True Then
                 BackgroundWorker2.RunWorkerAsync()
             Else
                 TradingSimulator.cancelsimulation = True

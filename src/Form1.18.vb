@@ -31,8 +31,8 @@ Partial Public Class Form1
         Dim cc As Integer
         Dim dat As Object
         Dim be As Integer = 0
-        Dim link, strdate As String
-        Dim linkdate As Date
+        Dim datetext, timetext As String
+        Dim sampletime As Date
         Dim ss As Integer = 0
         Dim ee As Integer = 0
         Dim cn As Integer = 0
@@ -89,8 +89,8 @@ Partial Public Class Form1
             If dat = 200 Then
                 nodintra = nmin
                 intra = 1
-                Dim maj As Object = 5
-                Dim min As Object = 10
+                Dim sma1 As Object = 5
+                Dim sma2 As Object = 10
                 Dim hi, vc, sm As Object
                 Try
                     ' Exactly one settings/YAHOO/realcharts node must exist. Otherwise, or on any
@@ -104,21 +104,21 @@ Partial Public Class Form1
                         Dim n2 As XmlNode = n0.Item(0)
 
                         MovingAverage2.smalist.Clear()
-                        maj = n2.Item("sma1").InnerText
-                        min = n2.Item("sma2").InnerText
+                        sma1 = n2.Item("sma1").InnerText
+                        sma2 = n2.Item("sma2").InnerText
                         hi = n2.Item("height").InnerText
                         vc = n2.Item("visible").InnerText
                         sm = n2.Item("simulate").InnerText
 
                         ' Created in this order; the plot reads them as GetAverage(0, ...) and
                         ' then GetAverage(ichart.countlist(0), ...).
-                        MovingAverage2.createall(maj)
-                        MovingAverage2.createall(min)
+                        MovingAverage2.createall(sma1)
+                        MovingAverage2.createall(sma2)
                     Else
 
                         MovingAverage2.smalist.Clear()
-                        maj = 5
-                        min = 10
+                        sma1 = 5
+                        sma2 = 10
                         hi = 70
                         vc = True
                         sm = True
@@ -128,8 +128,8 @@ Partial Public Class Form1
                 Catch ex As Exception
 
                     MovingAverage2.smalist.Clear()
-                    maj = 5
-                    min = 10
+                    sma1 = 5
+                    sma2 = 10
                     hi = 70
                     vc = True
                     sm = True
@@ -215,7 +215,7 @@ Partial Public Class Form1
                 End If
 
                 Dim ix As Integer = cc
-                Dim wmalst As New ArrayList
+                Dim franklinlst As New ArrayList
                 Dim macdlst As New ArrayList
                 Dim roclst As New ArrayList
                 Dim uselist As New ArrayList
@@ -224,7 +224,7 @@ Partial Public Class Form1
                 ' the indicator series are indexed like ichart.
                 While ix < clslst.Count
                     If ti = 2 Then
-                        wmalst.Add(TradingSimulator.franklin(ix + yy))
+                        franklinlst.Add(TradingSimulator.franklin(ix + yy))
                     ElseIf ti = 6 Then
                         macdlst.Add(MacdIndicator.macddata(ix + yy))
                     ElseIf ti = 8 Then
@@ -237,7 +237,7 @@ Partial Public Class Form1
                 Try
                     If timeinterval = 1 Then
                         If ti = 2 Then
-                            uselist.AddRange(wmalst.GetRange(nodintra - cc, clslst.Count - nodintra))
+                            uselist.AddRange(franklinlst.GetRange(nodintra - cc, clslst.Count - nodintra))
                         ElseIf ti = 6 Then
                             uselist.AddRange(macdlst.GetRange(nodintra - cc, clslst.Count - nodintra))
                         ElseIf ti = 8 Then
@@ -246,7 +246,7 @@ Partial Public Class Form1
 
                     Else
                         If ti = 2 Then
-                            uselist.AddRange(wmalst)
+                            uselist.AddRange(franklinlst)
                         ElseIf ti = 6 Then
                             uselist.AddRange(macdlst)
                         ElseIf ti = 8 Then
@@ -256,7 +256,7 @@ Partial Public Class Form1
                     End If
                 Catch ex As Exception
                     If ti = 2 Then
-                        uselist.AddRange(wmalst)
+                        uselist.AddRange(franklinlst)
                     ElseIf ti = 6 Then
                         uselist.AddRange(macdlst)
                     ElseIf ti = 8 Then
@@ -454,8 +454,8 @@ Partial Public Class Form1
                     ' with True converts that text, so any value other than True or False ends in
                     ' the outer error handler.
                     If vc = True Then
-                        .Profile(1).Label = "SMA(" & maj & ")"
-                        .Profile(2).Label = "SMA(" & min & ")"
+                        .Profile(1).Label = "SMA(" & sma1 & ")"
+                        .Profile(2).Label = "SMA(" & sma2 & ")"
                     End If
                 End With
 
@@ -533,18 +533,18 @@ Partial Public Class Form1
                 ' columns get 1.79E+308, the same value the indicator series are checked against
                 ' below for missing data.
                 While (be < cc)
-                    link = datelst1(be)
-                    strdate = timelst1(be)
+                    datetext = datelst1(be)
+                    timetext = timelst1(be)
                     ' Example: "93000" becomes "093000" and then " 09:30:00", which is appended to
                     ' the date text and parsed as a DateTime.
-                    If strdate.Length = 5 Then
-                        strdate = strdate.Insert(0, "0")
+                    If timetext.Length = 5 Then
+                        timetext = timetext.Insert(0, "0")
                     End If
-                    strdate = strdate.Insert(2, ":")
-                    strdate = strdate.Insert(5, ":")
-                    strdate = strdate.Insert(0, " ")
-                    linkdate = CType(link & strdate, DateTime)
-                    dat = linkdate.ToOADate
+                    timetext = timetext.Insert(2, ":")
+                    timetext = timetext.Insert(5, ":")
+                    timetext = timetext.Insert(0, " ")
+                    sampletime = CType(datetext & timetext, DateTime)
+                    dat = sampletime.ToOADate
                     DataArray(nn, 0) = dat
 
                     DataArray(nn, 1) = ichart.closelst(be + yy)
@@ -602,16 +602,16 @@ Partial Public Class Form1
 
                 End While
                 While (be < clslst.Count)
-                    link = datelst1(be)
-                    strdate = timelst1(be)
-                    If strdate.Length = 5 Then
-                        strdate = strdate.Insert(0, "0")
+                    datetext = datelst1(be)
+                    timetext = timelst1(be)
+                    If timetext.Length = 5 Then
+                        timetext = timetext.Insert(0, "0")
                     End If
-                    strdate = strdate.Insert(2, ":")
-                    strdate = strdate.Insert(5, ":")
-                    strdate = strdate.Insert(0, " ")
-                    linkdate = CType(link & strdate, DateTime)
-                    dat = linkdate.ToOADate
+                    timetext = timetext.Insert(2, ":")
+                    timetext = timetext.Insert(5, ":")
+                    timetext = timetext.Insert(0, " ")
+                    sampletime = CType(datetext & timetext, DateTime)
+                    dat = sampletime.ToOADate
                     DataArray(nn, 0) = dat
 
 

@@ -11,7 +11,7 @@ Partial Public Class Form1
         Dim intcount As Integer
         Dim res
         Dim ko As Integer = 0
-        Dim cm As Integer
+        Dim fontsize As Integer
 
         Try
 
@@ -164,8 +164,8 @@ Partial Public Class Form1
                 ' Scales the overlay font with the form's share of screen width, truncated by Int;
                 ' a 960 wide form on a 1920 screen gives 7. Font needs a size above zero, so it is
                 ' kept at 1 or more.
-                cm = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
-                Dim intfont As New Font("Microsoft Sans Serif", cm, FontStyle.Bold)
+                fontsize = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
+                Dim intfont As New Font("Microsoft Sans Serif", fontsize, FontStyle.Bold)
 
                 ' Equal max and min volume means a flat volume line, so the text overlay replaces
                 ' it.
@@ -314,8 +314,8 @@ Partial Public Class Form1
 
     Public Function intradaylabel()
 
-        Dim intcount As Integer
-        Dim intper As Integer
+        Dim pricecut As Integer
+        Dim changecut As Integer
         Dim posex As Integer
         Dim ppos As Integer
 
@@ -343,8 +343,8 @@ Partial Public Class Form1
             Label6.Text = ""
             Label7.Text = ""
 
-            intcount = 0
-            intper = 0
+            pricecut = 0
+            changecut = 0
 
             lablast = intraday.closelst(intraday.countlist - 1)
 
@@ -390,38 +390,38 @@ Partial Public Class Form1
 
             ' Keeps one digit after the point: "123.456" has its point at 3, so the cut starts at
             ' 5 and leaves "123.4".
-            intcount = posex + 2
+            pricecut = posex + 2
 
             ' The change is cut at its own point, so "+1.234" keeps four characters, "+1.2".
-            intper = ppos + 2
+            changecut = ppos + 2
 
             ' The cut length is taken from lablast and applied to open, high, low and previous,
             ' but only to values whose point is at index 2 or later.
-            If lablast.Length > intcount Then
+            If lablast.Length > pricecut Then
 
                 If lablast.IndexOf(".") >= 2 Then
-                    lablast = lablast.Remove(intcount, lablast.Length - intcount)
+                    lablast = lablast.Remove(pricecut, lablast.Length - pricecut)
                 End If
 
 
                 If labopen.IndexOf(".") >= 2 Then
-                    labopen = labopen.Remove(intcount, labopen.Length - intcount)
+                    labopen = labopen.Remove(pricecut, labopen.Length - pricecut)
                 End If
 
                 If labhigh.IndexOf(".") >= 2 Then
-                    labhigh = labhigh.Remove(intcount, labhigh.Length - intcount)
+                    labhigh = labhigh.Remove(pricecut, labhigh.Length - pricecut)
                 End If
 
                 If lablow.IndexOf(".") >= 2 Then
-                    lablow = lablow.Remove(intcount, lablow.Length - intcount)
+                    lablow = lablow.Remove(pricecut, lablow.Length - pricecut)
                 End If
 
                 If labpre.IndexOf(".") >= 2 Then
-                    labpre = labpre.Remove(intcount, labpre.Length - intcount)
+                    labpre = labpre.Remove(pricecut, labpre.Length - pricecut)
                 End If
 
                 If labchn.IndexOf(".") >= 0 Then
-                    labchn = labchn.Remove(intper, labchn.Length - intper)
+                    labchn = labchn.Remove(changecut, labchn.Length - changecut)
                 End If
 
             End If
@@ -490,7 +490,7 @@ Partial Public Class Form1
 
                 Dim respStream As Stream
                 Dim xDoc As XmlDocument
-                Dim linklst As XmlNodeList
+                Dim itemlist As XmlNodeList
                 Dim tnode As XmlNode
                 Dim link As String
                 Dim title As String
@@ -502,7 +502,7 @@ Partial Public Class Form1
                 respStream = httpResponse.GetResponseStream()
                 xDoc = New XmlDocument
                 xDoc.Load(respStream)
-                linklst = xDoc.SelectNodes("rss/channel/item")
+                itemlist = xDoc.SelectNodes("rss/channel/item")
                 title = ""
                 link = ""
                 descr = ""
@@ -510,9 +510,9 @@ Partial Public Class Form1
                 ' A list grows only for items that carry that element, so titlelist, linklist,
                 ' descrip and newsdate line up by index only when every item has all four. They
                 ' are appended to, never cleared here.
-                For i = 0 To linklst.Count - 1
+                For i = 0 To itemlist.Count - 1
 
-                    tnode = linklst.Item(i).SelectSingleNode("title")
+                    tnode = itemlist.Item(i).SelectSingleNode("title")
 
                     If tnode IsNot Nothing Then
                         title = tnode.InnerText
@@ -522,7 +522,7 @@ Partial Public Class Form1
                         titlelist.Add(title)
                     End If
 
-                    tnode = linklst.Item(i).SelectSingleNode("link")
+                    tnode = itemlist.Item(i).SelectSingleNode("link")
 
                     If tnode IsNot Nothing Then
                         link = tnode.InnerText
@@ -532,7 +532,7 @@ Partial Public Class Form1
                         linklist.Add(link)
                     End If
 
-                    tnode = linklst.Item(i).SelectSingleNode("description")
+                    tnode = itemlist.Item(i).SelectSingleNode("description")
 
                     If tnode IsNot Nothing Then
                         descr = tnode.InnerText
@@ -543,7 +543,7 @@ Partial Public Class Form1
                     End If
 
 
-                    tnode = linklst.Item(i).SelectSingleNode("pubDate")
+                    tnode = itemlist.Item(i).SelectSingleNode("pubDate")
 
                     If tnode IsNot Nothing Then
                         ' pubDate goes through an implicit Date conversion; text that will not

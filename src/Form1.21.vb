@@ -3,19 +3,19 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub TableToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles TableToolStripMenuItem3.Click
-        Dim marketvalueN As [Object]
-        Dim t1a_days
+        Dim respcode As [Object]
+        Dim daysheld
 
         Dim rownumber As Integer = 0
         Dim Datalist As New List(Of Stringvalue6)
         Dim buysymbol As New ArrayList
         Dim buynamelist As New ArrayList
-        Dim buydate As New ArrayList
-        Dim buyprice As New ArrayList
+        Dim buydatelist As New ArrayList
+        Dim buypricelist As New ArrayList
         buysymbol.Clear()
         buynamelist.Clear()
-        buydate.Clear()
-        buyprice.Clear()
+        buydatelist.Clear()
+        buypricelist.Clear()
         Try
 
             ' All timers stay off while the table is rebuilt. Only Timer3 is restarted at the end.
@@ -31,8 +31,8 @@ Partial Public Class Form1
             For Each xn As XmlNode In xnNodes
                 buysymbol.Add(xn("symbol").InnerText)
                 buynamelist.Add(xn("name").InnerText)
-                buydate.Add(xn("date").InnerText)
-                buyprice.Add(xn("price").InnerText)
+                buydatelist.Add(xn("date").InnerText)
+                buypricelist.Add(xn("price").InnerText)
             Next xn
 
             news = 0
@@ -106,50 +106,50 @@ Partial Public Class Form1
                 ' Onemonth is used only when yahooresponse is set and fewer than 6 holdings are
                 ' tracked. Otherwise five days of daily quotes are requested.
                 If yahooresponse = True And buylist.Count < 6 Then
-                    marketvalueN = Onemonth(symbol)
+                    respcode = Onemonth(symbol)
                 Else
-                    marketvalueN = ichart.YahooPartner(symbol, "5d", "1d")
+                    respcode = ichart.YahooPartner(symbol, "5d", "1d")
                 End If
 
 
-                If marketvalueN = 200 Then
+                If respcode = 200 Then
                     '200 is ok and include nodata from yahoo
-                    Dim count
+                    Dim lastindex
                     ' The index of the last entry in the quote lists filled by the fetch above.
-                    count = ichart.countlist(0) - 1
-                    Dim tempdatelst As Date = ichart.datelst(count)
-                    Dim temtimelst As Date
+                    lastindex = ichart.countlist(0) - 1
+                    Dim quotedate As Date = ichart.datelst(lastindex)
+                    Dim quotetime As Date
                     ' If timelst has no entry at that index, the date of the last quote is shown
                     ' instead.
                     Try
-                        temtimelst = timelst(count)
+                        quotetime = timelst(lastindex)
                     Catch
-                        temtimelst = tempdatelst
+                        quotetime = quotedate
                     End Try
 
 
                     Try
                         ' Days held counts both ends. A purchase on the day of the last quote
                         ' gives 1, and a purchase two days before it gives 3.
-                        t1a_days = tempdatelst.ToOADate - date0.ToOADate + 1
+                        daysheld = quotedate.ToOADate - date0.ToOADate + 1
                     Catch
-                        t1a_days = 0
+                        daysheld = 0
                     End Try
 
-                    Dim close As Object = ichart.closelst(count)
+                    Dim close As Object = ichart.closelst(lastindex)
 
                     Dim lastopen As Object = ichart.previousopen()
                     If Object.Equals(lastopen, "N/A") Then lastopen = Nothing
 
-                    Dim high As Object = ichart.highlst(count)
-                    Dim low As Object = ichart.lowlst(count)
+                    Dim high As Object = ichart.highlst(lastindex)
+                    Dim low As Object = ichart.lowlst(lastindex)
                     Dim changepercent As Object = ichart.percentchange()
                     Dim change As Object
 
                     ' On the day of purchase the change is measured against the previous open
                     ' instead of the purchase price. Rounding the fraction to 3 places keeps one
                     ' decimal of percent: close 10.57 and open 10 give 0.057, shown as 5.7.
-                    If t1a_days = 1 Then
+                    If daysheld = 1 Then
                         Try
                             If lastopen IsNot Nothing Then
                                 change = Math.Round((close - lastopen) / lastopen, 3) * 100
@@ -173,7 +173,7 @@ Partial Public Class Form1
 
                     End If
 
-                    Datalist.Add(New Stringvalue6(symbol, name, date0, price, t1a_days, temtimelst, close, high, low, changepercent, change & "%"))
+                    Datalist.Add(New Stringvalue6(symbol, name, date0, price, daysheld, quotetime, close, high, low, changepercent, change & "%"))
                 Else
                     Datalist.Add(New Stringvalue6(symbol, name, date0, price, "N/A", "N/A", "N/A", "N/A", "N/A", "0%", "0%"))
                 End If
@@ -183,17 +183,17 @@ Partial Public Class Form1
 
 
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-            Dim myvalue
+            Dim fillercount
             ' Blank rows pad the table to screen height. With 10 holdings on a 1080-pixel screen,
             ' Int(860 / 22) = 39, so 40 rows. If the holdings already overflow the screen, 16
             ' blank rows are added.
             If i1 * 22 <= Screen.PrimaryScreen.Bounds.Height Then
-                myvalue = Int((Screen.PrimaryScreen.Bounds.Height - i1 * 22) / 22)
+                fillercount = Int((Screen.PrimaryScreen.Bounds.Height - i1 * 22) / 22)
             Else
-                myvalue = 15
+                fillercount = 15
             End If
 
-            For i = 0 To myvalue
+            For i = 0 To fillercount
                 Datalist.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
             Next
             DataGridView1.DataSource = Datalist

@@ -144,7 +144,7 @@ Partial Public Class Form1
                 ' The count cannot be zero here, because an empty list exits above.
                 ToolStripProgressBar2.Value = (x / wantsymbol.Count * 100)
 
-                Dim who As Object = xmlnode("symbol").InnerText
+                Dim symbol As Object = xmlnode("symbol").InnerText
                 Dim whos As Object = xmlnode("name").InnerText
                 Dim at As String = xmlnode("date").InnerText
                 Dim a As Date
@@ -164,23 +164,23 @@ Partial Public Class Form1
                 Dim price1 As Object = xmlnode("price").InnerText
                 DataArray(0, c) = 0
                 DataArray(0, c + 1) = 0
-                Dim wyahoo As Object
+                Dim respcode As Object
                 ' The one-month request is used only when the flag is set and the buy list holds
                 ' fewer than six symbols. Otherwise a 5-day series with 1-day steps is requested.
                 ' A result of 200 means the request succeeded.
                 If ichart.yahooresponse = True And buylist.Count < 6 Then
-                    wyahoo = ichart.Onemonth(who)
+                    respcode = ichart.Onemonth(symbol)
                 Else
-                    wyahoo = ichart.YahooPartner(who, "5d", "1d")
+                    respcode = ichart.YahooPartner(symbol, "5d", "1d")
                 End If
 
-                If wyahoo = 200 Then
+                If respcode = 200 Then
                     ' This is the index of the last entry in the date and close lists, so the most
                     ' recent quote is plotted.
-                    Dim tdy1 As Object = ichart.countlist(0) - 1
-                    Dim sec As Date = CDate(ichart.datelst(tdy1))
+                    Dim lastindex As Object = ichart.countlist(0) - 1
+                    Dim quotedate As Date = CDate(ichart.datelst(lastindex))
 
-                    Dim tdy2 As Object
+                    Dim daysheld As Object
                     Dim percent As Object
                     Dim price2 As Object
 
@@ -188,8 +188,8 @@ Partial Public Class Form1
                         ' This counts days inclusively from the date added to the last quote date.
                         ' A stock added on the day of the last quote gives 1; one added four days
                         ' earlier gives 5.
-                        tdy2 = sec.ToOADate - a.ToOADate + 1
-                        price = ichart.closelst(tdy1)
+                        daysheld = quotedate.ToOADate - a.ToOADate + 1
+                        price = ichart.closelst(lastindex)
                         price2 = ichart.previousopen()
                         If Object.Equals(price2, "N/A") Then
                             price2 = Nothing
@@ -199,7 +199,7 @@ Partial Public Class Form1
                         ' On day 1 the stored price is not used. The change is measured against
                         ' previousopen instead, and a missing value ("N/A") or any arithmetic
                         ' failure plots as 0%.
-                        If tdy2 = 1 Then
+                        If daysheld = 1 Then
                             Try
                                 If Not price2 Is Nothing Then
                                     percent = Math.Round(((price - price2) / price2), 3) * 100
@@ -219,12 +219,12 @@ Partial Public Class Form1
                             percent = Math.Round((price - price1) / price1, 3) * 100
                         End If
 
-                        DataArray(1, c) = tdy2
+                        DataArray(1, c) = daysheld
                         DataArray(1, c + 1) = percent
                     Catch ex1 As Exception
                         ' If any step of the calculation throws, the stock is still plotted at day
                         ' 1 with 0% change, so every profile keeps a point.
-                        tdy2 = 1
+                        daysheld = 1
                         DataArray(1, c) = 1
                         DataArray(1, c + 1) = 0
                     End Try

@@ -70,7 +70,7 @@ Partial Public Class Form1
 
     Private Sub ToolStripButton22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton22.Click
         Dim position As Object
-        Dim count As Integer = 0
+        Dim found As Integer = 0
         Dim m As Integer = 0
 
         Try
@@ -78,14 +78,14 @@ Partial Public Class Form1
             For Each stockItem As Object In stockname
                 If Object.Equals(ToolStripTextBox1.Text, stockItem) Then
                     position = m
-                    count = 1
+                    found = 1
                     Exit For
                 Else
                     m = m + 1
                 End If
             Next
 
-            If count = 1 Then
+            If found = 1 Then
                 ToolStripTextBox1.Text = ""
                 ' The match index in stockname is used directly as a ListBox1 index, which holds
                 ' only while both lists are filled together.
@@ -121,11 +121,11 @@ Partial Public Class Form1
 
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
         Try
-            Dim index As String
+            Dim exchangename As String
             Dim default_symbol As String
             Dim default_name As String
 
-            index = ComboBox1.SelectedItem
+            exchangename = ComboBox1.SelectedItem
 
             ' The visible progress bar means the stock filter is running. The handler returns
             ' before anything is cleared, so the loaded list stays in place.
@@ -145,7 +145,7 @@ Partial Public Class Form1
             _xmlDocument.Load("database.xml")
             Dim xmlNodes As XmlNodeList = _xmlDocument.GetElementsByTagName("exchange")
             For Each xmlNode As XmlNode In xmlNodes
-                If String.Equals(index, xmlNode.Item("name").InnerText) Then
+                If String.Equals(exchangename, xmlNode.Item("name").InnerText) Then
                     ' Holds the stock list file path, not the display name. If no name matches,
                     ' the previous path stays and that file is read again.
                     exchange = xmlNode.Item("file").InnerText
@@ -196,7 +196,7 @@ Partial Public Class Form1
             End Try
 
             'default symbol
-            Select Case index
+            Select Case exchangename
                 Case "ASX-Australia"
                     default_symbol = "^AXJO"
                     default_name = "S&P ASX 200"

@@ -42,9 +42,9 @@ Partial Public Class Form1
             ' deleted. Otherwise the user is offered deletion of the whole list.
             If tabletop = 0 Then
                 _xmlDocument.Load("portfolio.xml")
-                Dim aaa As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-                For Each bbb As XmlNode In aaa
-                    If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
+                Dim nodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+                For Each node As XmlNode In nodes
+                    If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
                         DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
                         Exit Sub
                     End If
@@ -59,17 +59,17 @@ Partial Public Class Form1
             End Select
             _xmlDocument.Load("portfolio.xml")
             Dim list As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim savenodes As Integer = list.Count
+            Dim nodecount As Integer = list.Count
             ' GetElementsByTagName returns a live list, so removal runs from the last index down.
             ' Each removed node drops out of the list without shifting the lower indices still to
             ' be visited.
-            While savenodes > 0
-                Dim nds As XmlNode = list.Item(savenodes - 1)
+            While nodecount > 0
+                Dim nds As XmlNode = list.Item(nodecount - 1)
                 nds.ParentNode.RemoveChild(nds)
                 ' The file is saved after every single removal. If a later removal throws, the
                 ' nodes already removed stay deleted on disk.
                 _xmlDocument.Save("portfolio.xml")
-                savenodes = savenodes - 1
+                nodecount = nodecount - 1
             End While
             ' The in-memory lists and the list box are cleared only after the file has been
             ' emptied.
@@ -101,9 +101,9 @@ Partial Public Class Form1
             ' otherwise offer to clear the whole watchlist.
             If tabletop = 0 Then
                 _xmlDocument.Load("watchlist.xml")
-                Dim aaa As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-                For Each bbb As XmlNode In aaa
-                    If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
+                Dim nodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+                For Each node As XmlNode In nodes
+                    If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
                         DeleteFromWatchlistToolStripMenuItem_Click(Me, e)
                         Exit Sub
                     End If
@@ -118,14 +118,14 @@ Partial Public Class Form1
             End Select
             _xmlDocument.Load("watchlist.xml")
             Dim list As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim savenodes As Integer = list.Count
+            Dim nodecount As Integer = list.Count
             ' Removal goes from the end because the node list is live, and the file is saved after
             ' each node.
-            While savenodes > 0
-                Dim nds As XmlNode = list.Item(savenodes - 1)
+            While nodecount > 0
+                Dim nds As XmlNode = list.Item(nodecount - 1)
                 nds.ParentNode.RemoveChild(nds)
                 _xmlDocument.Save("watchlist.xml")
-                savenodes = savenodes - 1
+                nodecount = nodecount - 1
             End While
             watchsymbol.Clear()
             watchname.Clear()
@@ -153,19 +153,19 @@ Partial Public Class Form1
         ToolStrip1.Renderer = New MainFormToolStripRenderer()
     End Sub
     Function Deletefromtradebook()
-        Dim togg As Integer = 0
+        Dim found As Integer = 0
         Try
             _xmlDocument.Load("tradebook.xml")
-            Dim aaa As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each bbb As XmlNode In aaa
-                If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
-                    togg = 1
+            Dim nodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each node As XmlNode In nodes
+                If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
+                    found = 1
                     Exit For
                 End If
             Next
             ' The confirmation prompt appears only after the stock is known to be in the
             ' tradebook.
-            If togg = 0 Then MsgBox("Stock " + currentname + " not found in your tradebook.", MsgBoxStyle.Exclamation) : Exit Function
+            If found = 0 Then MsgBox("Stock " + currentname + " not found in your tradebook.", MsgBoxStyle.Exclamation) : Exit Function
             Dim response As MsgBoxResult = MsgBox("Do you wish to delete " + currentname + " from tradebook?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.DefaultButton1 + MsgBoxStyle.Question, Nothing)
             Select Case response
                 Case MsgBoxResult.No
@@ -176,9 +176,9 @@ Partial Public Class Form1
             ' The node list is already loaded by the presence check above. Only the first node
             ' with a matching symbol is removed, and the loop stops immediately after modifying
             ' the document.
-            For Each bbb As XmlNode In aaa
-                If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
-                    bbb.ParentNode.RemoveChild(bbb)
+            For Each node As XmlNode In nodes
+                If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
+                    node.ParentNode.RemoveChild(node)
                     _xmlDocument.Save("tradebook.xml")
                     Exit For
                 End If
@@ -204,9 +204,9 @@ Partial Public Class Form1
             ' whole tradebook may be cleared.
             If tabletop = 0 Then
                 _xmlDocument.Load("tradebook.xml")
-                Dim aaa As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-                For Each bbb As XmlNode In aaa
-                    If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
+                Dim nodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+                For Each node As XmlNode In nodes
+                    If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
                         Deletefromtradebook()
                         Exit Sub
                     End If
@@ -221,14 +221,14 @@ Partial Public Class Form1
             End Select
             _xmlDocument.Load("tradebook.xml")
             Dim list As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim savenodes As Integer = list.Count
+            Dim nodecount As Integer = list.Count
             ' Removal goes backwards over the live node list so the lower indices stay valid, and
             ' the file is saved once per node.
-            While savenodes > 0
-                Dim nds As XmlNode = list.Item(savenodes - 1)
+            While nodecount > 0
+                Dim nds As XmlNode = list.Item(nodecount - 1)
                 nds.ParentNode.RemoveChild(nds)
                 _xmlDocument.Save("tradebook.xml")
-                savenodes = savenodes - 1
+                nodecount = nodecount - 1
             End While
             tbook.Clear()
             tname.Clear()
@@ -251,15 +251,15 @@ Partial Public Class Form1
     Private Sub ToolStripButton37_Click(sender As Object, e As EventArgs) Handles ToolStripButton37.Click
         ' Each click creates a new Form2 instance. The button below instead reuses the default
         ' Form2 instance.
-        Dim pppp As New Form2
+        Dim newform2 As New Form2
         Try
             ListBox5.Visible = False
             ListBox6.Visible = False
             ListBox1.Visible = True
             prot = 1
             listlabels()
-            pppp.exch = ComboBox1.SelectedItem
-            pppp.Show()
+            newform2.exch = ComboBox1.SelectedItem
+            newform2.Show()
         Catch ex As Exception
             MsgBox("Error. Unable to open this window.", MsgBoxStyle.Exclamation)
         End Try
@@ -298,14 +298,14 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ToolStripButton41_Click(sender As Object, e As EventArgs) Handles ToolStripButton41.Click
-        Dim tog As Integer = 0
+        Dim found As Integer = 0
         Try
             _xmlDocument.Load("buylist.xml")
-            Dim aaa As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each bbb As XmlNode In aaa
-                If String.Equals(currentsymbol, bbb.Item("symbol").InnerText) Then
+            Dim nodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each node As XmlNode In nodes
+                If String.Equals(currentsymbol, node.Item("symbol").InnerText) Then
                     MsgBox("This stock " + currentname + " already exists in your buylist")
-                    tog = 1
+                    found = 1
                     Exit Sub
                 End If
             Next
@@ -313,16 +313,16 @@ Partial Public Class Form1
             ' step with the file before the new entry is appended.
             If buylist.Count = 0 Then
                 _xmlDocument.Load("buylist.xml")
-                Dim ccc As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-                For Each ddd As XmlNode In ccc
-                    buylist.Add(ddd.Item("symbol").InnerText)
-                    buyname.Add(ddd.Item("name").InnerText)
-                    buydate.Add(ddd.Item("date").InnerText)
-                    buyprice.Add(ddd.Item("price").InnerText)
-                    ListBox2.Items.Add(ddd.Item("name").InnerText)
+                Dim buynodes As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
+                For Each buynode As XmlNode In buynodes
+                    buylist.Add(buynode.Item("symbol").InnerText)
+                    buyname.Add(buynode.Item("name").InnerText)
+                    buydate.Add(buynode.Item("date").InnerText)
+                    buyprice.Add(buynode.Item("price").InnerText)
+                    ListBox2.Items.Add(buynode.Item("name").InnerText)
                 Next
             End If
-            If tog = 0 Then
+            If found = 0 Then
                 ' The default offered is the last loaded chart point: its date and its low price.
                 Dim tradedate As Date = ichart.datelst(ichart.countlist(0) - 1)
                 Dim tradeprice As Object = ichart.lowlst(ichart.countlist(0) - 1)
@@ -396,14 +396,14 @@ Partial Public Class Form1
             End Select
             _xmlDocument.Load("buylist.xml")
             Dim list As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim savenodes As Integer = list.Count
+            Dim nodecount As Integer = list.Count
             ' Removal goes backwards over the live node list, and the file is saved after each
             ' removal.
-            While savenodes > 0
-                Dim nds As XmlNode = list.Item(savenodes - 1)
+            While nodecount > 0
+                Dim nds As XmlNode = list.Item(nodecount - 1)
                 nds.ParentNode.RemoveChild(nds)
                 _xmlDocument.Save("buylist.xml")
-                savenodes = savenodes - 1
+                nodecount = nodecount - 1
             End While
             buylist.Clear()
             buyname.Clear()

@@ -22,7 +22,7 @@ Partial Public Class Form1
         Dim j As Integer = 0
         Dim d As Object
         Dim z As Object
-        Dim qq As Integer = 0
+        Dim missingdata As Integer = 0
         Try
             'For the charts in graph, setup default settings if nothing is saved in the xml file
             Try
@@ -262,9 +262,9 @@ Partial Public Class Form1
                     DataArray(j, 7) = TradingSimulator.wmadata(e + emax)
                     DataArray(j, 8) = d
                     DataArray(j, 9) = TradingSimulator.wmaemadata(e + emax)
-                    ' A value of 1.79E+308 counts as missing here: setting qq to m makes the "Some
+                    ' A value of 1.79E+308 counts as missing here: setting missingdata to m makes the "Some
                     ' data for this chart is missing" label appear further down.
-                    If TradingSimulator.wmadata(e + emax) = 1.79E+308 Then qq = m
+                    If TradingSimulator.wmadata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 2 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = TradingSimulator.franklin(e + emax)
@@ -277,39 +277,39 @@ Partial Public Class Form1
                         DataArray(j, 11) = 1.79E+308
                     End If
 
-                    If TradingSimulator.franklin(e + emax) = 1.79E+308 Then qq = m
+                    If TradingSimulator.franklin(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 3 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = stochastic.fastdata(e + emax)
                     DataArray(j, 8) = d
                     DataArray(j, 9) = stochastic.slowdata(e + emax)
-                    If stochastic.fastdata(e + emax) = 1.79E+308 Then qq = m
+                    If stochastic.fastdata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 4 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = RsiCalculator.rsidata(e + emax)
-                    If RsiCalculator.rsidata(e + emax) = 1.79E+308 Then qq = m
+                    If RsiCalculator.rsidata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 5 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = aroon.oscillator(e + emax)
-                    If aroon.oscillator(e + emax) = 1.79E+308 Then qq = m
+                    If aroon.oscillator(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 6 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = MacdIndicator.macddata(e + emax)
                     DataArray(j, 8) = d
                     DataArray(j, 9) = MacdIndicator.signaldata(e + emax)
-                    If MacdIndicator.macddata(e + emax) = 1.79E+308 Then qq = m
+                    If MacdIndicator.macddata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 7 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = MoneyFlowIndex.mfidata(e + emax)
-                    If MoneyFlowIndex.mfidata(e + emax) = 1.79E+308 Then qq = m
+                    If MoneyFlowIndex.mfidata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 8 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = RocCalculator.rocdata(e + emax)
-                    If RocCalculator.rocdata(e + emax) = 1.79E+308 Then qq = m
+                    If RocCalculator.rocdata(e + emax) = 1.79E+308 Then missingdata = m
                 ElseIf m = 9 Then
                     DataArray(j, 6) = d
                     DataArray(j, 7) = chaikin.GetMoneyFlowValue(e + emax)
-                    If chaikin.GetMoneyFlowValue(e + emax) = 1.79E+308 Then qq = m
+                    If chaikin.GetMoneyFlowValue(e + emax) = 1.79E+308 Then missingdata = m
                 End If
 
 
@@ -322,7 +322,7 @@ Partial Public Class Form1
             ' The warning also shows when the last two dates are more than 7 days apart, e.g.
             ' closes dated 1st and 10th are 9 days apart. With fewer than two dates this indexing
             ' throws, and the outer Catch shows the download message.
-            If dd1.ToOADate - dd2.ToOADate > 7 Then qq = m
+            If dd1.ToOADate - dd2.ToOADate > 7 Then missingdata = m
 
 
             ' The label font scales with form width over screen width, e.g. 960 / 1920 gives
@@ -331,7 +331,7 @@ Partial Public Class Form1
             Dim newpt As Integer = Math.Max(1, Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width)))
             Dim newfont As Font = New Font("Microsoft Sans Serif", newpt, FontStyle.Bold)
 
-            If qq > 0 Then
+            If missingdata > 0 Then
                 Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height * 0.75)
                 Label3.Text = "Some data for this chart is missing"
                 Label3.Font = newfont

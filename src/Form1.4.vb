@@ -94,12 +94,12 @@ Partial Public Class Form1
 
             If intra = 1 Then
                 GroupBox1.Text = "Intraday Call"
-                Dim yesterdate As Date = ichart.datelst(ichart.countlist(0) - 1)
-                Dim yesterdateOAD = yesterdate.ToOADate
+                Dim newestdate As Date = ichart.datelst(ichart.countlist(0) - 1)
+                Dim newestdateOAD = newestdate.ToOADate
                 Dim intraval As Object
-                Dim intraplace As ArrayList
+                Dim sessioncloses As ArrayList
                 intraval = ichart.countlist(0) - 1
-                intraplace = New ArrayList
+                sessioncloses = New ArrayList
                 ' Walks back from the newest bar while the bar is on or after the newest bar's
                 ' date and its time is later than the bar before it. This collects only the
                 ' current session's closes, newest first. Index 0 is never added, and the bar
@@ -108,34 +108,34 @@ Partial Public Class Form1
                     Dim currdate As Date = ichart.datelst(intraval)
                     Dim currtime As Object
                     currtime = ichart.timelst(intraval)
-                    If currdate.ToOADate >= yesterdateOAD And currtime > ichart.timelst(intraval - 1) Then
-                        intraplace.Add(ichart.closelst(intraval))
+                    If currdate.ToOADate >= newestdateOAD And currtime > ichart.timelst(intraval - 1) Then
+                        sessioncloses.Add(ichart.closelst(intraval))
                         intraval = intraval - 1
                     Else
                         intraval = intraval + 1
                         Exit Do
                     End If
                 Loop
-                intraplace.Reverse()
+                sessioncloses.Reverse()
                 ' The list was reversed just above, so it is oldest-first. Open is the first close
                 ' of the session and previous is the close one bar before the last. With fewer
                 ' than two bars, reading Count - 2 throws, and the outer Catch leaves the panel
                 ' blank.
-                lablast = intraplace(intraplace.Count - 1)
-                labopen = intraplace(0)
-                labpre = intraplace(intraplace.Count - 2)
+                lablast = sessioncloses(sessioncloses.Count - 1)
+                labopen = sessioncloses(0)
+                labpre = sessioncloses(sessioncloses.Count - 2)
                 ' Sorting must come after open, last and previous are read, because it destroys
                 ' the time order. After the ascending sort, the first item is the low and the last
                 ' is the high.
-                intraplace.Sort()
-                lablow = intraplace(0)
-                labhigh = intraplace(intraplace.Count - 1)
+                sessioncloses.Sort()
+                lablow = sessioncloses(0)
+                labhigh = sessioncloses(sessioncloses.Count - 1)
                 Try
                     ' The base close depends on whether the newest bar's date equals lastdate. If
                     ' it does, eodtointra(0) is the base; otherwise eodtointra(1). Example: last
                     ' 105 against base 100 gives change 5 and 5% change. Any failure here shows 0
                     ' and 0.
-                    If yesterdateOAD = lastdate.ToOADate Then
+                    If newestdateOAD = lastdate.ToOADate Then
                         labchn = Math.Round(lablast - eodtointra(0), 2)
                         labpchn = (Math.Round((labchn / eodtointra(0)) * 100, 2))
                     Else
@@ -306,16 +306,16 @@ Partial Public Class Form1
                 labpchn = "N/A"
             End If
 
-            Dim nowdate As Date = ichart.datelst(lcount)
+            Dim lastbardate As Date = ichart.datelst(lcount)
             ' Month names are fixed in English, whatever the culture.
             Dim monarray() As String = {"Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec"}
-            Dim mondayte As String = nowdate.Day & " " & monarray(nowdate.Month - 1)
+            Dim lastdatetext As String = lastbardate.Day & " " & monarray(lastbardate.Month - 1)
             ' The caption rows line up with Label2, which holds the first six values, and Label4,
             ' which holds the change and % change.
             Label1.Text = "Last date" & vbNewLine & "Last trade" & vbNewLine & "Day open" & vbNewLine & "Day high" _
             & vbNewLine & "Day low" & vbNewLine & "Previous" & vbNewLine & "Change" & vbNewLine & "% change" & vbNewLine + " "
 
-            Label2.Text = mondayte & vbNewLine & lablast & vbNewLine & labopen _
+            Label2.Text = lastdatetext & vbNewLine & lablast & vbNewLine & labopen _
             & vbNewLine & labhigh & vbNewLine & lablow _
             & vbNewLine & labpre
 

@@ -24,7 +24,7 @@ Partial Public Class Form1
             ' content.
             _xmlDocument.Load("database.xml")
             Dim mlist As XmlNodeList
-            Dim mListstock As XmlNodeList
+            Dim mListdatabase As XmlNodeList
             Dim exchangename As String
             mlist = _xmlDocument.GetElementsByTagName("exchange")
 
@@ -165,15 +165,15 @@ Partial Public Class Form1
             indexsymbol.Clear()
             indexname.Clear()
             _xmlDocument.Load("index.xml")
-            Dim mList1 As XmlNodeList
-            mList1 = _xmlDocument.GetElementsByTagName("YAHOO")
+            Dim mListindex As XmlNodeList
+            mListindex = _xmlDocument.GetElementsByTagName("YAHOO")
             ' Zero YAHOO entries is treated as a corrupt file and ends the program.
-            If mList1.Count = 0 Then
+            If mListindex.Count = 0 Then
                 MsgBox("The file index.xml cannot be empty. This is a critical file." & vbNewLine & "This program needs to close. Please check the program directory.", vbCritical)
                 End
             End If
 
-            For Each mynodes As XmlNode In mList1
+            For Each mynodes As XmlNode In mListindex
                 indexsymbol.Add(mynodes.Item("symbol").InnerText)
                 indexname.Add(mynodes.Item("name").InnerText)
             Next
@@ -181,11 +181,11 @@ Partial Public Class Form1
             ListBox4.Items.Clear()
             ' database.xml is loaded again because index.xml replaced it in _xmlDocument.
             _xmlDocument.Load("database.xml")
-            mListstock = _xmlDocument.GetElementsByTagName("database")
+            mListdatabase = _xmlDocument.GetElementsByTagName("database")
             Dim num As Integer = 0
 
             ' display database lists
-            For Each node As XmlNode In mListstock
+            For Each node As XmlNode In mListdatabase
                 Do While num < node.ChildNodes.Count
                     ' Database names are the element names of the children. The same names are
                     ' used as tag names in the portfolio, watchlist and trade-book files, and
@@ -218,9 +218,9 @@ Partial Public Class Form1
             watchname.Clear()
             ListBox6.Items.Clear()
             _xmlDocument.Load("watchlist.xml")
-            Dim mList3 As XmlNodeList
-            mList3 = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each node As XmlNode In mList3
+            Dim mListwatch As XmlNodeList
+            mListwatch = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each node As XmlNode In mListwatch
                 ' ListBox6, watchsymbol and watchname are kept parallel by index.
                 ListBox6.Items.Add(node.Item("name").InnerText)
                 watchsymbol.Add(node.Item("symbol").InnerText)
@@ -232,9 +232,9 @@ Partial Public Class Form1
             tname.Clear()
             ListBox7.Items.Clear()
             _xmlDocument.Load("tradebook.xml")
-            Dim mList7 As XmlNodeList
-            mList7 = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each node As XmlNode In mList7
+            Dim mListtrade As XmlNodeList
+            mListtrade = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each node As XmlNode In mListtrade
                 ' tbook, tname and ListBox7 are kept parallel by index.
                 tbook.Add(node.Item("symbol").InnerText)
                 tname.Add(node.Item("name").InnerText)

@@ -36,10 +36,10 @@ Partial Public Class Form1
             End Try
             badresults = 0
 
-            Dim hit As Integer = 0
+            Dim stockindex As Integer = 0
 
-            ' hit indexes stockname, so stockname must match stocksymbol position for position.
-            ' hit rises for every symbol, skipped or failed, so the two lists stay aligned.
+            ' stockindex indexes stockname, so stockname must match stocksymbol position for position.
+            ' stockindex rises for every symbol, skipped or failed, so the two lists stay aligned.
             For Each stock In stocksymbol
                 If BackgroundWorker1.CancellationPending = True Then
                     Exit For
@@ -54,52 +54,52 @@ Partial Public Class Form1
                     'skip
                 Else
                     ' Trips only after more than 10 symbols, when over 80% of them failed. For
-                    ' example, 9 bad out of 11 is 81.8% and stops the scan. hit also counts
+                    ' example, 9 bad out of 11 is 81.8% and stops the scan. stockindex also counts
                     ' skipped "^" symbols, so they lower the ratio.
-                    If badresults / hit * 100 > 80 And hit > 10 Then
+                    If badresults / stockindex * 100 > 80 And stockindex > 10 Then
                         rankstocks = False
                         BackgroundWorker1.CancelAsync()
                         MsgBox("Unable to contact data server. Exiting scanner.", MsgBoxStyle.Exclamation)
                         Exit For
                     End If
-                    Dim cont As Object = MarketDataService.YahooPartner(stock, "6mo", "1d", "quote")
-                    If cont = 200 Then
+                    Dim respcode As Object = MarketDataService.YahooPartner(stock, "6mo", "1d", "quote")
+                    If respcode = 200 Then
                         analyze_old()
                         ' Fetches again and runs analyze only when the last franklin value from
                         ' the 6-month daily data is below -2.5. Otherwise the analyze_old results
                         ' are used.
                         If checkme.franklin(checkme.franklin.Count - 1) < -2.5 And yahooresponse = True Then
-                            cont = scanfast(stock)
-                            If cont = 200 Then
+                            respcode = scanfast(stock)
+                            If respcode = 200 Then
                                 analyze()
                             End If
                         End If
-                        ranklist(stock, stockname(hit))
+                        ranklist(stock, stockname(stockindex))
                         Dim res As Integer = result()
 
                         If res = 1 Then
                             buylist.Add(stock)
-                            buyname.Add(stockname(hit))
+                            buyname.Add(stockname(stockindex))
                             ' All four buy lists are appended together so they stay parallel. The
                             ' save loop reads them by one shared index.
                             buydate.Add(MarketDataService.datelst)
                             buyprice.Add(MarketDataService.closelst)
-                            ListBox2.Items.Add(stockname(hit))
+                            ListBox2.Items.Add(stockname(stockindex))
                         ElseIf res = 2 Then
                             selllist.Add(stock)
-                            sellname.Add(stockname(hit))
-                            ListBox3.Items.Add(stockname(hit))
+                            sellname.Add(stockname(stockindex))
+                            ListBox3.Items.Add(stockname(stockindex))
                         End If
-                    ElseIf cont = 403 Or cont = 999 Or cont = 501 Then
+                    ElseIf respcode = 403 Or respcode = 999 Or respcode = 501 Then
                         BackgroundWorker1.CancelAsync()
-                        MsgBox("Receiving a response code of " & cont & " for " & stock)
+                        MsgBox("Receiving a response code of " & respcode & " for " & stock)
                     End If
                 End If
-                hit = hit + 1
+                stockindex = stockindex + 1
 
                 ' ReportProgress takes an Integer, so a fraction is rounded. For example, 25 of
                 ' 200 gives 12.5, which becomes 12.
-                Dim progress As Object = hit * 100 / stocksymbol.Count
+                Dim progress As Object = stockindex * 100 / stocksymbol.Count
                 BackgroundWorker1.ReportProgress(progress)
 
                 ' Adds one second per symbol, so a 200-symbol list takes at least 200 seconds.
@@ -351,7 +351,7 @@ Partial Public Class Form1
         Try
             ListBox1.Items.Clear()
             ' stocksymbol and stockname are rebuilt in ranked order, keeping them index-aligned
-            ' for the next scan's stockname(hit) lookup. franklinrank stays parallel to both.
+            ' for the next scan's stockname(stockindex) lookup. franklinrank stays parallel to both.
             stocksymbol.Clear()
             stockname.Clear()
             franklinrank.Clear()

@@ -22,7 +22,7 @@ Partial Public Class Form1
     Private Sub AddToPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AddToPortfolioToolStripMenuItem.Click
         Dim ct As Integer = 0
         Dim words, portfolioentry As String
-        Dim purchasedprice As Date
+        Dim purchaseddate As Date
         Dim purchasedpricerawval As Double
         Dim purchasedqtyval As Integer = 100
         'check if the entry already exists in portfolio
@@ -46,14 +46,14 @@ Partial Public Class Form1
             If ct = 0 Then
                 ' The defaults come from the last bar of the loaded chart: its date and its low
                 ' price. An empty chart list makes the index -1, which throws into the catch.
-                purchasedprice = ichart.datelst(ichart.countlist(0) - 1)
+                purchaseddate = ichart.datelst(ichart.countlist(0) - 1)
                 purchasedpricerawval = ichart.lowlst(ichart.countlist(0) - 1)
                 ' This cuts the text form of the price to 7 characters without rounding, e.g.
                 ' 123.456789 becomes 123.456.
                 If purchasedpricerawval.ToString.Length > 7 Then
                     purchasedpricerawval = purchasedpricerawval.ToString.Substring(0, 7)
                 End If
-                words = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " & currentname & " to portfolio", purchasedprice.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & purchasedpricerawval & "," & purchasedqtyval)
+                words = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " & currentname & " to portfolio", purchaseddate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & purchasedpricerawval & "," & purchasedqtyval)
                 ' Cancel or an empty answer leaves the file untouched.
                 If words = "" Then
                     Exit Sub
@@ -130,30 +130,30 @@ Partial Public Class Form1
     End Sub
     'delete stock from portfolio
     Private Sub DeleteFromPortfolioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteFromPortfolioToolStripMenuItem.Click
-        Dim words, tradeentry, purchasedpriceraw As String
+        Dim words, tradeentry, purchaseddate As String
         Dim purchasedqty, purchasedprice
         Dim currentdate As Date
         Dim currentpriceraw
-        ' purchasedqtyval acts as a found flag here: it stays 0 until a matching entry is read.
-        Dim purchasedqtyval As Integer = 0
+        ' found stays 0 until a matching entry is read.
+        Dim found As Integer = 0
         Try
             _xmlDocument.Load("portfolio.xml")
             Dim nl As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
             For Each node As XmlNode In nl
                 If String.Equals(currentsymbol, node("symbol").InnerText) Then
-                    purchasedqtyval = 1
-                    purchasedpriceraw = node("date").InnerText
+                    found = 1
+                    purchaseddate = node("date").InnerText
                     purchasedprice = node("price").InnerText
                     purchasedqty = node("quantity").InnerText
                     ' Only the first entry with this symbol is used.
                     Exit For
                 End If
             Next
-            If purchasedqtyval = 0 Then
+            If found = 0 Then
                 MsgBox("Stock " & currentname & " not found in your portfolio.", MsgBoxStyle.OkOnly, Nothing)
                 Exit Sub
             Else
-                If purchasedqtyval = 1 Then
+                If found = 1 Then
                     currentdate = ichart.datelst(ichart.countlist(0) - 1)
                     ' The defaults are the last close and the full held quantity, so accepting
                     ' them sells everything.
@@ -188,7 +188,7 @@ Partial Public Class Form1
                         Else
                             currentsymbol = currentsymbol.Replace("&", "&amp;")
                             currentname = currentname.Replace("&", "&amp;")
-                            tradeentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<buydate>" & purchasedpriceraw & "</buydate>" & vbNewLine & vbTab & "<buyprice>" & purchasedprice & "</buyprice>" & vbNewLine & vbTab & "<buyquantity>" & parts(2) & "</buyquantity>" & vbNewLine & "<selldate>" & parts(0) & "</selldate>" & vbNewLine & vbTab & "<sellprice>" & parts(1) & "</sellprice>" & vbNewLine & vbTab & "<sellquantity>" & parts(2) & "</sellquantity>" & vbNewLine & "  </" & database(numbase) & ">"
+                            tradeentry = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbNewLine & vbTab & "<name>" & currentname & "</name>" & vbNewLine & vbTab & "<buydate>" & purchaseddate & "</buydate>" & vbNewLine & vbTab & "<buyprice>" & purchasedprice & "</buyprice>" & vbNewLine & vbTab & "<buyquantity>" & parts(2) & "</buyquantity>" & vbNewLine & "<selldate>" & parts(0) & "</selldate>" & vbNewLine & vbTab & "<sellprice>" & parts(1) & "</sellprice>" & vbNewLine & vbTab & "<sellquantity>" & parts(2) & "</sellquantity>" & vbNewLine & "  </" & database(numbase) & ">"
                             ' The shared document now holds the trade book, so the portfolio must
                             ' be reloaded before it is edited.
                             Try
@@ -245,7 +245,7 @@ Partial Public Class Form1
                             End If
                         End If
                     End If
-                ElseIf purchasedqtyval = 0 Then
+                ElseIf found = 0 Then
                     MsgBox("Stock " & currentname & " not found in your portfolio", MsgBoxStyle.OkOnly, Nothing)
                 End If
             End If
