@@ -11,7 +11,7 @@ Partial Public Class Form1
         Dim tcount As Integer = 0
         Dim count As Integer = 0
         Dim noint = 2
-        Dim date1, date2 As Date
+        Dim date2 As Date
         Try
 
             If portsymbol.Count = 0 Then
@@ -314,7 +314,7 @@ Partial Public Class Form1
                 If lowprice.ToString.Length > 7 Then
                     lowprice = lowprice.ToString.Substring(0, 7)
                 End If
-                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", CDate(date1).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & lowprice)
+                Dim str As String = InputBox("Please check the date and price of this stock. The latest values are shown below.", "Add " & currentname & " to watchlist", date1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & lowprice)
                 If str = "" Then Return
                 Dim validate As New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
                 Dim vmatch = validate.Match(str)

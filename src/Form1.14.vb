@@ -17,7 +17,7 @@ Partial Public Class Form1
         ' Totals are Integer, so each added amount is rounded to a whole number as it is added,
         ' and a total past the Integer range throws into the outer Catch, which shows the
         ' connection message.
-        Dim sumprofit, suminvestment, sumcurrentvalue, sumroi As Integer
+        Dim sumprofit, suminvestment, sumcurrentvalue As Integer
 
         Dim tablerows As New List(Of Stringvalue1)()
 
@@ -72,7 +72,7 @@ Partial Public Class Form1
 
             _xmlDocument.Load("portfolio.xml")
             Dim xmllist As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
-            Dim namex, symbolx, pricex, quantityx, changex, percentx, highx, lowx, volx, respcode As Object
+            Dim namex, symbolx, pricex, quantityx, changex, percentx, respcode As Object
 
             For Each i As XmlNode In xmllist
                 ' Progress is taken before the current holding is processed and is measured

@@ -90,10 +90,11 @@ Partial Public Class Form1
                 ' The day count includes both ends, so a trade bought and sold on the same day
                 ' counts as 1 day.
                 daystraded_ = d2.ToOADate - d1.ToOADate + 1
-                buyprice_ = CType(Node("buyprice").InnerText, Object)
-                sellprice_ = CType(Node("sellprice").InnerText, Object)
-                ' percgain_ is rounded to one decimal: a buy at 50 and a sell at 55 give 10.0. The prices are text held in
-                ' Object, so the arithmetic relies on late-bound conversion to numbers.
+                buyprice_ = Node("buyprice").InnerText
+                sellprice_ = Node("sellprice").InnerText
+                ' percgain_ is rounded to one decimal: a buy at 50 and a sell at 55 give 10.0. The
+                ' prices are text held in Object, so the arithmetic relies on late-bound conversion
+                ' to numbers.
                 percgain_ = Math.Round(((sellprice_ - buyprice_) / buyprice_) * 100, 1)
                 ''adding the values to the list
                 dayslist_.Add(daystraded_)

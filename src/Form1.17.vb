@@ -19,9 +19,7 @@ Partial Public Class Form1
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim k As Integer = 0
-        Dim l As Integer
         Dim m1 As Date
-        Dim n As Integer
         Dim p As Object
         Dim q
 

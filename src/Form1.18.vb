@@ -122,8 +122,8 @@ Partial Public Class Form1
                         hi = 70
                         vc = True
                         sm = True
-                        MovingAverage2.createall(5)
-                        MovingAverage2.createall(10)
+                        MovingAverage2.createall(sma1)
+                        MovingAverage2.createall(sma2)
                     End If
                 Catch ex As Exception
 
@@ -133,8 +133,8 @@ Partial Public Class Form1
                     hi = 70
                     vc = True
                     sm = True
-                    MovingAverage2.createall(5)
-                    MovingAverage2.createall(10)
+                    MovingAverage2.createall(sma1)
+                    MovingAverage2.createall(sma2)
                 End Try
                 hiloc = hi
                 ' Example: a chart height of 500 and a height setting of 70 give 350 + (10 + (50 -
@@ -298,8 +298,7 @@ Partial Public Class Form1
 
                         Dim lastdate As String = ichart.datelst(ichart.countlist(0) - 1)
                         Dim timelast As String = ichart.timelst(ichart.countlist(0) - 1)
-                        Dim dt As String
-                        Dim min2, omin, oma, curmax As Object
+                        Dim min2 As Object
                         ' Times are HMMSS or HHMMSS strings. Example: "102500" gives min2 = (10 -
                         ' 9) * 3600 + 25 * 60 = 5100.
                         If timelast.Length = 6 Then
@@ -318,7 +317,7 @@ Partial Public Class Form1
                         ' widens to min2 + 1000 when the last sample lies beyond it.
                         If nodintra = 0 Then
 
-                            Dim mi As Object = DateTimeToUnixTimestamp(New DateTime(CType(lastdate.Substring(0, 4), Integer), CType(lastdate.Substring(5, 2), Integer), CType(lastdate.Substring(8, 2), Integer), CType("09", Integer), CType("15", Integer), CType("00", Integer)).ToString)
+                            Dim mi As Object = DateTimeToUnixTimestamp(New DateTime(CType(lastdate.Substring(0, 4), Integer), CType(lastdate.Substring(5, 2), Integer), CType(lastdate.Substring(8, 2), Integer), 9, 15, 0).ToString)
                             Dim ma As Object = 23700
                             If min2 > ma Then
                                 ma = min2 + 1000
@@ -345,7 +344,7 @@ Partial Public Class Form1
                                 ts = (mi - 9) * 3600 + (mn - 15) * 60
                             End If
 
-                            Dim mina As Object = DateTimeToUnixTimestamp(New DateTime(CType(lastdate.Substring(0, 4), Integer), CType(lastdate.Substring(5, 2), Integer), CType(lastdate.Substring(8, 2), Integer), CType(mi, Integer), CType(mn, Integer), CType("00", Integer)).ToString)
+                            Dim mina As Object = DateTimeToUnixTimestamp(New DateTime(CType(lastdate.Substring(0, 4), Integer), CType(lastdate.Substring(5, 2), Integer), CType(lastdate.Substring(8, 2), Integer), CType(mi, Integer), CType(mn, Integer), 0).ToString)
                             Dim ma As Object = 23700 - ts
                             If min2 > 23700 Then
                                 ma = min2 + 1000 - ts

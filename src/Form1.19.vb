@@ -471,7 +471,7 @@ Partial Public Class Form1
 
         Try
 
-            req = CType(Net.WebRequest.Create(rssURL), System.Net.WebRequest)
+            req = Net.WebRequest.Create(rssURL)
             ' Nothing skips the system proxy; the timeout is in milliseconds, 15 seconds.
             req.Proxy = Nothing
             req.Timeout = 15000

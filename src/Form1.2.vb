@@ -13,8 +13,7 @@ Partial Public Class Form1
     Function listlabels()
         Try
             Dim listfont As New Font("Microsoft Sans Serif", 6.5, FontStyle.Regular)
-            Dim listfontbt As New Font("Microsoft Sans Serif", 6, FontStyle.Regular)
-
+    
             Label8.Font = listfont
             Label9.Font = listfont
             Label10.Font = listfont

@@ -19,7 +19,6 @@ Partial Public Class Form13
         Dim p As Integer = 0
         Dim q As Integer = 0
         Dim r As Integer = 0
-        Dim retry As String
         Dim n As Integer = 100
 
 

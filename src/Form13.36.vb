@@ -381,20 +381,13 @@ Partial Public Class Form13
 
 
         Dim constantsumema As Object
-        Dim sumloglast As Object
-        Dim sumlog2last As Object
-        Dim sumlogexpLast As Object
 
         Dim emacalc As Integer = 0
         Dim emasumclose As Integer = 0
         Dim multiplier3 As Object
         Dim currentema As Object
-        Dim ht_trend As Object
-        Dim filters As Object
 
 
-        Dim diff As Object
-        Dim toppeak, bottompeak As Object
 
 
         Dim frank As New ArrayList

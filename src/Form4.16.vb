@@ -11,7 +11,7 @@ Partial Public Class Form4
 
 
     Private Sub TableToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles TableToolStripMenuItem.Click
-        Dim portstock, portname, porttime, portquant, portprice, portdate, stockprice, stockquant, stockprofit, stockchange, stockroi As Object
+        Dim portname, portquant, portprice, portdate, stockprice, stockquant, stockchange As Object
         Dim tstockprofit, tstockchange, tstockroi As Object
         Dim q, q1, q2, q3, q4, ret As Integer
         Dim time1, time2 As DateTime

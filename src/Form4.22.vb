@@ -115,8 +115,6 @@ Partial Public Class Form4
     ''' </summary>
     Public Function intradaylabel()
 
-        Dim n As Integer
-        Dim k As Integer
 
         Dim dbl As New TradingTools.MetaLib
 

@@ -41,7 +41,6 @@ Partial Public Class Form4
     ''' partly filled. No value is returned.
     ''' </summary>
     Public Function chartlabel(Optional entry As Integer = 0)
-        Dim i As Integer
         Dim j As Integer = 0
 
         Try

@@ -267,7 +267,7 @@ Module MarketDataService
         Dim year As Integer
         Dim day As Integer
         Dim ystart As Integer, mstart As Integer, dstart As Integer
-        Dim yend As Integer, mend As Integer, dend As Integer
+        Dim mend As Integer, dend As Integer
         Dim datefinish As DateTime
         Dim statcode As Integer = 0
 

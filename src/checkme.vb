@@ -1194,7 +1194,7 @@ depth:
         Dim q As Integer = 0
         Dim r As Integer = 0
         Try
-            Dim i, j, k, l, m, n As Object
+            Dim i, j, k, l As Object
             i = syvanix.Count - 1
             j = syvanix.Item(i)
             k = syvanix.Item(i - 1)

@@ -643,11 +643,8 @@ Module normalchart
         Dim newcloseList As ArrayList = New ArrayList()
         Dim newvolList As ArrayList = New ArrayList()
         Dim row As Integer = 0
-        Dim h As Double
         Dim gap As Integer
         Dim itd As String
-        Dim newdate As String
-        Dim newtime As String
         Try
             While row <= countlist() - period
                 gap = row + (period - 1)
