@@ -18,7 +18,7 @@ Partial Public Class Form4
     Public Function stocker(ByVal scantype As Integer)
         Dim x As Integer = 0
         Dim y As Integer = 0
-        Dim tally As Integer
+        Dim signal As Integer
         Dim result As Object
         Dim report_name As New ArrayList
         Dim report_symbol As New ArrayList
@@ -87,8 +87,8 @@ Partial Public Class Form4
 
                             checkme.ranklist(item, report_name(x))
 
-                            tally = checkme.result()
-                            If tally = 1 Then
+                            signal = checkme.result()
+                            If signal = 1 Then
                                 buylist.Add(item)
                                 buyname.Add(report_name(x))
                                 ' buydate and buyprice get one entry per buy, kept parallel to
@@ -96,7 +96,7 @@ Partial Public Class Form4
                                 buydate.Add(MarketDataService.datelst())
                                 buyprice.Add(MarketDataService.closelst())
                                 scanresult(1, item)
-                            ElseIf tally = 2 Then
+                            ElseIf signal = 2 Then
                                 selllist.Add(item)
                                 sellname.Add(report_name(x))
                                 scanresult(2, item)
@@ -159,8 +159,8 @@ Partial Public Class Form4
 
                             checkme.ranklist(item, report_name(x))
 
-                            tally = checkme.result()
-                            If tally = 1 Then
+                            signal = checkme.result()
+                            If signal = 1 Then
                                 buylist.Add(item)
                                 buyname.Add(report_name(x))
                                 buydate.Add(MarketDataService.datelst())
@@ -168,7 +168,7 @@ Partial Public Class Form4
                                 ' the intraday scan records the close.
                                 buyprice.Add(MarketDataService.openlst())
                                 scanresult(1, item)
-                            ElseIf tally = 2 Then
+                            ElseIf signal = 2 Then
                                 selllist.Add(item)
                                 sellname.Add(report_name(x))
                                 scanresult(2, item)
@@ -275,11 +275,11 @@ skip:
                 ' Only the first comma-separated value is used as the cutoff.
                 Dim tmp() = value.Split(",")
 
-                Dim digitsPattern As New Regex("[^\.0-9]")
+                Dim invalidchar As New Regex("[^\.0-9]")
                 Dim m As Match
                 ' Matching starts at index 1, so a leading minus sign in the first character is
                 ' not rejected, while any other character than a digit or dot after it is.
-                m = digitsPattern.Match(tmp(0), 1)
+                m = invalidchar.Match(tmp(0), 1)
                 If m.Success Then
                     MsgBox("Invalid input. Please enter a value between 0 and -10")
                     Return 0

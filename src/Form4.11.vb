@@ -222,17 +222,17 @@ Partial Public Class Form4
                 _metaLib.CloseDirectory()
                 Dim dt As String = lastrecord.Date.MLDate
                 ' MLDate is yyyyMMdd. It is rewritten as yyyy-MM-dd so it can convert to a Date.
-                Dim mlj As String = dt.Substring(0, 4) + "-" + dt.Substring(4, 2) + "-" + dt.Substring(6, 2)
-                Dim mlt As Date = mlj
+                Dim isodate As String = dt.Substring(0, 4) + "-" + dt.Substring(4, 2) + "-" + dt.Substring(6, 2)
+                Dim lastdate As Date = isodate
                 ' The default price is the last record's low rounded to 2 places. The default
                 ' quantity is 100.
                 Dim xprice As Double = Math.Round(lastrecord.Low, 2)
                 Dim qty As Integer = 100
-                Dim input As String = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " + currentname + " to portfolio", mlt.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "," + CStr(xprice) + "," + CStr(qty))
+                Dim input As String = InputBox("Enter the purchase date in MM/dd/yyyy format, purchase price and purchase quantity separated by commas", "Add " + currentname + " to portfolio", lastdate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "," + CStr(xprice) + "," + CStr(qty))
                 ' Cancel or an empty entry returns "" and nothing is added.
                 If input = "" Then Exit Sub
-                Dim wrongfr As New Regex("[^/,\.0-9]")
-                Dim incorrect As Match = wrongfr.Match(input)
+                Dim invalidchar As New Regex("[^/,\.0-9]")
+                Dim incorrect As Match = invalidchar.Match(input)
                 If incorrect.Success Then
                     MsgBox("Invalid input. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.", MsgBoxStyle.OkOnly, Nothing)
                     ' Each retry calls this handler again, which reloads portfolio.xml and shows

@@ -20,8 +20,8 @@ Partial Public Class Form4
 
     Private Sub DeleteFromPortfolioToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteFromPortfolioToolStripMenuItem.Click
 
-        Dim m_d As String
-        Dim m_p, m_q
+        Dim helddate As String
+        Dim heldprice, heldqty
         Dim count As Integer = 0
         Dim check As Integer = 0
 
@@ -37,9 +37,9 @@ Partial Public Class Form4
 
                 If String.Equals(currentsymbol, r("symbol").InnerText) Then
                     check = 1
-                    m_d = r("date").InnerText
-                    m_p = r("price").InnerText
-                    m_q = r("quantity").InnerText
+                    helddate = r("date").InnerText
+                    heldprice = r("price").InnerText
+                    heldqty = r("quantity").InnerText
                     Exit For
                 End If
 
@@ -67,15 +67,15 @@ Partial Public Class Form4
                 ' MLDate is split as yyyyMMdd and rejoined as yyyy-MM-dd so the implicit
                 ' conversion to Date below can read it.
                 Dim dateM$() = {rl.Date.MLDate().Substring(0, 4), rl.Date.MLDate().Substring(4, 2), rl.Date.MLDate().Substring(6, 2)}
-                Dim strajd$ = Join(dateM, "-")
+                Dim isodate$ = Join(dateM, "-")
                 Dim date1 As Date
-                date1 = strajd
+                date1 = isodate
                 Dim sellp = Math.Round(rl.Close, 2)
 
 
                 ' The defaults are the last close date, the close rounded to 2 places and the full
                 ' held quantity, so accepting them sells the whole holding.
-                Dim temp As String = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", date1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & sellp & "," & m_q)
+                Dim temp As String = InputBox("Please enter the selling date in MM/dd/yyyy format, selling price and stock quantity separated by commas", "Delete " & currentname & " from portfolio", date1.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & sellp & "," & heldqty)
                 If temp = "" Then Exit Sub
 
                 Dim rgx As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[^/,\.0-9]")
@@ -107,8 +107,8 @@ Partial Public Class Form4
                     Exit Sub
                 End If
 
-                If Val(items(2)) > Val(m_q) Then
-                    MsgBox("The quantity cannot be larger than the held quantity of " & m_q & ".")
+                If Val(items(2)) > Val(heldqty) Then
+                    MsgBox("The quantity cannot be larger than the held quantity of " & heldqty & ".")
                     DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
                     Exit Sub
                 End If
@@ -123,8 +123,8 @@ Partial Public Class Form4
 
                 Dim text = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & currentsymbol & _
                             "</symbol>" & vbCrLf & vbTab & "<name>" & currentname & "</name>" & vbCrLf & _
-                            vbTab & "<buydate>" & m_d & "</buydate>" & vbCrLf & vbTab & "<buyprice>" & m_p & "</buyprice>" & vbCrLf & vbTab & _
-                            "<buyquantity>" & m_q & "</buyquantity>" & vbCrLf & "<selldate>" & _
+                            vbTab & "<buydate>" & helddate & "</buydate>" & vbCrLf & vbTab & "<buyprice>" & heldprice & "</buyprice>" & vbCrLf & vbTab & _
+                            "<buyquantity>" & heldqty & "</buyquantity>" & vbCrLf & "<selldate>" & _
                             items(0) & "</selldate>" & vbCrLf & vbTab & "<sellprice>" & items(1) & "</sellprice>" & vbCrLf & vbTab & _
                             "<sellquantity>" & items(2) & "</sellquantity>" & vbCrLf & "  </" & database(numbase) & ">"
 
@@ -141,7 +141,7 @@ Partial Public Class Form4
 
                 'try to remove stock or subtract quantity while updating portfolio
 
-                If Val(items(2)) = Val(m_q) Then
+                If Val(items(2)) = Val(heldqty) Then
                     portsymbol.Clear()
                     portname.Clear()
                     ListBox5.Items.Clear()
@@ -181,7 +181,7 @@ Partial Public Class Form4
                         If String.Equals(currentsymbol, node4("symbol").InnerText) Then
                             ' The strings are converted implicitly to numbers, so 100 held less 40
                             ' sold stores "60".
-                            node4("quantity").InnerText = m_q - items(2)
+                            node4("quantity").InnerText = heldqty - items(2)
                             _xmlDocument.Save("portfolio.xml")
                             Exit For
                         End If
@@ -261,20 +261,20 @@ Partial Public Class Form4
                 Next
 
                 'Profile colors 
-                Dim randomcolor As Integer = 0
+                Dim profileindex As Integer = 0
                 Dim pcolor As Random = New Random
                 Dim arr() As String = {"blue", "red", "green", "black", "brown", "deepskyblue", "indigo", "lime", "magenta", "gray", _
                                        "cyan", "pink", "tan", "yellow", "orange", "olive", "lavender", "gold", "purple", "lightgreen", _
                                        "orchid", "khaki", "turquoise", "darkblue", "darkcyan", "darkgray", "darkmagenta", "darkorange", "darkred"}
                 ' The first 27 profiles get named colors by index. Later ones get random opaque
                 ' colors, each channel 0 to 254.
-                While randomcolor < portsymbol.Count
-                    If randomcolor < 27 Then
-                        .Profile(randomcolor).LineColor = Color.FromName(arr(randomcolor))
+                While profileindex < portsymbol.Count
+                    If profileindex < 27 Then
+                        .Profile(profileindex).LineColor = Color.FromName(arr(profileindex))
                     Else
-                        .Profile(randomcolor).LineColor = Color.FromArgb(255, pcolor.Next(0, 255), pcolor.Next(0, 255), pcolor.Next(0, 255))
+                        .Profile(profileindex).LineColor = Color.FromArgb(255, pcolor.Next(0, 255), pcolor.Next(0, 255), pcolor.Next(0, 255))
                     End If
-                    randomcolor += 1
+                    profileindex += 1
                 End While
                 ' Row 0 is the start point and row 1 the current point. Columns come in pairs per
                 ' profile, x (days) then y (percent).
@@ -295,9 +295,9 @@ Partial Public Class Form4
 
                 ' Portfolio buy dates are stored as MM/dd/yyyy.
                 Dim dates() As String = node3("date").InnerText.Split("/"c)
-                Dim strajd = dates(2) & "-" & dates(0) & "-" & dates(1)
+                Dim isodate = dates(2) & "-" & dates(0) & "-" & dates(1)
                 Dim date1 As Date
-                date1 = strajd
+                date1 = isodate
 
                 bdates.Add(date1.ToOADate())
                 bprices.Add(node3("price").InnerText)
@@ -317,16 +317,16 @@ Partial Public Class Form4
                     _metaLib.OpenDirectory(realdir, FileAccess.ReadWrite)
                     If Not _metaLib.OpenSecuritySymbol(ps) Then
                         _metaLib.CloseDirectory()
-                        Dim tempm As New MetaLib
-                        tempm.OpenDirectory(eoddir, FileAccess.ReadWrite)
-                        If tempm.OpenSecuritySymbol(ps) Then
-                            tempm.SeekForLastRecord()
+                        Dim eodlib As New MetaLib
+                        eodlib.OpenDirectory(eoddir, FileAccess.ReadWrite)
+                        If eodlib.OpenSecuritySymbol(ps) Then
+                            eodlib.SeekForLastRecord()
 
-                            Dim re = tempm.ReadPriceRecord
+                            Dim re = eodlib.ReadPriceRecord
                             Dim dateM$() = {re.Date.MLDate().Substring(0, 4), re.Date.MLDate().Substring(4, 2), re.Date.MLDate().Substring(6, 2)}
-                            Dim strajd$ = Join(dateM, "-")
+                            Dim isodate$ = Join(dateM, "-")
                             Dim date1 As Date
-                            date1 = strajd
+                            date1 = isodate
 
                             datapoints.Add(date1.ToOADate())
                             closes.Add(re.Close)
@@ -338,7 +338,7 @@ Partial Public Class Form4
                             closes.Add(bprices.Item(c))
 
                         End If
-                        tempm.CloseDirectory()
+                        eodlib.CloseDirectory()
 
                     Else
 
@@ -346,9 +346,9 @@ Partial Public Class Form4
 
                         Dim re = _metaLib.ReadPriceRecord
                         Dim dateM$() = {re.Date.MLDate().Substring(0, 4), re.Date.MLDate().Substring(4, 2), re.Date.MLDate().Substring(6, 2)}
-                        Dim strajd$ = Join(dateM, "-")
+                        Dim isodate$ = Join(dateM, "-")
                         Dim date1 As Date
-                        date1 = strajd
+                        date1 = isodate
 
                         datapoints.Add(date1.ToOADate())
                         closes.Add(re.Close)
@@ -357,20 +357,20 @@ Partial Public Class Form4
 
                 Else
 
-                    Dim tempm As New MetaLib
-                    tempm.OpenDirectory(eoddir, FileAccess.ReadWrite)
-                    If tempm.OpenSecuritySymbol(ps) Then
-                        tempm.SeekForLastRecord()
+                    Dim eodlib As New MetaLib
+                    eodlib.OpenDirectory(eoddir, FileAccess.ReadWrite)
+                    If eodlib.OpenSecuritySymbol(ps) Then
+                        eodlib.SeekForLastRecord()
 
-                        Dim re = tempm.ReadPriceRecord
+                        Dim re = eodlib.ReadPriceRecord
                         Dim dateM$() = {re.Date.MLDate().Substring(0, 4), re.Date.MLDate().Substring(4, 2), re.Date.MLDate().Substring(6, 2)}
-                        Dim strajd$ = Join(dateM, "-")
+                        Dim isodate$ = Join(dateM, "-")
                         Dim date1 As Date
-                        date1 = strajd
+                        date1 = isodate
 
                         datapoints.Add(date1.ToOADate())
                         closes.Add(re.Close)
-                        tempm.CloseDirectory()
+                        eodlib.CloseDirectory()
 
                     Else
 
@@ -378,7 +378,7 @@ Partial Public Class Form4
                         closes.Add(bprices.Item(c))
 
                     End If
-                    tempm.CloseDirectory()
+                    eodlib.CloseDirectory()
 
                 End If
                 c += 1

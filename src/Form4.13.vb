@@ -152,8 +152,6 @@ Partial Public Class Form4
                 ' The suggested price is the low of the last record, rounded to two decimals.
                 actualPrice = Math.Round(pr.Low, 2)
                 Dim ss As String
-                ' CStr formats the date with the current culture, so the suggested date is not
-                ' always in MM/dd/yyyy order.
                 ss = InputBox("Enter the purchase date in MM/dd/yyyy format and purchase price separated by commas", "Add " + currentname + " to watchlist", actualDate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "," & actualPrice)
                 If ss = "" Then
                     Exit Sub

@@ -97,8 +97,8 @@ Partial Public Class Form4
             ToolStripProgressBar2.Value = 10
             Dim PricehistoryDateTime As New ArrayList
             Dim PricehistoryPrice As New ArrayList
-            Dim buydateDate As New ArrayList
-            Dim buydatePrice As New ArrayList
+            Dim adddates As New ArrayList
+            Dim addprices As New ArrayList
 
             _xmlDocument.Load("watchlist.xml")
             Dim nodeList As Xml.XmlNodeList
@@ -111,8 +111,8 @@ Partial Public Class Form4
                     ' The watchlist stores dates as MM/dd/yyyy, which are rebuilt here as
                     ' yyyy-MM-dd before conversion.
                     Dim tempdate As Date = datestr(2) & "-" & datestr(0) & "-" & datestr(1)
-                    buydateDate.Add(tempdate.ToOADate)
-                    buydatePrice.Add(node("price").InnerText)
+                    adddates.Add(tempdate.ToOADate)
+                    addprices.Add(node("price").InnerText)
                 Catch ex As Exception
 
                     MsgBox("The date format for stock " & node("symbol").InnerText & " is wrong. Please remove this stock from your watchlist.", MsgBoxStyle.Information)
@@ -132,15 +132,15 @@ Partial Public Class Form4
                     _metaLib.OpenDirectory(realdir, IO.FileAccess.ReadWrite)
                     If _metaLib.OpenSecuritySymbol(elem) = False Then
                         _metaLib.CloseDirectory()
-                        Dim j As New TradingTools.MetaLib
-                        j.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
-                        If j.OpenSecuritySymbol(elem) = False Then
-                            PricehistoryDateTime.Add(buydateDate(k))
-                            PricehistoryPrice.Add(buydatePrice(k))
+                        Dim eodlib As New TradingTools.MetaLib
+                        eodlib.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
+                        If eodlib.OpenSecuritySymbol(elem) = False Then
+                            PricehistoryDateTime.Add(adddates(k))
+                            PricehistoryPrice.Add(addprices(k))
                         Else
-                            j.SeekForLastRecord()
+                            eodlib.SeekForLastRecord()
                             Dim record As TradingTools.PriceRecord
-                            record = j.ReadPriceRecord()
+                            record = eodlib.ReadPriceRecord()
                             Dim date1 As String = record.Date.MLDate
                             ' The first eight characters of MLDate are read as year, month and
                             ' day, then joined as yyyy-MM-dd so they convert to a Date.
@@ -150,7 +150,7 @@ Partial Public Class Form4
                             PricehistoryDateTime.Add(d.ToOADate)
                             PricehistoryPrice.Add(record.Close)
                         End If
-                        j.CloseDirectory()
+                        eodlib.CloseDirectory()
                     Else
                         Try
                         _metaLib.SeekForLastRecord()
@@ -167,15 +167,15 @@ Partial Public Class Form4
                         End Try
                     End If
                 Else
-                    Dim j As New TradingTools.MetaLib
-                    j.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
-                    If j.OpenSecuritySymbol(elem) = False Then
-                        PricehistoryDateTime.Add(buydateDate(k))
-                        PricehistoryPrice.Add(buydatePrice(k))
+                    Dim eodlib As New TradingTools.MetaLib
+                    eodlib.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
+                    If eodlib.OpenSecuritySymbol(elem) = False Then
+                        PricehistoryDateTime.Add(adddates(k))
+                        PricehistoryPrice.Add(addprices(k))
                     Else
-                        j.SeekForLastRecord()
+                        eodlib.SeekForLastRecord()
                         Dim record As TradingTools.PriceRecord
-                        record = j.ReadPriceRecord()
+                        record = eodlib.ReadPriceRecord()
                         Dim date1 As String = record.Date.MLDate
                         Dim st() As String = {date1.Substring(0, 4), date1.Substring(4, 2), date1.Substring(6, 2)}
                         Dim d As Date = Join(st, "-")
@@ -183,7 +183,7 @@ Partial Public Class Form4
                         PricehistoryDateTime.Add(d.ToOADate)
                         PricehistoryPrice.Add(record.Close)
                     End If
-                    j.CloseDirectory()
+                    eodlib.CloseDirectory()
                 End If
                 k += 1
             Next
@@ -199,27 +199,27 @@ Partial Public Class Form4
                 tempcount = tempcount + 2
                 jj = jj + 1
             End While
-            Dim pricetobuy As Object
-            Dim gh As Object
+            Dim dayssinceadded As Object
+            Dim percentchange As Object
             Dim i2 As Integer = 0
             Dim tempcount2 As Integer = 0
             While i2 < PricehistoryDateTime.Count
                 ' Days since the stock was added, counted from 1. For example, an OADate of 45010
                 ' for the last record and 45000 for the add date gives 11. The prices come from
                 ' file text, so they are converted when the arithmetic runs.
-                pricetobuy = PricehistoryDateTime(i2) - buydateDate(i2) + 1
+                dayssinceadded = PricehistoryDateTime(i2) - adddates(i2) + 1
                 ' Percentage change from the price at adding. For example, 50 at adding and a
                 ' close of 55 gives (55 - 50) / 50 * 100 = 10.
-                gh = ((PricehistoryPrice(i2) - buydatePrice(i2)) / buydatePrice(i2)) * 100
+                percentchange = ((PricehistoryPrice(i2) - addprices(i2)) / addprices(i2)) * 100
                 ' A last record older than the add date, or a move beyond ±99%, is drawn at the
                 ' origin instead. This also catches a buy price of zero with a nonzero close,
                 ' because that makes the change infinite.
-                If pricetobuy < 1 Or Math.Abs(gh) > 99 Then
+                If dayssinceadded < 1 Or Math.Abs(percentchange) > 99 Then
                     DataArray(1, tempcount2) = 0
                     DataArray(1, tempcount2 + 1) = 0
                 Else
-                    DataArray(1, tempcount2) = pricetobuy
-                    DataArray(1, tempcount2 + 1) = gh
+                    DataArray(1, tempcount2) = dayssinceadded
+                    DataArray(1, tempcount2 + 1) = percentchange
                 End If
 
 
@@ -312,7 +312,7 @@ Partial Public Class Form4
         Try
             Dim i As Integer
             i = 2
-            Dim digitsOnly As New Regex("[^/\.0-9]")
+            Dim invalidchar As New Regex("[^/\.0-9]")
             ' Edits in column 0, the symbol, skip every check and are not saved.
             If DataGridView1.CurrentCellAddress.X > 0 Then
 
@@ -325,7 +325,7 @@ Partial Public Class Form4
                     ' The pattern matches any character other than a digit, a slash or a dot. Cells
                     ' the user edits are searched whole; computed read-only cells (days held, negative
                     ' for a date after the last quote) skip the first character.
-                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(i).Value, If(DataGridView1.Columns(i).ReadOnly, 1, 0))
+                    Dim temp As Match = invalidchar.Match(DataGridView1.CurrentRow.Cells(i).Value, If(DataGridView1.Columns(i).ReadOnly, 1, 0))
                     If temp.Success Then
                         MsgBox("The input value is not valid. The date must be in MM/dd/yyyy format, price should be a decimal number and quantity should be an integer.")
                         'reset the current selected value
@@ -364,7 +364,7 @@ Partial Public Class Form4
                     Exit Sub
                 End If
                 If filename = "tradebook.xml" Then
-                    Dim temp As Match = digitsOnly.Match(DataGridView1.CurrentRow.Cells(5).Value)
+                    Dim temp As Match = invalidchar.Match(DataGridView1.CurrentRow.Cells(5).Value)
                     If temp.Success Then
                         MsgBox("The input value is not valid. The date must be in MM/dd/yyyy format.")
                         TableToolStripMenuItem2_Click(Me, e)

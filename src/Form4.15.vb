@@ -50,7 +50,7 @@ Partial Public Class Form4
     End Sub
 
     Private Sub DeleteFromTradebookToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteFromTradebookToolStripMenuItem.Click
-        Dim counter As Integer = 0
+        Dim found As Integer = 0
         Try
             Dim filestring As String = filename
             ' Used only in messages: "buylist.xml" becomes "buylist".
@@ -61,11 +61,11 @@ Partial Public Class Form4
             For Each xn As XmlNode In xnList
                 ' This first pass only checks that the selected symbol exists in the file.
                 If Object.Equals(DataGridView1.CurrentRow.Cells(0).Value, xn("symbol").InnerText) Then
-                    counter = 1
+                    found = 1
                     Exit For
                 End If
             Next
-            If counter = 1 Then
+            If found = 1 Then
                 Dim res As MsgBoxResult
                 If filename = "portfolio.xml" Then
                     ' Portfolio and watchlist deletes show no prompt in this method. The list's

@@ -11,15 +11,15 @@ Partial Public Class Form4
 
 
     Private Sub TableToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles TableToolStripMenuItem.Click
-        Dim portname, portquant, portprice, portdate, stockprice, stockquant, stockchange As Object
+        Dim holdname, portquant, portprice, portdate, stockprice, quotetime, daysheld As Object
         Dim tstockprofit, tstockchange, tstockroi As Object
-        Dim q, q1, q2, q3, q4, ret As Integer
+        Dim q, totalprofit, totalinvested, totalvalue, q4, ret As Integer
         Dim time1, time2 As DateTime
         Dim v1 As New List(Of Stringvalue1)
         q = 0
-        q1 = 0
-        q2 = 0
-        q3 = 0
+        totalprofit = 0
+        totalinvested = 0
+        totalvalue = 0
         q4 = 0
         Try
             news = 0
@@ -77,7 +77,7 @@ Partial Public Class Form4
                 For Each xn As XmlNode In elemList
                     If (Object.Equals(p, xn("symbol").InnerText)) Then
 
-                        portname = xn("name").InnerText
+                        holdname = xn("name").InnerText
                         portdate = xn("date").InnerText
                         ' The stored date is split on "/" as month/day/year and rebuilt as
                         ' year-month-day. If it has fewer than three parts or doesn't parse, today
@@ -117,15 +117,15 @@ Partial Public Class Form4
                 ' 200 is the only result treated as a successful price fetch.
                 If ret = 200 Then
                     time2 = intraday.lastdate
-                    stockquant = intraday.lasttime
+                    quotetime = intraday.lasttime
                     ' Holding period in days, counting both ends: bought and checked on the same
                     ' day gives 1. Time parts in either date make it fractional.
-                    stockchange = (time2.ToOADate - time1.ToOADate) + 1
+                    daysheld = (time2.ToOADate - time1.ToOADate) + 1
 
                     ' lastdate and the lasttime string are joined and parsed as one date-time.
-                    ' stockquant is reused to hold it.
-                    Dim dt As Date = CDate(time2 & stockquant)
-                    stockquant = dt.ToUniversalTime.ToLocalTime
+                    ' quotetime is reused to hold it.
+                    Dim dt As Date = CDate(time2 & quotetime)
+                    quotetime = dt.ToUniversalTime.ToLocalTime
 
                     stockprice = intraday.lasttrade
                     tstockchange = Math.Round(intraday.dayschange, 2)
@@ -139,9 +139,9 @@ Partial Public Class Form4
                     ' No price data, so the stock shows at cost. Purchase date, a holding of 1 and
                     ' zero change, return and profit keep it out of the profit totals. It still
                     ' counts in investment and current value.
-                    stockquant = portdate
+                    quotetime = portdate
 
-                    stockchange = "1"
+                    daysheld = "1"
                     stockprice = portprice
                     tstockchange = "0.0"
                     tstockroi = "0.0"
@@ -149,12 +149,12 @@ Partial Public Class Form4
                 End If
                 q = q + 1
 
-                ' q1, q2 and q3 are Integer, so each running total is rounded to a whole number at
-                ' every addition.
-                q1 = q1 + tstockprofit
-                q2 = q2 + (portprice * portquant)
-                q3 = q3 + (stockprice * portquant)
-                v1.Add(New Stringvalue1(p, portname, portdate, portprice, portquant, stockquant, stockprice, stockchange, tstockchange, tstockroi & "%", tstockprofit))
+                ' totalprofit, totalinvested and totalvalue are Integer, so each running total is
+                ' rounded to a whole number at every addition.
+                totalprofit = totalprofit + tstockprofit
+                totalinvested = totalinvested + (portprice * portquant)
+                totalvalue = totalvalue + (stockprice * portquant)
+                v1.Add(New Stringvalue1(p, holdname, portdate, portprice, portquant, quotetime, stockprice, daysheld, tstockchange, tstockroi & "%", tstockprofit))
 
                 ' Progress jumps to 50 once more than half the holdings are processed.
                 If q > portsymbol.Count / 2 Then
@@ -193,15 +193,15 @@ Partial Public Class Form4
             ' Totals go into columns 9 and 10 of the first padding rows, q to q+3, so those rows
             ' must exist when this runs.
             DataGridView1.Rows(q).Cells(9).Value = "Total P/L"
-            DataGridView1.Rows(q).Cells(10).Value = q1
+            DataGridView1.Rows(q).Cells(10).Value = totalprofit
             DataGridView1.Rows(q + 1).Cells(9).Value = "Total Investment"
-            DataGridView1.Rows(q + 1).Cells(10).Value = q2
+            DataGridView1.Rows(q + 1).Cells(10).Value = totalinvested
             DataGridView1.Rows(q + 2).Cells(9).Value = "Current Value"
-            DataGridView1.Rows(q + 2).Cells(10).Value = q3
+            DataGridView1.Rows(q + 2).Cells(10).Value = totalvalue
             DataGridView1.Rows(q + 3).Cells(9).Value = "ROI"
             ' Overall return is total profit over total cost. For example, 500 profit on 10000
             ' invested shows 5%.
-            DataGridView1.Rows(q + 3).Cells(10).Value = Math.Round((q1 / q2) * 100, 1) & "%"
+            DataGridView1.Rows(q + 3).Cells(10).Value = Math.Round((totalprofit / totalinvested) * 100, 1) & "%"
 
             Dim myFont As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
 

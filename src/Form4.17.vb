@@ -11,7 +11,7 @@ Partial Public Class Form4
     Private Sub TableToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles TableToolStripMenuItem1.Click
         ' Display table 
         Dim nameW, dateW, dollarW As Object
-        Dim des As Date
+        Dim adddate As Date
         Dim count As Integer = 0
         Dim kSuc As Integer = 0
         Dim item As System.Collections.Generic.List(Of Stringvalue6) = New System.Collections.Generic.List(Of Stringvalue6)
@@ -28,7 +28,7 @@ Partial Public Class Form4
             Dim p1, y, x, h, l, t, p, vTime As Object
             Dim vDate As Date
             Dim ar() As String
-            Dim rowstar As Object
+            Dim padrows As Object
             ' With an empty watchlist the grid is filled with blank rows and the method returns
             ' before Timer3 is enabled, so no refresh is scheduled.
             If watchsymbol.Count = 0 Then
@@ -71,22 +71,22 @@ Partial Public Class Form4
             _xmlDocument.Load("watchlist.xml")
             Dim nodelist As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
             For Each item2 As Object In watchsymbol
-                For Each sss As XmlNode In nodelist
+                For Each node As XmlNode In nodelist
                     ' If several nodes share the symbol, the last match wins.
-                    If Equals(item2, sss("symbol").InnerText) Then
-                        nameW = sss("name").InnerText
-                        dateW = sss("date").InnerText
+                    If Equals(item2, node("symbol").InnerText) Then
+                        nameW = node("name").InnerText
+                        dateW = node("date").InnerText
                         ' The stored date is split as month/day/year and rebuilt as year-month-day
                         ' for CDate.
-                        ar = sss("date").InnerText.Split("/"c)
+                        ar = node("date").InnerText.Split("/"c)
                         Try
-                            des = CDate(ar(2) & "-" & ar(0) & "-" & ar(1))
+                            adddate = CDate(ar(2) & "-" & ar(0) & "-" & ar(1))
                         Catch ex As Exception
                             ' An unreadable or incomplete date falls back to today, which makes
                             ' the days-held value 1 when the last quote is also today.
-                            des = CDate(CStr(Date.Today.Year) & "-" & CStr(Date.Today.Month) & "-" & CStr(Date.Today.Day))
+                            adddate = CDate(CStr(Date.Today.Year) & "-" & CStr(Date.Today.Month) & "-" & CStr(Date.Today.Day))
                         End Try
-                        dollarW = sss("price").InnerText
+                        dollarW = node("price").InnerText
                     End If
                 Next
                 ' When a real-time directory is set, MetaLib only checks whether the symbol exists
@@ -111,7 +111,7 @@ Partial Public Class Form4
                     vDate = CDate(intraday.lastdate())
                     vTime = intraday.lasttime()
                     ' Counts days inclusively. Added and quoted on the same day gives 1.
-                    y = vDate.ToOADate - des.ToOADate + 1
+                    y = vDate.ToOADate - adddate.ToOADate + 1
                     t = CDate(vDate & vTime).ToUniversalTime.ToLocalTime
                     p = intraday.lasttrade()
                     h = intraday.high()
@@ -144,12 +144,12 @@ Partial Public Class Form4
             ' Pads the grid to fill the screen. With a 1080-pixel screen and 10 stocks, Int((1080
             ' - 220) / 22) = 39, and 40 blank rows are added. Past one screen, 16 are added.
             If count * 22 <= Screen.PrimaryScreen.Bounds.Height Then
-                rowstar = Int((Screen.PrimaryScreen.Bounds.Height - (count * 22)) / 22)
+                padrows = Int((Screen.PrimaryScreen.Bounds.Height - (count * 22)) / 22)
             Else
-                rowstar = 15
+                padrows = 15
             End If
             Dim row2 As Integer = 0
-            Do While row2 < rowstar + 1
+            Do While row2 < padrows + 1
                 item.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
                 row2 = row2 + 1
             Loop

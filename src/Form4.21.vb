@@ -27,7 +27,7 @@ Partial Public Class Form4
         Dim dtlist2 As New ArrayList
         Dim sma1, sma2, height1, visible As Object
         Dim simulate As Object
-        Dim pctr As Integer = 0
+        Dim missingdata As Integer = 0
         Dim e As Integer = 0
         Dim n As Integer = 0
         Dim dt, nsamples As Object
@@ -206,7 +206,7 @@ Partial Public Class Form4
                 Dim k As Integer
                 k = nstart
 
-                Dim arrfran, arrmacd, arrrsi, arrall As New ArrayList
+                Dim arrfran, arrmacd, arrroc, arrall As New ArrayList
 
                 ' Indicator values are gathered here only for ti 2, 6 and 8, and only to set the
                 ' manual range of the lower pane. The plotted values are read again further down.
@@ -218,7 +218,7 @@ Partial Public Class Form4
                         arrmacd.Add(MacdIndicator.macddata(k + dtend))
                     End If
                     If (ti = 8) Then
-                        arrrsi.Add(RocCalculator.rocdata(k + dtend))
+                        arrroc.Add(RocCalculator.rocdata(k + dtend))
                     End If
                     k = k + 1
                 End While
@@ -236,7 +236,7 @@ Partial Public Class Form4
                             arrall.AddRange(arrmacd.GetRange(nodintra - nstart, chart1.Count - nodintra))
                         End If
                         If (ti = 8) Then
-                            arrall.AddRange(arrrsi.GetRange(nodintra - nstart, chart1.Count - nodintra))
+                            arrall.AddRange(arrroc.GetRange(nodintra - nstart, chart1.Count - nodintra))
                         End If
                     Else
                         If (ti = 2) Then
@@ -246,7 +246,7 @@ Partial Public Class Form4
                             arrall.AddRange(arrmacd)
                         End If
                         If (ti = 8) Then
-                            arrall.AddRange(arrrsi)
+                            arrall.AddRange(arrroc)
                         End If
                     End If
                 Catch ex As Exception
@@ -257,7 +257,7 @@ Partial Public Class Form4
                         arrall.AddRange(arrmacd)
                     End If
                     If (ti = 8) Then
-                        arrall.AddRange(arrrsi)
+                        arrall.AddRange(arrroc)
                     End If
                 End Try
 
@@ -650,10 +650,10 @@ Partial Public Class Form4
                         DataArray(j, 7) = TradingSimulator.wmadata(e + dtend)
                         DataArray(j, 8) = dt
                         DataArray(j, 9) = TradingSimulator.wmaemadata(e + dtend)
-                        ' Any 1.79E+308 in the indicator data sets pctr, which shows the
+                        ' Any 1.79E+308 in the indicator data sets missingdata, which shows the
                         ' missing-data notice below.
                         If TradingSimulator.wmadata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
 
                     ElseIf ti = 2 Then
@@ -662,7 +662,7 @@ Partial Public Class Form4
                         DataArray(j, 8) = dt
                         DataArray(j, 9) = 0.0
                         If TradingSimulator.franklin(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
 
                     ElseIf ti = 3 Then
@@ -671,7 +671,7 @@ Partial Public Class Form4
                         DataArray(j, 8) = dt
                         DataArray(j, 9) = stochastic.slowdata(e + dtend)
                         If stochastic.fastdata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
 
 
@@ -679,13 +679,13 @@ Partial Public Class Form4
                         DataArray(j, 6) = dt
                         DataArray(j, 7) = RsiCalculator.rsidata(e + dtend)
                         If RsiCalculator.rsidata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     ElseIf ti = 5 Then
                         DataArray(j, 6) = dt
                         DataArray(j, 7) = aroon.oscillator(e + dtend)
                         If aroon.oscillator(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     ElseIf ti = 6 Then
                         DataArray(j, 6) = dt
@@ -693,25 +693,25 @@ Partial Public Class Form4
                         DataArray(j, 8) = dt
                         DataArray(j, 9) = MacdIndicator.signaldata(e + dtend)
                         If MacdIndicator.macddata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     ElseIf ti = 7 Then
                         DataArray(j, 6) = dt
                         DataArray(j, 7) = MoneyFlowIndex.mfidata(e + dtend)
                         If MoneyFlowIndex.mfidata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     ElseIf ti = 8 Then
                         DataArray(j, 6) = dt
                         DataArray(j, 7) = RocCalculator.rocdata(e + dtend)
                         If RocCalculator.rocdata(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     ElseIf ti = 9 Then
                         DataArray(j, 6) = dt
                         DataArray(j, 7) = chaikin.GetMoneyFlowValue(e + dtend)
                         If chaikin.GetMoneyFlowValue(e + emax) = 1.79E+308 Then
-                            pctr = ti
+                            missingdata = ti
                         End If
                     End If
 
@@ -729,12 +729,12 @@ Partial Public Class Form4
                 End If
 
                 ''''''''''''''''''''''''''''''''''''''''
-                Dim plen As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+                Dim fontsize As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
 
-                If pctr > 0 Then
+                If missingdata > 0 Then
                     Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height * 0.75)
                     Label3.Text = "Some data for this chart is missing"
-                    SetBoldFont(Label3, plen)
+                    SetBoldFont(Label3, fontsize)
                     Label3.Visible = True
                     Label3.BringToFront()
                 End If
@@ -742,7 +742,7 @@ Partial Public Class Form4
                 If chart1.Count < 2 Then
                     Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height / 2)
                     Label3.Text = "Not enough data to plot this chart"
-                    SetBoldFont(Label3, plen)
+                    SetBoldFont(Label3, fontsize)
                     Label3.Visible = True
                     Label3.BringToFront()
                 End If

@@ -44,9 +44,9 @@ Partial Public Class Form4
             YearsToolStripMenuItem1.Text = "End-of-Day"
             ' Only a result of 200 goes on to build indicators. Any other value is treated as
             ' the symbol being absent from the real-time directory.
-            Dim size As Object = ichart.getfullarray(currentsymbol, realdir)
+            Dim loadstatus As Object = ichart.getfullarray(currentsymbol, realdir)
             ichart.timeperiod(timeinterval, 1)
-            If size = 200 Then
+            If loadstatus = 200 Then
                 MovingAverage.Ema12Values.Clear()
                 MovingAverage.create(12)
                 MovingAverage.create(26)
@@ -116,7 +116,7 @@ Partial Public Class Form4
     Public Function intradaylabel()
 
 
-        Dim dbl As New TradingTools.MetaLib
+        Dim datalib As New TradingTools.MetaLib
 
         Try
 
@@ -141,21 +141,21 @@ Partial Public Class Form4
 
             ' intra picks the source: 0 reads the end-of-day directory, above 0 the real-time
             ' one.
-            If intra = 0 Then dbl.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
-            If intra > 0 Then dbl.OpenDirectory(realdir, IO.FileAccess.ReadWrite)
+            If intra = 0 Then datalib.OpenDirectory(eoddir, IO.FileAccess.ReadWrite)
+            If intra > 0 Then datalib.OpenDirectory(realdir, IO.FileAccess.ReadWrite)
 
-            If dbl.OpenSecuritySymbol(currentsymbol) = False Then
-                dbl.CloseDirectory()
+            If datalib.OpenSecuritySymbol(currentsymbol) = False Then
+                datalib.CloseDirectory()
                 Exit Function
             End If
 
-            dbl.SeekForLastRecord()
-            Dim ptrn As PriceRecord = dbl.ReadPriceRecord()
+            datalib.SeekForLastRecord()
+            Dim lastrecord As PriceRecord = datalib.ReadPriceRecord()
 
-            lablast = CStr(ptrn.Close)
-            labopen = CStr(ptrn.Open)
-            labhigh = CStr(ptrn.High)
-            lablow = CStr(ptrn.Low)
+            lablast = CStr(lastrecord.Close)
+            labopen = CStr(lastrecord.Open)
+            labhigh = CStr(lastrecord.High)
+            lablow = CStr(lastrecord.Low)
 
             'ending label change
             Dim templist As New ArrayList
@@ -171,18 +171,18 @@ Partial Public Class Form4
                 lablow = templist.Item(0)
             End If
             'ending label change
-            Dim dati As String = ptrn.Date.MLDate
+            Dim datetext As String = lastrecord.Date.MLDate
             ' MLDate needs at least 8 characters, with the month at positions 5–6 and the day
             ' at 7–8. A month of "03" converts to 3 and picks months(2), "Mar".
-            Dim month As String = dati.Substring(4, 2)
-            Dim daty As String = dati.Substring(6, 2)
+            Dim month As String = datetext.Substring(4, 2)
+            Dim daytext As String = datetext.Substring(6, 2)
             Dim months() = {"Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec"}
-            labdate = daty + " " + months(month - 1)
+            labdate = daytext + " " + months(month - 1)
 
-            dbl.Seek(-2)
-            Dim pre As PriceRecord = dbl.ReadPriceRecord()
+            datalib.Seek(-2)
+            Dim pre As PriceRecord = datalib.ReadPriceRecord()
             labpre = CStr(pre.Close)
-            dbl.CloseDirectory()
+            datalib.CloseDirectory()
 
             ' A previous close of zero or less exits before the division. Example: last 105.5
             ' and previous 100 give a change of 5.5 and 5.5 %, shown as "+5.5" and "+5.5%".

@@ -15,12 +15,12 @@ Partial Public Class Form4
     Private Sub TableToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles TableToolStripMenuItem3.Click
         Dim index = 0, h = 0
         Dim temparray As New List(Of Stringvalue6)
-        Dim stocksymbol As New ArrayList
-        Dim stockname As New ArrayList
+        Dim buysymbols As New ArrayList
+        Dim buynames As New ArrayList
         Dim stockbuydate As New ArrayList
         Dim stockbuyprice As New ArrayList
-        stocksymbol.Clear()
-        stockname.Clear()
+        buysymbols.Clear()
+        buynames.Clear()
         stockbuydate.Clear()
         stockbuyprice.Clear()
         Try
@@ -37,14 +37,14 @@ Partial Public Class Form4
             ' child throws and lands in the outer Catch, so no table is built.
             Dim strBase As Xml.XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
             For Each n1 As XmlNode In strBase
-                stocksymbol.Add(n1.Item("symbol").InnerText)
-                stockname.Add(n1.Item("name").InnerText)
+                buysymbols.Add(n1.Item("symbol").InnerText)
+                buynames.Add(n1.Item("name").InnerText)
                 stockbuydate.Add(n1.Item("date").InnerText)
                 stockbuyprice.Add(n1.Item("price").InnerText)
             Next
             news = 0
             'If No records save , Refresh the datagrid to nothing and set the list to the original
-            If (stocksymbol.Count = 0) Then
+            If (buysymbols.Count = 0) Then
                 XyChartNETCtl.BringToFront()
                 DataGridView1.BringToFront()
                 ToolStripProgressBar2.Value = 0
@@ -88,15 +88,15 @@ Partial Public Class Form4
             Dim yeararray As New ArrayList
             Dim valuearray As New ArrayList
 
-            For Each datarow As Object In stocksymbol
+            For Each buysymbol As Object In buysymbols
                 Dim diffdate, currentprice, curdate, hightoday, lowtoday,
                     dayschange, buyperformance, buyprice As Object
                 Dim olddate As Date
                 If realdir <> "" Then
                     _metaLib.OpenDirectory(realdir, FileAccess.ReadWrite)
-                    Dim ans As Boolean = _metaLib.OpenSecuritySymbol(datarow)
+                    Dim ans As Boolean = _metaLib.OpenSecuritySymbol(buysymbol)
                     If ans = True Then
-                        intraday.getdata(datarow, realdir)
+                        intraday.getdata(buysymbol, realdir)
 
                         Dim lastdate As Date = intraday.lastdate()
                         Dim currenttime As Object = intraday.lasttime()
@@ -125,12 +125,12 @@ Partial Public Class Form4
                             _metaLib.CloseDirectory()
                         Else
                             _metaLib.CloseDirectory()
-                            Dim start As New MetaLib
-                            start.OpenDirectory(eoddir, FileAccess.ReadWrite)
-                            Dim ans1 As Boolean = start.OpenSecuritySymbol(datarow)
+                            Dim eodlib As New MetaLib
+                            eodlib.OpenDirectory(eoddir, FileAccess.ReadWrite)
+                            Dim ans1 As Boolean = eodlib.OpenSecuritySymbol(buysymbol)
                             If ans1 = True Then
-                                start.SeekForLastRecord()
-                                Dim record As PriceRecord = start.ReadPriceRecord()
+                                eodlib.SeekForLastRecord()
+                                Dim record As PriceRecord = eodlib.ReadPriceRecord()
                                 Dim tempdate As String = record.Date.MLDate
                                 ' MLDate is read as yyyymmdd and split into yyyy-mm-dd. A string
                                 ' shorter than 8 characters throws and aborts the whole table.
@@ -145,18 +145,18 @@ Partial Public Class Form4
                                 lowtoday = record.Low
                                 buyprice = stockbuyprice(index)
                                 buyperformance = Math.Round(((currentprice - buyprice) / buyprice) * 100, 2)
-                                start.Seek(-2)
-                                Dim prevrecord As PriceRecord = start.ReadPriceRecord()
+                                eodlib.Seek(-2)
+                                Dim prevrecord As PriceRecord = eodlib.ReadPriceRecord()
                                 ' End-of-day change is the last close minus the previous record's
                                 ' close, rounded to 1 decimal (e.g. 23.47 - 23.10 gives 0.4). The
                                 ' intraday branch rounds to 2 decimals.
                                 dayschange = Math.Round(currentprice - prevrecord.Close, 1)
-                                start.CloseDirectory()
+                                eodlib.CloseDirectory()
                             Else
                                 ' The symbol is found in neither source, so the row shows the buy
                                 ' price, 1 day held and zero change. The gain becomes "0.0%" and
                                 ' the row is coloured as a gain.
-                                start.CloseDirectory()
+                                eodlib.CloseDirectory()
                                 curdate = stockbuydate(index)
                                 diffdate = "1"
                                 currentprice = stockbuyprice(index)
@@ -170,12 +170,12 @@ Partial Public Class Form4
                         ' Releases the intraday directory before a separate MetaLib instance opens
                         ' the end-of-day directory.
                         _metaLib.CloseDirectory()
-                        Dim start As New MetaLib
-                        start.OpenDirectory(eoddir, FileAccess.ReadWrite)
-                        Dim ans1 As Boolean = start.OpenSecuritySymbol(datarow)
+                        Dim eodlib As New MetaLib
+                        eodlib.OpenDirectory(eoddir, FileAccess.ReadWrite)
+                        Dim ans1 As Boolean = eodlib.OpenSecuritySymbol(buysymbol)
                         If ans1 = True Then
-                            start.SeekForLastRecord()
-                            Dim record As PriceRecord = start.ReadPriceRecord()
+                            eodlib.SeekForLastRecord()
+                            Dim record As PriceRecord = eodlib.ReadPriceRecord()
                             Dim tempdate As String = record.Date.MLDate
                             Dim strArray() = {tempdate.Substring(0, 4), tempdate.Substring(4, 2), tempdate.Substring(6, 2)}
                             Dim eoddate As Date = Join(strArray, "-")
@@ -188,12 +188,12 @@ Partial Public Class Form4
                             lowtoday = record.Low
                             buyprice = stockbuyprice(index)
                             buyperformance = Math.Round(((currentprice - buyprice) / buyprice) * 100, 2)
-                            start.Seek(-2)
-                            Dim prevrecord As PriceRecord = start.ReadPriceRecord()
+                            eodlib.Seek(-2)
+                            Dim prevrecord As PriceRecord = eodlib.ReadPriceRecord()
                             dayschange = Math.Round(currentprice - prevrecord.Close, 1)
-                            start.CloseDirectory()
+                            eodlib.CloseDirectory()
                         Else
-                            start.CloseDirectory()
+                            eodlib.CloseDirectory()
                             curdate = stockbuydate(index)
                             diffdate = "1"
                             currentprice = stockbuyprice(index)
@@ -206,12 +206,12 @@ Partial Public Class Form4
 
                 Else
                     ' No intraday directory is configured, so only end-of-day data is read.
-                    Dim start1 As New MetaLib
-                    start1.OpenDirectory(eoddir, FileAccess.ReadWrite)
-                    Dim ans1 As Boolean = start1.OpenSecuritySymbol(datarow)
+                    Dim eodlib As New MetaLib
+                    eodlib.OpenDirectory(eoddir, FileAccess.ReadWrite)
+                    Dim ans1 As Boolean = eodlib.OpenSecuritySymbol(buysymbol)
                     If ans1 = True Then
-                        start1.SeekForLastRecord()
-                        Dim record As PriceRecord = start1.ReadPriceRecord()
+                        eodlib.SeekForLastRecord()
+                        Dim record As PriceRecord = eodlib.ReadPriceRecord()
                         Dim tempdate As String = record.Date.MLDate
                         Dim strArray() = {tempdate.Substring(0, 4), tempdate.Substring(4, 2), tempdate.Substring(6, 2)}
                         Dim eoddate As Date = Join(strArray, "-")
@@ -224,8 +224,8 @@ Partial Public Class Form4
                         lowtoday = record.Low
                         buyprice = stockbuyprice(index)
                         buyperformance = Math.Round(((currentprice - buyprice) / buyprice) * 100, 2)
-                        start1.Seek(-2)
-                        Dim prevrecord As PriceRecord = start1.ReadPriceRecord()
+                        eodlib.Seek(-2)
+                        Dim prevrecord As PriceRecord = eodlib.ReadPriceRecord()
                         dayschange = Math.Round(currentprice - prevrecord.Close, 1)
                     Else
                         curdate = stockbuydate(index)
@@ -236,19 +236,19 @@ Partial Public Class Form4
                         dayschange = "0.0"
                         buyperformance = "0.0"
                     End If
-                    start1.CloseDirectory()
+                    eodlib.CloseDirectory()
                 End If
                 ' Column order is symbol, name, buy date, buy price, days held, price date, price,
                 ' high, low, change, gain. Later code depends on this order: column 9 is the
                 ' change and column 10 is the gain with "%" appended.
-                temparray.Add(New Stringvalue6(datarow, stockname(index), stockbuydate(index), stockbuyprice(index), diffdate, curdate, currentprice, hightoday, lowtoday, dayschange, buyperformance & "%"))
+                temparray.Add(New Stringvalue6(buysymbol, buynames(index), stockbuydate(index), stockbuyprice(index), diffdate, curdate, currentprice, hightoday, lowtoday, dayschange, buyperformance & "%"))
                 index = index + 1
                 ' The bar shows 10 until past halfway, then 50, then 90 after the loop. It never
                 ' shows finer steps.
-                If index > stocksymbol.Count / 2 Then
+                If index > buysymbols.Count / 2 Then
                     ToolStripProgressBar2.Value = 50
                 End If
-            Next datarow
+            Next buysymbol
 
             ToolStripProgressBar2.Value = 90
 
@@ -327,8 +327,8 @@ Partial Public Class Form4
                 ' ListBox2 and the buylist/buyname arrays are filled only while buylist is empty
                 ' and autoscan is off. When buylist already holds entries, the list box is left as
                 ' it is.
-                buylist.AddRange(stocksymbol)
-                buyname.AddRange(stockname)
+                buylist.AddRange(buysymbols)
+                buyname.AddRange(buynames)
                 ListBox2.Items.Clear()
                 For Each buyitem In buyname
                     ListBox2.Items.Add(buyitem)

@@ -6,7 +6,7 @@ Partial Public Class Form4
 
 
     Private Sub GraphToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GraphToolStripMenuItem3.Click
-        Dim align As Integer = 0
+        Dim found As Integer = 0
         Dim NumOfPoints As Integer = 2
         Dim plist As ArrayList = New ArrayList
         Dim plistname As ArrayList = New ArrayList
@@ -27,11 +27,11 @@ Partial Public Class Form4
                 plistname.Add(node("name").InnerText)
                 pdate.Add(node("date").InnerText)
                 pprice.Add(node("price").InnerText)
-                align = 1
+                found = 1
             Next
-            ' align stays 0 only when no element matched, so an empty list exits before any timer
+            ' found stays 0 only when no element matched, so an empty list exits before any timer
             ' or control is changed.
-            If align = 0 Then
+            If found = 0 Then
                 MsgBox("Buylist is empty. Please run the stock filter to create a new buy list.", MsgBoxStyle.Information)
                 Exit Sub
             End If
@@ -102,7 +102,7 @@ Partial Public Class Form4
             ToolStripProgressBar2.Visible = True
             ToolStripProgressBar2.Value = 10
             Dim endprice As ArrayList = New ArrayList
-            Dim endpercentcgange As ArrayList = New ArrayList
+            Dim enddates As ArrayList = New ArrayList
             Dim xdate As ArrayList = New ArrayList
             Dim xprice As ArrayList = New ArrayList
             ' The file is read a second time in the same node order, so index n here must match
@@ -139,7 +139,7 @@ Partial Public Class Form4
                         Dim s() As String = {MLdate.Substring(0, 4), MLdate.Substring(4, 2), MLdate.Substring(6, 2)}
                         Dim mydate As Date = CType(Join(s, "-"), Date)
                         Dim oadate As Double = mydate.ToOADate()
-                        endpercentcgange.Add(oadate)
+                        enddates.Add(oadate)
                         endprice.Add(pr.Close)
                         Catch
                             _metaLib.CloseDirectory()
@@ -148,46 +148,46 @@ Partial Public Class Form4
                         _metaLib.CloseDirectory()
                     Else
                         _metaLib.CloseDirectory()
-                        Dim m2 As New MetaLib
-                        m2.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
+                        Dim eodlib As New MetaLib
+                        eodlib.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
                         Try
-                        If m2.OpenSecuritySymbol(item) Then
-                            m2.SeekForLastRecord()
-                            Dim pr As PriceRecord = m2.ReadPriceRecord
+                        If eodlib.OpenSecuritySymbol(item) Then
+                            eodlib.SeekForLastRecord()
+                            Dim pr As PriceRecord = eodlib.ReadPriceRecord
                             Dim MLdate As String = pr.Date.MLDate
                             Dim s() As String = {MLdate.Substring(0, 4), MLdate.Substring(4, 2), MLdate.Substring(6, 2)}
                             Dim mydate As Date = CType(Join(s, "-"), Date)
                             Dim oadate As Double = mydate.ToOADate()
-                            endpercentcgange.Add(oadate)
+                            enddates.Add(oadate)
                             endprice.Add(pr.Close)
                         Else
-                            endpercentcgange.Add(xdate(x1))
+                            enddates.Add(xdate(x1))
                             endprice.Add(xprice(x1))
                         End If
                         Finally
-                            m2.CloseDirectory()
+                            eodlib.CloseDirectory()
                         End Try
                     End If
                 Else
                     _metaLib.CloseDirectory()
-                    Dim m2 As New MetaLib
-                    m2.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
+                    Dim eodlib As New MetaLib
+                    eodlib.OpenDirectory(eoddir, System.IO.FileAccess.ReadWrite)
                     Try
-                    If m2.OpenSecuritySymbol(item) Then
-                        m2.SeekForLastRecord()
-                        Dim pr As PriceRecord = m2.ReadPriceRecord
+                    If eodlib.OpenSecuritySymbol(item) Then
+                        eodlib.SeekForLastRecord()
+                        Dim pr As PriceRecord = eodlib.ReadPriceRecord
                         Dim MLdate As String = pr.Date.MLDate
                         Dim s() As String = {MLdate.Substring(0, 4), MLdate.Substring(4, 2), MLdate.Substring(6, 2)}
                         Dim mydate As Date = CType(Join(s, "-"), Date)
                         Dim oadate As Double = mydate.ToOADate()
-                        endpercentcgange.Add(oadate)
+                        enddates.Add(oadate)
                         endprice.Add(pr.Close)
                     Else
-                        endpercentcgange.Add(xdate(x1))
+                        enddates.Add(xdate(x1))
                         endprice.Add(xprice(x1))
                     End If
                     Finally
-                        m2.CloseDirectory()
+                        eodlib.CloseDirectory()
                     End Try
                 End If
                 x1 = x1 + 1
@@ -197,7 +197,7 @@ Partial Public Class Form4
             Dim j As Integer = 0
             ' Row 0 of every profile is set to (0,0), so each line starts at the origin and ends
             ' at its row 1 point.
-            While i < endpercentcgange.Count
+            While i < enddates.Count
                 DataArray(0, j) = 0
                 DataArray(0, j + 1) = 0
                 j = j + 2
@@ -205,11 +205,11 @@ Partial Public Class Form4
             End While
             Dim n As Integer = 0
             Dim count As Integer = 0
-            While n < endpercentcgange.Count
+            While n < enddates.Count
                 ' Both values are OLE Automation dates, which count days, so a last record 10 days
                 ' after the buy date gives 11. A missing symbol gets its own buy date as the end
                 ' date and so gives 1.
-                Dim ndays = endpercentcgange(n) - xdate(n) + 1
+                Dim ndays = enddates(n) - xdate(n) + 1
                 ' Percent change from the stored buy price to the last close, rounded to 2 places.
                 ' A buy at 20 and a close at 23 gives 15.
                 Dim ypercent = Math.Round(((endprice(n) - xprice(n)) / xprice(n)) * 100, 2)

@@ -21,7 +21,7 @@ Partial Public Class Form4
     Private Sub ToolStripButton22_Click(sender As Object, e As EventArgs) Handles ToolStripButton22.Click
         Dim found As Integer = 0
         Dim secIndex, occurance
-        Dim counter As Integer = 0
+        Dim secfound As Integer = 0
         Dim u As Integer = 0
         Dim h As Integer = 0
         ' Any exception during the search is swallowed, so a failed lookup gives no message.
@@ -51,12 +51,12 @@ Partial Public Class Form4
                     For Each item As Object In stockname
                         If Equals(secfind.Name, item) Then
                             secIndex = h
-                            counter = 1
+                            secfound = 1
                             Exit For
                         End If
                         h += 1
                     Next
-                    If counter = 1 Then
+                    If secfound = 1 Then
                         ToolStripTextBox1.Text = ""
                         ListBox1.SelectedIndex = secIndex
                     Else

@@ -166,18 +166,18 @@ Partial Public Class Form4
 
             ''create the chart
             While (i < myclose.Count)
-                Dim dcon As String = mydate(i)
+                Dim datetext As String = mydate(i)
                 ' MLDateInt is expected as eight digits yyyyMMdd, split 4/2/2 and joined as
                 ' yyyy-MM-dd. A shorter value makes Substring throw, which lands in the Catch.
-                Dim a1d() As String = {dcon.Substring(0, 4), dcon.Substring(4, 2), dcon.Substring(6, 2)}
-                Dim startdate As Date = (Microsoft.VisualBasic.Strings.Join(a1d, "-"))
+                Dim dateparts() As String = {datetext.Substring(0, 4), datetext.Substring(4, 2), datetext.Substring(6, 2)}
+                Dim bardate As Date = (Microsoft.VisualBasic.Strings.Join(dateparts, "-"))
                 ' X values are OLE Automation dates (a day count as Double), which the
                 ' FORMAT_DATETIME axis displays.
-                DataArray(dataindex, 0) = startdate.ToOADate
+                DataArray(dataindex, 0) = bardate.ToOADate
                 DataArray(dataindex, 1) = myclose.Item(i)
                 ' Both profiles share the same X values, so the volume stack lines up with the
                 ' closes.
-                DataArray(dataindex, 2) = startdate.ToOADate
+                DataArray(dataindex, 2) = bardate.ToOADate
                 DataArray(dataindex, 3) = myvolume.Item(i)
                 i = i + 1
                 dataindex = dataindex + 1
@@ -191,21 +191,21 @@ Partial Public Class Form4
 
             ' The font sizes scale with the form's share of screen width: a 960 px form on a 1920
             ' px screen gives Int(14 * 0.5) = 7 and Int(10 * 0.5) = 5. Below a tenth of the screen
-            ' width a5 is 0, the Font constructor rejects it, and the Catch runs.
-            Dim a4 As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
-            Dim a5 As Integer = Int(10 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+            ' width notefontsize is 0, the Font constructor rejects it, and the Catch runs.
+            Dim labelfontsize As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
+            Dim notefontsize As Integer = Int(10 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
             ' After every successful plot the five-months message is shown. The block below
             ' replaces it only when there are fewer than 3 closes.
             Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height * 3 / 4)
             Label3.Text = "Not enough data to plot technical analysis charts." + vbNewLine + "  Please download atleast 5 months of EOD data."
-            SetBoldFont(Label3, a5)
+            SetBoldFont(Label3, notefontsize)
             Label3.Visible = True
             Label3.BringToFront()
 
             If myclose.Count < 3 Then
                 Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height / 2)
                 Label3.Text = "Not enough data to plot this chart"
-                SetBoldFont(Label3, a4)
+                SetBoldFont(Label3, labelfontsize)
                 Label3.Visible = True
                 Label3.BringToFront()
             End If

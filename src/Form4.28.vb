@@ -143,28 +143,28 @@ Partial Public Class Form4
             ' Records are stored under a tag named by the selected database entry. Each data set
             ' keeps its own records in the same buylist.xml.
             ne = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each name As XmlNode In ne
+            For Each entry As XmlNode In ne
 
                 ' Compares the symbol exactly and case-sensitively. A match stops the add before
                 ' any prompt is shown.
-                If String.Equals(currentsymbol, name("symbol").InnerText) = True Then
+                If String.Equals(currentsymbol, entry("symbol").InnerText) = True Then
                     MsgBox("This stock " & currentname & " already exists in your buylist")
                     errornumber = 1
                     Exit Sub
                 End If
             Next
             ' The buy lists are filled from the file only once, while they are empty and autoscan
-            ' is off. After that, new entries are appended in memory at 223 to 227.
+            ' is off. After that, new entries are appended in memory after the file is saved.
             If buylist.Count = 0 And autoscan = False Then
                 _xmlDocument.Load("buylist.xml")
                 ne = _xmlDocument.GetElementsByTagName(database(numbase))
 
-                For Each name As XmlNode In ne
-                    buylist.Add(name("symbol").InnerText)
-                    buyname.Add(name("name").InnerText)
-                    buydate.Add(name("date").InnerText)
-                    buyprice.Add(name("price").InnerText)
-                    ListBox2.Items.Add(name("name").InnerText)
+                For Each entry As XmlNode In ne
+                    buylist.Add(entry("symbol").InnerText)
+                    buyname.Add(entry("entry").InnerText)
+                    buydate.Add(entry("date").InnerText)
+                    buyprice.Add(entry("price").InnerText)
+                    ListBox2.Items.Add(entry("entry").InnerText)
                 Next
             End If
 
@@ -195,13 +195,13 @@ Partial Public Class Form4
                     Exit Sub
                 End If
 
-                Dim symbolArray() As String = inputvalue.Split(New Char() {","c})
-                symbolArray(1) = Regex.Replace(symbolArray(1), "/", "")
-                Dim twodate() As String = symbolArray(0).Split(New Char() {"/"c})
+                Dim inputs() As String = inputvalue.Split(New Char() {","c})
+                inputs(1) = Regex.Replace(inputs(1), "/", "")
+                Dim dateparts() As String = inputs(0).Split(New Char() {"/"c})
                 ' Reorders the MM/dd/yyyy parts to year-month-day for IsDate. For example, parts
                 ' 3, 15 and 2017 become "2017-3-15". Fewer than three parts throws and goes to the
                 ' outer catch.
-                Dim datecompare As String = twodate(2) & "-" & twodate(0) & "-" & twodate(1)
+                Dim datecompare As String = dateparts(2) & "-" & dateparts(0) & "-" & dateparts(1)
 
                 If Not IsDate(datecompare) Then
                     MsgBox("The entered date is not valid, the date must be in MM/dd/yyyy format.")
@@ -213,8 +213,8 @@ Partial Public Class Form4
                 currentname = System.Security.SecurityElement.Escape(currentname)
                 Dim xcontent As String
                 ' Each record is one element holding symbol, name, date and price children. It is
-                ' appended under the document root at 219.
-                xcontent = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & vbTab & "<name>" & currentname & "</name>" & vbCrLf & vbTab & "<date>" & symbolArray(0) & "</date>" & vbCrLf & vbTab & "<price>" & symbolArray(1) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
+                ' appended under the document root.
+                xcontent = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & currentsymbol & "</symbol>" & vbCrLf & vbTab & "<name>" & currentname & "</name>" & vbCrLf & vbTab & "<date>" & inputs(0) & "</date>" & vbCrLf & vbTab & "<price>" & inputs(1) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
                 _xmlDocument.Load("buylist.xml")
                 Dim node As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
                 node.InnerXml = xcontent
@@ -224,15 +224,15 @@ Partial Public Class Form4
                 ' saving throws, the lists and ListBox2 keep their earlier state.
                 _xmlDocument.Save("buylist.xml")
                 ' Undoes the escaping after the save, so the in-memory lists and the list box hold
-                ' the raw text. The duplicate check at 162 also compares raw text against
+                ' the raw text. The duplicate check above also compares raw text against
                 ' InnerText, which is unescaped.
                 currentsymbol = rawsymbol
                 currentname = rawname
                 buylist.Add(currentsymbol)
                 buyname.Add(currentname)
                 ListBox2.Items.Add(currentname)
-                buydate.Add(symbolArray(0))
-                buyprice.Add(symbolArray(1))
+                buydate.Add(inputs(0))
+                buyprice.Add(inputs(1))
             End If
 
 

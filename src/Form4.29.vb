@@ -111,7 +111,7 @@ Partial Public Class Form4
     ''' </summary>
     Public Function SplitSearch(ByVal search As String, ByVal x As Integer)
         Dim name As Object = Nothing
-        Dim temp1 As Integer = 0
+        Dim found As Integer = 0
         Dim return2 As Integer = 0
         Try
             _metaLib.OpenDirectory(realdir, IO.FileAccess.ReadWrite)
@@ -120,7 +120,7 @@ Partial Public Class Form4
             For Each element As Security In _metaLib.Securities
                 If element.Symbol = search Then
                     name = element.Name
-                    temp1 = 1
+                    found = 1
                     Exit For
                 End If
             Next
@@ -129,7 +129,7 @@ Partial Public Class Form4
             _metaLib.CloseDirectory()
             ' When no symbol matches, nothing is loaded and no message is shown. The text box
             ' keeps what was typed, but the status time is still updated.
-            If temp1 = 1 Then
+            If found = 1 Then
                 Select Case x
                     Case 1
                         ' The box is cleared only when the symbol was found, so an unknown symbol
@@ -386,10 +386,10 @@ Partial Public Class Form4
         Try
             ' The oscillator value at the last point of the series decides which simulation path
             ' runs.
-            Dim ops As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
+            Dim lastfranklin As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
             ' Far below zero (under -8), no simulation is run and all three levels become 0.01.
             ' The lists are not cleared on this path.
-            If ops < -8 Then
+            If lastfranklin < -8 Then
                 TradingSimulator.holdclose = 0.01
                 TradingSimulator.zeroclose = 0.01
                 TradingSimulator.lossclose = 0.01
@@ -408,14 +408,14 @@ Partial Public Class Form4
                 TradingSimulator.zlist10.Clear()
                 ' Below 0, only the simulation runs. From 0 up to 2.5, the zero-line close is
                 ' found first. At 2.5 or above, the hold close at 2.5 is also found, and the
-                ' simulation runs with -0.1 and 3. For example, ops = 1.2 calls findzeroclose and
+                ' simulation runs with -0.1 and 3. For example, lastfranklin = 1.2 calls findzeroclose and
                 ' then startsimulation(2.5, 11, 0).
-                If ops < 0 Then
+                If lastfranklin < 0 Then
                     TradingSimulator.startsimulation(2.5, 11, 0)
-                ElseIf (ops >= 0) And (ops < 2.5) Then
+                ElseIf (lastfranklin >= 0) And (lastfranklin < 2.5) Then
                     TradingSimulator.findzeroclose()
                     TradingSimulator.startsimulation(2.5, 11, 0)
-                ElseIf ops >= 2.5 Then
+                ElseIf lastfranklin >= 2.5 Then
                     TradingSimulator.findzeroclose()
                     TradingSimulator.findholdclose(2.5)
                     TradingSimulator.startsimulation(-0.1, 3, 0)
@@ -430,8 +430,8 @@ Partial Public Class Form4
     ''' </summary>
     Public Function runintradaysimulation()
         Try
-            Dim ops As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
-            If ops < -0.7 Then
+            Dim lastfranklin As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
+            If lastfranklin < -0.7 Then
                 TradingSimulator.holdclose = 0.01
                 TradingSimulator.zeroclose = 0.01
                 TradingSimulator.lossclose = 0.01
@@ -446,15 +446,15 @@ Partial Public Class Form4
                 TradingSimulator.zlist3.Clear()
                 TradingSimulator.zlist4.Clear()
                 TradingSimulator.zlist5.Clear()
-                ' The thresholds are one tenth of the end-of-day ones. For example, ops = 1.2 is
+                ' The thresholds are one tenth of the end-of-day ones. For example, lastfranklin = 1.2 is
                 ' at or above 0.25, so it calls findzeroclose, then findholdclose(0.25), then
                 ' startintradaysimulation(-0.01, 0, 0).
-                If ops < 0 Then
+                If lastfranklin < 0 Then
                     TradingSimulator.startintradaysimulation(0.25, 1, 0)
-                ElseIf (ops >= 0) And (ops < 0.25) Then
+                ElseIf (lastfranklin >= 0) And (lastfranklin < 0.25) Then
                     TradingSimulator.findzeroclose()
                     TradingSimulator.startintradaysimulation(0.25, 1, 0)
-                ElseIf ops >= 0.25 Then
+                ElseIf lastfranklin >= 0.25 Then
                     TradingSimulator.findzeroclose()
                     TradingSimulator.findholdclose(0.25)
                     TradingSimulator.startintradaysimulation(-0.01, 0, 0)
@@ -521,8 +521,8 @@ Partial Public Class Form4
             End If
             ' The oscillator value is read again for the label wording. A value of exactly 0 shows
             ' "Buy at", and a value above 0 shows "Bought at".
-            Dim ops As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
-            If ops > 0 Then
+            Dim lastfranklin As Object = TradingSimulator.franklin((ichart.countlist(0) - 1))
+            If lastfranklin > 0 Then
                 Label15.Text = "Bought at: " & TradingSimulator.zeroclose
             Else
                 Label15.Text = "Buy at: " & TradingSimulator.zeroclose

@@ -147,11 +147,11 @@ Partial Public Class Form4
 
             Try
                 _xmlDocument.Load("settings.xml")
-                Dim boot As XmlNodeList = _xmlDocument.SelectNodes("settings/TIMER")
-                Dim itemscnt As Integer = boot.Count
+                Dim timernodes As XmlNodeList = _xmlDocument.SelectNodes("settings/TIMER")
+                Dim itemscnt As Integer = timernodes.Count
                 ' Settings are applied only when there is exactly one TIMER node.
                 If itemscnt = 1 Then
-                    For Each node As XmlNode In boot
+                    For Each node As XmlNode In timernodes
                         ' Values are in seconds, so "15" becomes 15000 ms. Timer2 takes timer1's
                         ' value. A value of 0 makes the Interval setter throw, and the empty catch
                         ' then leaves the remaining timers unchanged.

@@ -21,7 +21,7 @@ Partial Public Class Form4
 
         Dim h As Integer = 0
         Dim st, max As Object
-        Dim tt As Integer = 0
+        Dim missingdata As Integer = 0
         Try
 
 
@@ -367,7 +367,7 @@ Partial Public Class Form4
                     ' warning.
                     If TradingSimulator.wmadata(h + emax) = 1.79E+308 Then
 
-                        tt = m
+                        missingdata = m
                     End If
 
                 ElseIf m = 2 Then    'franklin
@@ -386,7 +386,7 @@ Partial Public Class Form4
                     End If
 
                     If TradingSimulator.franklin(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
 
                 ElseIf m = 3 Then     'stochastic
@@ -395,7 +395,7 @@ Partial Public Class Form4
                     DataArray(p, 8) = c
                     DataArray(p, 9) = stochastic.slowdata(h + emax)
                     If stochastic.fastdata(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
 
                 ElseIf m = 4 Then    'rsi
@@ -403,7 +403,7 @@ Partial Public Class Form4
                     DataArray(p, 7) = RsiCalculator.rsidata(h + emax)
 
                     If RsiCalculator.rsidata(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
 
                 ElseIf m = 5 Then    'aroon
@@ -411,7 +411,7 @@ Partial Public Class Form4
                     DataArray(p, 7) = aroon.oscillator(h + emax)
 
                     If aroon.oscillator(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
                 ElseIf m = 6 Then     'MACD
 
@@ -420,21 +420,21 @@ Partial Public Class Form4
                     DataArray(p, 8) = c
                     DataArray(p, 9) = MacdIndicator.signaldata(h + emax)
                     If MacdIndicator.macddata(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
                 ElseIf m = 7 Then
 
                     DataArray(p, 6) = c
                     DataArray(p, 7) = MoneyFlowIndex.mfidata(h + emax)
                     If MoneyFlowIndex.mfidata(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
                 ElseIf m = 8 Then  'rate of change
                     DataArray(p, 6) = c
                     DataArray(p, 7) = RocCalculator.rocdata(h + emax)
 
                     If RocCalculator.rocdata(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
 
                 ElseIf m = 9 Then
@@ -442,7 +442,7 @@ Partial Public Class Form4
                     DataArray(p, 6) = c
                     DataArray(p, 7) = chaikin.GetMoneyFlowValue(h + emax)
                     If chaikin.GetMoneyFlowValue(h + emax) = 1.79E+308 Then
-                        tt = m
+                        missingdata = m
                     End If
 
 
@@ -460,7 +460,7 @@ Partial Public Class Form4
             Dim diff As Double = datex.ToOADate - datex1.ToOADate
             ' A gap of more than 7 days between the last two dates also counts as missing data.
             If diff > 7 Then
-                tt = m   'missing data for the month
+                missingdata = m   'missing data for the month
             End If
             Dim fsize As Integer
             ' The font scales with the form's share of the screen width. A 960 px form on a 1920
@@ -468,7 +468,7 @@ Partial Public Class Form4
             ' the Font constructor throws.
             fsize = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
             Dim fra As New Drawing.Font("Microsoft Sans Serif", fsize, FontStyle.Bold)
-            If tt > 0 Then
+            If missingdata > 0 Then
                 Label3.Top = XyChartNETCtl.Top + XyChartNETCtl.Height * 0.75
                 Label3.Text = "Some data for this chart is missing"
                 Label3.Font = fra

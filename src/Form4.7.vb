@@ -94,23 +94,24 @@ Partial Public Class Form4
             lablow = ichart.lowlst(lcount)
             labpre = ichart.closelst(lcount - 1)
 
-            Dim ae As New ArrayList
+            Dim intracopy As New ArrayList
             ' Work on a copy so that reversing and sorting never reorder intradata itself. After
-            ' Reverse, ae(0) is the last entry of intradata and ae(Count - 2) is its second entry.
+            ' Reverse, intracopy(0) is the last entry of intradata and intracopy(Count - 2) is its
+            ' second entry.
             ' For example, a, b, c, d gives open d and previous b. Both need at least two entries.
-            ae.AddRange(intradata)
+            intracopy.AddRange(intradata)
 
             If intra > 0 Then
-                ae.Reverse()
+                intracopy.Reverse()
 
-                labopen = ae(0)
-                labpre = ae(ae.Count - 2)
+                labopen = intracopy(0)
+                labpre = intracopy(intracopy.Count - 2)
                 ' Sorting puts the smallest entry first and the largest last, so high and low are
                 ' read from the two ends. The open and previous values must be read before this
                 ' sort.
-                ae.Sort()
-                labhigh = ae(ae.Count - 1)
-                lablow = ae(0)
+                intracopy.Sort()
+                labhigh = intracopy(intracopy.Count - 1)
+                lablow = intracopy(0)
             End If
 
             ' For example, last 10.50 and previous 10.00 give a change of 0.5 and a percentage of
@@ -118,21 +119,21 @@ Partial Public Class Form4
             labchn = Math.Round(CDbl(lablast) - CDbl(labpre), 2)
             labpchn = Math.Round((CDbl(labchn) / CDbl(labpre)) * 100, 2)
 
-            Dim dx As String
-            Dim mx As String
-            Dim dy As String
+            Dim datetext As String
+            Dim monthtext As String
+            Dim daytext As String
             Dim month() As String
 
-            dx = ichart.datelst(lcount)
+            datetext = ichart.datelst(lcount)
             ' The date text is read by fixed position: month at characters 5 and 6, day at 8 and
             ' 9. A month outside 1 to 12, or a shorter string, throws, and the empty Catch ends
             ' the method quietly.
-            mx = dx.Substring(5, 2)
-            dy = dx.Substring(8, 2)
+            monthtext = datetext.Substring(5, 2)
+            daytext = datetext.Substring(8, 2)
 
             month = New String(11) {"Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec"}
 
-            labdate = dy & " " & month(mx - 1)
+            labdate = daytext & " " & month(monthtext - 1)
 
             ' Each value is cut, not rounded, to 7 characters to fit the column. For example,
             ' "123.45678" becomes "123.456". labpchn is not shortened.
@@ -213,7 +214,7 @@ Partial Public Class Form4
             cmflow = Math.Round(cmflow, 2)
             cmflow1 = Math.Round(cmflow1, 2)
 
-            Dim y As New Font("Wingdings 3", 11, FontStyle.Regular)
+            Dim wingsfont As New Font("Wingdings 3", 11, FontStyle.Regular)
             Dim nz As New Font("Arial", 8, FontStyle.Bold)
             nz.Dispose()
             Dim oldArrow As Font = arrowFont
@@ -223,12 +224,12 @@ Partial Public Class Form4
             If ichart.havewings = 0 Then
                 Try
                     Label7.Font = New Font(_privateFonts.Families(0), 11, FontStyle.Regular)
-                    y.Dispose()
+                    wingsfont.Dispose()
                 Catch ex As Exception
-                    Label7.Font = y
+                    Label7.Font = wingsfont
                 End Try
             Else
-                Label7.Font = y
+                Label7.Font = wingsfont
             End If
             arrowFont = Label7.Font
             If oldArrow IsNot Nothing AndAlso oldArrow IsNot arrowFont Then

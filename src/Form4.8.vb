@@ -308,9 +308,9 @@ Partial Public Class Form4
                 End If
             End With
             ToolStripProgressBar2.Value = 10
-            Dim count As Object
+            Dim loadstatus As Object
 
-            count = ichart.getarray(symbol, eoddir)
+            loadstatus = ichart.getarray(symbol, eoddir)
             ichart.timeperiod(timeinterval, 0)
             ' The same 90-bar minimum is applied again to the loaded array after timeperiod has
             ' resampled it to timeinterval.
@@ -324,7 +324,7 @@ Partial Public Class Form4
             End If
             ' Only a getarray result of 200 is treated as a successful load. Any other value shows
             ' the message and disables the context menu.
-            If count = 200 Then
+            If loadstatus = 200 Then
                 XyChartNETCtl.Enabled = True
                 ToolStripProgressBar2.Value = 30
                 MovingAverage.Ema12Values.Clear()
