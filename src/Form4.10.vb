@@ -260,7 +260,6 @@ skip:
     End Sub
 
     Public Function scannersetup(ByVal type As Integer, ByVal value As String)
-        Dim re As New Form3
 
         Try
             ' A visible progress bar means a scan is still running; starting the worker again

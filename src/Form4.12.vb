@@ -247,7 +247,7 @@ Partial Public Class Form4
                 .XAxis(0).Scale.Label = "Number of days since purchase"
                 .XAxis(0).Scale.FormatStyle = XYChartNet.XYChartNETCtl.FormatStyles.PlainFormat
                 .XAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Automatic
-                CType(.YAxis(0).Scale, XYChartNet.XYChartNETCtl.C_Scale).ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Automatic
+                .YAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.Automatic
                 .YAxis(0).Scale.LabelVertical = "Total percentage change [%]"
                 For i = 0 To portsymbol.Count - 1
                     .Profile(i).NumSamples = samples

@@ -284,7 +284,7 @@ Partial Public Class Form4
                             ' early days get only the close, with markers in the other columns.
                             ' With countlist 150, emax 80 and ndays 100, indices 50 to 79 land
                             ' here and 80 to 149 in the loop below, 100 rows in all.
-                            For Each dateValue As Date In ichart.datelists(ichart.countlist(0) - ndays, emax - (ichart.countlist(0) - ndays))
+                            For Each dateValue As Date In ichart.datelists(il, emax - il)
 
                                 p = dateValue.ToOADate
                                 DataArray(k, 0) = p

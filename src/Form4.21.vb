@@ -113,8 +113,8 @@ Partial Public Class Form4
                         height1 = 70
                         visible = True
                         simulate = True
-                        MovingAverage2.createall(5)
-                        MovingAverage2.createall(10)
+                        MovingAverage2.createall(sma1)
+                        MovingAverage2.createall(sma2)
                     End If
 
                 Catch ex As Exception
@@ -126,8 +126,8 @@ Partial Public Class Form4
                     height1 = 70
                     visible = True
                     simulate = True
-                    MovingAverage2.createall(5)
-                    MovingAverage2.createall(10)
+                    MovingAverage2.createall(sma1)
+                    MovingAverage2.createall(sma2)
                 End Try
 
                 hiloc = height1

@@ -19,10 +19,6 @@ Partial Public Class Form4
         Dim buynames As New ArrayList
         Dim stockbuydate As New ArrayList
         Dim stockbuyprice As New ArrayList
-        buysymbols.Clear()
-        buynames.Clear()
-        stockbuydate.Clear()
-        stockbuyprice.Clear()
         Try
             ' Timers are stopped while the table reloads. Only Timer3 is turned back on at the
             ' end.
@@ -83,10 +79,6 @@ Partial Public Class Form4
             ToolStripProgressBar2.Visible = True
             ToolStripProgressBar2.Value = 10
 
-            Dim symbolarray As New ArrayList
-            Dim datearray As New ArrayList
-            Dim yeararray As New ArrayList
-            Dim valuearray As New ArrayList
 
             For Each buysymbol As Object In buysymbols
                 Dim diffdate, currentprice, curdate, hightoday, lowtoday,

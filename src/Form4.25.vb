@@ -12,10 +12,6 @@ Partial Public Class Form4
         Dim plistname As ArrayList = New ArrayList
         Dim pdate As ArrayList = New ArrayList
         Dim pprice As ArrayList = New ArrayList
-        plist.Clear()
-        plistname.Clear()
-        pdate.Clear()
-        pprice.Clear()
         Try
             Dim x As Integer
             _xmlDocument.Load("buylist.xml")
@@ -63,7 +59,7 @@ Partial Public Class Form4
                 .XAxis(0).Scale.Label = "Days since adding to buylist"
                 .XAxis(0).Scale.FormatStyle = XYChartNet.XYChartNETCtl.FormatStyles.enNumberH
                 .XAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.enModeAutoScale
-                CType(.YAxis(0).Scale, XYChartNet.XYChartNETCtl.C_Scale).ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.enModeAutoScale
+                .YAxis(0).Scale.ScaleMode = XYChartNet.XYChartNETCtl.ScaleModes.enModeAutoScale
                 .YAxis(0).Scale.LabelVertical = "Total percentage change [%]"
                 For x = 0 To plist.Count - 1
                     .Profile(x).NumSamples = NumOfPoints
@@ -112,7 +108,7 @@ Partial Public Class Form4
             For Each node2 As XmlNode In xNodelist1
                 ' The stored date is month/day/year. It is rebuilt as year-month-day before the
                 ' conversion.
-                Dim mdy2() As String = CType(node2("date").InnerText, String).Split("/"c)
+                Dim mdy2() As String = node2("date").InnerText.Split("/"c)
                 Try
                     Dim dtTmp2 As Date = CType(mdy2(2) & "-" & mdy2(0) & "-" & mdy2(1), Date)
                     xdate.Add(dtTmp2.ToOADate)

@@ -200,7 +200,7 @@ Partial Public Class Form4
         ' Only Enter starts a search. The text is passed exactly as typed, with no trimming or
         ' case change.
         If e.KeyCode = Keys.Enter Then
-            Dim return1 As Object = SplitSearch(ToolStripTextBox2.Text, 1)
+            SplitSearch(ToolStripTextBox2.Text, 1)
         Else
             Exit Sub
         End If
@@ -212,7 +212,7 @@ Partial Public Class Form4
 
     Private Sub ToolStripTextBox3_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBox3.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim return1 As Object = SplitSearch(ToolStripTextBox3.Text, 2)
+            SplitSearch(ToolStripTextBox3.Text, 2)
         Else
             Exit Sub
         End If
@@ -224,7 +224,7 @@ Partial Public Class Form4
 
     Private Sub ToolStripTextBox4_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBox4.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim return1 As Object = SplitSearch(ToolStripTextBox4.Text, 3)
+            SplitSearch(ToolStripTextBox4.Text, 3)
         Else
             Exit Sub
         End If
@@ -236,7 +236,7 @@ Partial Public Class Form4
 
     Private Sub ToolStripTextBox5_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBox5.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim return1 As Object = SplitSearch(ToolStripTextBox5.Text, 4)
+            SplitSearch(ToolStripTextBox5.Text, 4)
         Else
             Exit Sub
         End If

@@ -266,7 +266,7 @@ Partial Public Class Form4
                 ' code uses for "no value". For example, 200 entries and st = 150 give wc = 50 and
                 ' datelists arguments (50, 30).
                 wc = ichart.countlist(0) - st
-                For Each xyz As Date In ichart.datelists(ichart.countlist(0) - st, emax - (ichart.countlist(0) - st))
+                For Each xyz As Date In ichart.datelists(wc, emax - wc)
                     'WMA
                     c = xyz.ToOADate
                     DataArray(p, 0) = c

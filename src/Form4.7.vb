@@ -215,8 +215,6 @@ Partial Public Class Form4
             cmflow1 = Math.Round(cmflow1, 2)
 
             Dim wingsfont As New Font("Wingdings 3", 11, FontStyle.Regular)
-            Dim nz As New Font("Arial", 8, FontStyle.Bold)
-            nz.Dispose()
             Dim oldArrow As Font = arrowFont
 
             ' When havewings is 0, the first private font family is tried. If that fails, the
