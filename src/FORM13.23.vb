@@ -29,7 +29,7 @@ Partial Public Class Form13
         Dim profit As Integer = 0
         Dim investment As Integer = 0
         Dim curval As Integer = 0
-        Dim adate As Integer = 0
+        Dim loadstatus As Integer = 0
         Dim stringlist As New List(Of Stringvalue1)
         Try
 
@@ -145,8 +145,8 @@ Partial Public Class Form13
 
                     End Try
 
-                    Dim smaxpurc = node1("price").InnerText
-                    Dim smaxqt = node1("quantity").InnerText
+                    Dim paidprice = node1("price").InnerText
+                    Dim heldqty = node1("quantity").InnerText
 
                     ' Fewer than six holdings use Oneweek's JSON. Otherwise YahooPartner fetches a
                     ' 5-day range at 1-day interval.
@@ -159,49 +159,47 @@ Partial Public Class Form13
                         If y1.response = 200 Then
                             ' Days held counts both ends: bought 2021-03-15 with a last quote on
                             ' 2021-03-19 gives 5.
-                            Dim checking1 = Math.Round(y1.lasttime.ToOADate - formatdate.ToOADate + 1, 0)
+                            Dim daysheld = Math.Round(y1.lasttime.ToOADate - formatdate.ToOADate + 1, 0)
                             ' The ratio is rounded to three places before scaling, so the percent
                             ' has one decimal: (110 - 100) / 100 = 0.1 gives 10%.
-                            Dim percent1 = Math.Round((y1.lastclose - smaxpurc) / smaxpurc, 3) * 100
-                            Dim dollar1 = Math.Round((y1.lastclose - smaxpurc) * smaxqt, 0)
+                            Dim percent1 = Math.Round((y1.lastclose - paidprice) / paidprice, 3) * 100
+                            Dim dollar1 = Math.Round((y1.lastclose - paidprice) * heldqty, 0)
 
                             profit = profit + dollar1
-                            investment = investment + smaxpurc * smaxqt
-                            curval = curval + y1.lastclose * smaxqt
-                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, smaxpurc, smaxqt, y1.lasttime, y1.lastclose, checking1, y1.lastchange & "%", percent1 & "%", dollar1))
+                            investment = investment + paidprice * heldqty
+                            curval = curval + y1.lastclose * heldqty
+                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, paidprice, heldqty, y1.lasttime, y1.lastclose, daysheld, y1.lastchange & "%", percent1 & "%", dollar1))
 
                         Else
-                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, smaxpurc, smaxqt, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
+                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, paidprice, heldqty, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
                         End If
 
 
                     Else
 
-                        ' This local shadows the form's yahooresponse only inside this Else block.
-                        ' The check after the loop reads the form's value.
-                        Dim yahooresponse = ichart.YahooPartner(sym, "5d", "1d")
+                        Dim quotestatus = ichart.YahooPartner(sym, "5d", "1d")
 
 
-                        If yahooresponse = 200 Then
+                        If quotestatus = 200 Then
                             ' The last bar of the series is the latest close.
                             Dim position = ichart.countlist(0) - 1
                             Dim i As DateTime = ichart.datelst(position)
-                            Dim checking1, j, chgpct, percent1, dollar1
+                            Dim daysheld, j, chgpct, percent1, dollar1
                             Try
-                                checking1 = i.ToOADate - formatdate.ToOADate + 1
+                                daysheld = i.ToOADate - formatdate.ToOADate + 1
                                 j = ichart.closelst(position)
                                 chgpct = ichart.percentchange()
                                 If chgpct Is Nothing Then
 
                                     chgpct = "N/A"
                                 End If
-                                percent1 = Math.Round((j - smaxpurc) / smaxpurc, 3) * 100
-                                dollar1 = Math.Round((j - smaxpurc) * smaxqt, 0)
+                                percent1 = Math.Round((j - paidprice) / paidprice, 3) * 100
+                                dollar1 = Math.Round((j - paidprice) * heldqty, 0)
                             Catch ex As Exception
                                 ' On any failure, dollar1 of 0 and j of "0" leave profit and
                                 ' current value unchanged. The purchase cost is still added to
                                 ' investment.
-                                checking1 = 1
+                                daysheld = 1
                                 j = "0"
                                 chgpct = "N/A"
                                 percent1 = "N/A"
@@ -209,14 +207,14 @@ Partial Public Class Form13
                             End Try
 
                             profit = profit + dollar1
-                            investment = investment + smaxpurc * smaxqt
-                            curval = curval + j * smaxqt
+                            investment = investment + paidprice * heldqty
+                            curval = curval + j * heldqty
 
-                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, smaxpurc, smaxqt, i, j, checking1, chgpct, percent1 & "%", dollar1))
+                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, paidprice, heldqty, i, j, daysheld, chgpct, percent1 & "%", dollar1))
 
                         Else
 
-                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, smaxpurc, smaxqt, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
+                            stringlist.Add(New Stringvalue1(sym, symdesp, node1("date").InnerText, paidprice, heldqty, "N/A", "N/A", "N/A", "N/A", "N/A", "N/A"))
                         End If
 
                     End If
@@ -242,7 +240,7 @@ Partial Public Class Form13
                 For Each sym As Object In portsymbol
                     ' Each pass starts with empty values, so a symbol with no matching node does
                     ' not carry over the previous holding's values.
-                    Dim symdesp As Object = Nothing, k As Object = Nothing, smaxpurc As Object = Nothing, smaxqt As Object = Nothing
+                    Dim symdesp As Object = Nothing, k As Object = Nothing, paidprice As Object = Nothing, heldqty As Object = Nothing
                     Dim formatdate As DateTime = Nothing
 
                     For Each node1 As XmlNode In nodelist1
@@ -266,8 +264,8 @@ Partial Public Class Form13
 
                             End Try
 
-                            smaxpurc = node1("price").InnerText
-                            smaxqt = node1("quantity").InnerText
+                            paidprice = node1("price").InnerText
+                            heldqty = node1("quantity").InnerText
 
 
                         End If
@@ -283,7 +281,7 @@ Partial Public Class Form13
                         If _metaLib.OpenSecuritySymbol(sym) = False Then
                             _metaLib.CloseDirectory()
 
-                            adate = intraday.getEOD(sym, eoddir)
+                            loadstatus = intraday.getEOD(sym, eoddir)
 
                         Else
 
@@ -300,7 +298,7 @@ Partial Public Class Form13
 
                             If _metaLib.OpenSecuritySymbol(sym) = False Then
                                 _metaLib.CloseDirectory()
-                                adate = intraday.getdata(sym, realdir)
+                                loadstatus = intraday.getdata(sym, realdir)
 
                                 ' Timer3 is enabled whenever intraday data is chosen.
                                 Timer3.Enabled = True
@@ -316,46 +314,46 @@ Partial Public Class Form13
 
                                 If theDate2.ToOADate >= theDate1.ToOADate Then
 
-                                    adate = intraday.getdata(sym, realdir)
+                                    loadstatus = intraday.getdata(sym, realdir)
                                     Timer3.Enabled = True
 
                                 Else
 
-                                    adate = intraday.getEOD(sym, eoddir)
+                                    loadstatus = intraday.getEOD(sym, eoddir)
 
                                 End If
                             End If
 
                         End If
                     Else
-                        adate = intraday.getEOD(sym, eoddir)
+                        loadstatus = intraday.getEOD(sym, eoddir)
 
                     End If
 
-                    Dim finaldate, checking1, lastprc, dayschange, pctchange, dollarchnge
-                    If adate = 200 Then
-                        Dim security1 As DateTime = intraday.lastdate
+                    Dim finaldate, daysheld, lastprc, dayschange, pctchange, dollarchnge
+                    If loadstatus = 200 Then
+                        Dim latestdate As DateTime = intraday.lastdate
                         Dim lasttime = intraday.lasttime
-                        checking1 = security1.ToOADate - formatdate.ToOADate + 1
-                        finaldate = CDate(security1 & lasttime).ToUniversalTime.ToLocalTime
+                        daysheld = latestdate.ToOADate - formatdate.ToOADate + 1
+                        finaldate = CDate(latestdate & lasttime).ToUniversalTime.ToLocalTime
                         lastprc = intraday.lasttrade
 
                         dayschange = Math.Round(intraday.dayschange(), 2)
-                        pctchange = Math.Round((lastprc - smaxpurc) / smaxpurc * 100, 2)
-                        dollarchnge = Math.Round((lastprc - smaxpurc) * smaxqt, 0)
+                        pctchange = Math.Round((lastprc - paidprice) / paidprice * 100, 2)
+                        dollarchnge = Math.Round((lastprc - paidprice) * heldqty, 0)
                     Else
                         finaldate = k
-                        checking1 = "1"
-                        lastprc = smaxpurc
+                        daysheld = "1"
+                        lastprc = paidprice
                         dayschange = "0.0"
                         pctchange = "0.0"
                         dollarchnge = "0.0"
                     End If
                     n = n + 1
                     profit = profit + dollarchnge
-                    investment = investment + smaxpurc * smaxqt
-                    curval = curval + lastprc * smaxqt
-                    stringlist.Add(New Stringvalue1(sym, symdesp, k, smaxpurc, smaxqt, finaldate, lastprc, checking1, dayschange, pctchange & "%", dollarchnge))
+                    investment = investment + paidprice * heldqty
+                    curval = curval + lastprc * heldqty
+                    stringlist.Add(New Stringvalue1(sym, symdesp, k, paidprice, heldqty, finaldate, lastprc, daysheld, dayschange, pctchange & "%", dollarchnge))
                     ' The bar jumps to 50 once past the halfway holding and stays there until the
                     ' end.
                     If n > portsymbol.Count / 2 Then

@@ -559,17 +559,17 @@ Partial Public Class Form13
             GetWindowRect(GetActiveWindow(), R)
             ' The full split width is used when a table, fundamentals, news or demo view covers
             ' the chart; otherwise only the chart browser's width is used.
-            Dim btmwdth
+            Dim capturewidth
             If tabletop = 1 Or charttop = 1 Or fundamental = 1 Or news = 1 Or demo = 1 Then
-                btmwdth = SplitContainer6.Width
+                capturewidth = SplitContainer6.Width
             Else
-                btmwdth = WebBrowser2.Width
+                capturewidth = WebBrowser2.Width
             End If
 
 
             ' The height is 25 px short of the browser, so the capture stops above its bottom
             ' edge.
-            Dim resultBMP As Bitmap = New Bitmap(btmwdth, WebBrowser2.Height - 25)
+            Dim resultBMP As Bitmap = New Bitmap(capturewidth, WebBrowser2.Height - 25)
 
             ' create a graphics object from the image
             Dim gr As Graphics = Graphics.FromImage(resultBMP)

@@ -13,19 +13,18 @@ Partial Public Class Form13
         Try
             Dim rcWeb As RECT = New RECT
             GetWindowRect(GetActiveWindow(), rcWeb)
-            ' Despite its name, height holds the capture width. It is the split container's width
-            ' when a table, chart, fundamental, news or demo view is up, and the chart browser's
-            ' width otherwise.
-            Dim height
+            ' capturewidth is the split container's width when a table, chart, fundamental, news or
+            ' demo view is up, and the chart browser's width otherwise.
+            Dim capturewidth
 
             If tabletop = 1 Or charttop = 1 Or fundamental = 1 Or news = 1 Or demo = 1 Then
-                height = SplitContainer6.Width
+                capturewidth = SplitContainer6.Width
             Else
-                height = WebBrowser2.Width
+                capturewidth = WebBrowser2.Width
             End If
             ' If WebBrowser2 is 25 pixels high or less, the Bitmap constructor throws, and the
             ' outer Catch opens no dialog.
-            Dim pic As New Bitmap(CInt(height), WebBrowser2.Height - 25)
+            Dim pic As New Bitmap(CInt(capturewidth), WebBrowser2.Height - 25)
 
             Dim gr As Graphics = Graphics.FromImage(pic)
 
@@ -55,14 +54,14 @@ Partial Public Class Form13
         Try
             Dim rcWeb As RECT = New RECT
             GetWindowRect(GetActiveWindow(), rcWeb)
-            Dim height
+            Dim capturewidth
 
             If tabletop = 1 Or charttop = 1 Or fundamental = 1 Or news = 1 Or demo = 1 Then
-                height = SplitContainer6.Width
+                capturewidth = SplitContainer6.Width
             Else
-                height = WebBrowser2.Width
+                capturewidth = WebBrowser2.Width
             End If
-            Dim pic As New Bitmap(CInt(height), WebBrowser2.Height - 25)
+            Dim pic As New Bitmap(CInt(capturewidth), WebBrowser2.Height - 25)
 
             Dim gr As Graphics = Graphics.FromImage(pic)
 

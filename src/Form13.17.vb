@@ -11,7 +11,7 @@ Partial Public Class Form13
     ''' remaining slots and returns 0, so a 0 may mean either nothing was armed or something failed.
     ''' </summary>
     Public Function checkAlerts()
-        Dim callcount As Integer = 0
+        Dim armedcount As Integer = 0
 
         Dim buytextcolor As Color
         Dim selltextcolor As Color
@@ -58,7 +58,7 @@ Partial Public Class Form13
                 End If
                 ' Counted even when the alert did not fire, so the return value reflects armed
                 ' alerts rather than fired ones.
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox2.Checked = True Then
                 If (splitchart1.lastselltime.ToOADate > alertTime(0)) And (splitchart1.lastselltime.ToOADate > splitchart1.lastbuytime.ToOADate) Then
@@ -73,7 +73,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox1, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox1)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox3.Checked = True Then
                 ' The level is only checked after the slot's alertTime has passed. A blank or
@@ -103,7 +103,7 @@ Partial Public Class Form13
                         FlowLayoutPanel3.ScrollControlIntoView(GroupBox1)
                     End If
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             ' Children inherit ForeColor from the group box. Setting them back to Label3's colour
             ' keeps only the group caption in the alert colour. This runs on every pass, fired or
@@ -124,7 +124,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox2, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox2)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox5.Checked = True Then
                 If (splitchart2.lastselltime.ToOADate > alertTime(1)) And (splitchart2.lastselltime.ToOADate > splitchart2.lastbuytime.ToOADate) Then
@@ -139,7 +139,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox2, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox2)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox4.Checked = True Then
                 If (Now.ToOADate > alertTime(1)) And (IsNumeric(TextBox3.Text)) And IsNumeric(splitchart2.previousclose) And IsNumeric(splitchart2.finalclose) Then
@@ -161,7 +161,7 @@ Partial Public Class Form13
                         FlowLayoutPanel3.ScrollControlIntoView(GroupBox2)
                     End If
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             For Each txtbox As Control In GroupBox2.Controls
                 txtbox.ForeColor = Label3.ForeColor
@@ -179,7 +179,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox3, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox3)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox8.Checked = True Then
                 If (splitchart3.lastselltime.ToOADate > alertTime(2)) And (splitchart3.lastselltime.ToOADate > splitchart3.lastbuytime.ToOADate) Then
@@ -194,7 +194,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox3, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox3)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox7.Checked = True Then
                 If (Now.ToOADate > alertTime(2)) And (IsNumeric(TextBox4.Text)) And IsNumeric(splitchart3.previousclose) And IsNumeric(splitchart3.finalclose) Then
@@ -216,7 +216,7 @@ Partial Public Class Form13
                         FlowLayoutPanel3.ScrollControlIntoView(GroupBox3)
                     End If
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             For Each txtbox As Control In GroupBox3.Controls
                 txtbox.ForeColor = Label3.ForeColor
@@ -234,7 +234,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox4, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox4)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox11.Checked = True Then
                 If (splitchart4.lastselltime.ToOADate > alertTime(3)) And (splitchart4.lastselltime.ToOADate > splitchart4.lastbuytime.ToOADate) Then
@@ -249,7 +249,7 @@ Partial Public Class Form13
                     FlowLayoutPanel3.Controls.SetChildIndex(GroupBox4, 0)
                     FlowLayoutPanel3.ScrollControlIntoView(GroupBox4)
                 End If
-                callcount += 1
+                armedcount += 1
             End If
             If CheckBox10.Checked = True Then
                 If (Now.ToOADate > alertTime(3)) And (IsNumeric(TextBox5.Text)) And IsNumeric(splitchart4.previousclose) And IsNumeric(splitchart4.finalclose) Then
@@ -271,7 +271,7 @@ Partial Public Class Form13
                         FlowLayoutPanel3.ScrollControlIntoView(GroupBox4)
                     End If
                 End If
-                callcount += 1
+                armedcount += 1
             End If
 
             ' A price alert is checked after the buy and sell alerts, so if it fires in the same
@@ -279,7 +279,7 @@ Partial Public Class Form13
             For Each txtbox As Control In GroupBox4.Controls
                 txtbox.ForeColor = Label3.ForeColor
             Next
-            Return callcount
+            Return armedcount
         Catch ex As Exception
             Return 0
         End Try

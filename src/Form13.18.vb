@@ -207,8 +207,8 @@ Partial Public Class Form13
     Function tabletab(width As String, height As String)
         Try
             Dim modex As String = "zoomcode"
-            Dim numblackcolor As String = "#000"
-            If chartcolor = 1 Then numblackcolor = "#fff"
+            Dim labelcolor As String = "#000"
+            If chartcolor = 1 Then labelcolor = "#fff"
             ' The order of shapeData must match the cases in selectTable, since a radio button's
             ' value is its index.
             Dim wholecode As String = styles.header & styles.mystyle(modex) & "<body> " & scripts.import &
@@ -263,7 +263,7 @@ Partial Public Class Form13
 	        return (i===j); 
 	    });
 	
-	 labelEnter.append('label').style('font-size','12px').style('margin-right','15px').style('color','" & numblackcolor & "').text(function(d) {return d;}); 
+	 labelEnter.append('label').style('font-size','12px').style('margin-right','15px').style('color','" & labelcolor & "').text(function(d) {return d;}); 
    
      d3.selectAll('input').on('change', selectDataset);
 
@@ -301,7 +301,7 @@ Partial Public Class Form13
         Dim total As Integer = 0
         Dim dt1, dt2 As DateTime
         Dim totalpricebuy As Integer = 0
-        Dim bprice, sprice, squantity, bquantity, profit, totalprofit As Object
+        Dim bprice, sprice, squantity, bquantity, profitpct, tradeprofit As Object
         Dim list As List(Of Stringvalue) = New List(Of Stringvalue)
         Try
             news = 0
@@ -335,37 +335,37 @@ Partial Public Class Form13
                 dt2 = date2(2) & "-" & date2(0) & "-" & date2(1)
                 ' Holding days count both ends, so a trade bought and sold on the same day shows
                 ' 1.
-                Dim dt3 As Double = dt2.ToOADate - dt1.ToOADate + 1
+                Dim daysheld As Double = dt2.ToOADate - dt1.ToOADate + 1
                 bprice = xn("buyprice").InnerText
                 sprice = xn("sellprice").InnerText
                 squantity = xn("sellquantity").InnerText
                 bquantity = xn("buyquantity").InnerText
                 ' Prices and quantities are strings from the XML, converted by late binding. Buy
                 ' 50, sell 55 gives 10.0 percent; 100 shares sold gives a profit of 500.
-                profit = Math.Round((((sprice - bprice) / bprice) * 100), 1)
-                totalprofit = Math.Round((sprice - bprice) * squantity, 0)
-                total = total + totalprofit
+                profitpct = Math.Round((((sprice - bprice) / bprice) * 100), 1)
+                tradeprofit = Math.Round((sprice - bprice) * squantity, 0)
+                total = total + tradeprofit
                 ' Cost uses the buy quantity while profit uses the sell quantity. With buy 50 x
                 ' 100 = 5000 and a profit of 500, ROI is 10 percent.
                 totalpricebuy = totalpricebuy + (bprice * bquantity)
-                list.Add(New Stringvalue(xn("symbol").InnerText, xn("name").InnerText, xn("buydate").InnerText, bprice, bquantity, xn("selldate").InnerText, sprice, squantity, dt3, profit & "%", totalprofit))
+                list.Add(New Stringvalue(xn("symbol").InnerText, xn("name").InnerText, xn("buydate").InnerText, bprice, bquantity, xn("selldate").InnerText, sprice, squantity, daysheld, profitpct & "%", tradeprofit))
                 line = line + 1
             Next
 
             DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
-            Dim totalrows As Object
+            Dim blankrows As Object
             ' Pads the grid with blank rows to about the screen height at 22 pixels a row. With a
             ' 1080-pixel screen and 4 trades, line = 5 and Int((1080 - 110) / 22) = 44, so 45
             ' blank rows are added.
             If line * 22 <= Windows.Forms.Screen.PrimaryScreen.Bounds.Height Then
-                totalrows = Math.Max(2, Int((Windows.Forms.Screen.PrimaryScreen.Bounds.Height - (line * 22)) / 22))
+                blankrows = Math.Max(2, Int((Windows.Forms.Screen.PrimaryScreen.Bounds.Height - (line * 22)) / 22))
             Else
-                totalrows = 15
+                blankrows = 15
             End If
-            Dim abc As Integer = 0
-            While abc < totalrows + 1
+            Dim blankrow As Integer = 0
+            While blankrow < blankrows + 1
                 list.Add(New Stringvalue(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", " "))
-                abc += 1
+                blankrow += 1
             End While
 
             DataGridView1.DataSource = list

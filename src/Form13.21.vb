@@ -16,15 +16,15 @@ Partial Public Class Form13
     ''' </summary>
     Public Function GetTradeData(Optional ByVal resize As Integer = 0)
         Dim namelist As New ArrayList
-        Dim datearr As New ArrayList
-        Dim diffarr As New ArrayList
+        Dim dayslist As New ArrayList
+        Dim gainlist As New ArrayList
         Dim sdatelist As New ArrayList
-        Dim qtyarr As New ArrayList
-        Dim numdatelist As New ArrayList
+        Dim sorteddays As New ArrayList
+        Dim sortedgains As New ArrayList
         Try
             Dim buydate As Date
             Dim selldate As Date
-            Dim qty
+            Dim daysheld
             Dim buyprice
             Dim sellprice
             Dim diff
@@ -71,20 +71,20 @@ Partial Public Class Form13
                         Dim sellstr() As String = node("selldate").InnerText.Split("/")
                         selldate = sellstr(2) & "-" & sellstr(0) & "-" & sellstr(1)
                         ' Days held counts both ends. Selling on the buy day gives 1.
-                        qty = selldate.ToOADate - buydate.ToOADate + 1
+                        daysheld = selldate.ToOADate - buydate.ToOADate + 1
                         buyprice = node("buyprice").InnerText
                         sellprice = node("sellprice").InnerText
                         ' This is the gain in percent, rounded to one decimal. For example, a buy
                         ' at 40 and a sell at 50 gives 25.0.
                         diff = Math.Round(((sellprice - buyprice) / buyprice) * 100, 1)
                         namelist.Add(node("name").InnerText)
-                        datearr.Add(qty)
-                        ' qtyarr and numdatelist are copies that get sorted later to find the axis
-                        ' ranges. datearr and diffarr stay in insertion order, paired with
+                        dayslist.Add(daysheld)
+                        ' sorteddays and sortedgains are copies that get sorted later to find the axis
+                        ' ranges. dayslist and gainlist stay in insertion order, paired with
                         ' namelist by index.
-                        qtyarr.Add(qty)
-                        diffarr.Add(diff)
-                        numdatelist.Add(diff)
+                        sorteddays.Add(daysheld)
+                        gainlist.Add(diff)
+                        sortedgains.Add(diff)
                         sdatelist.Add(sellprice)
                     Next
                 End If
@@ -141,15 +141,15 @@ Partial Public Class Form13
 
                                         ' Truncate drops the fraction of a day from the quote
                                         ' time, and the +1 counts the buy day.
-                                        qty = Math.Truncate(json.lasttime.ToOADate - buydate.ToOADate) + 1
+                                        daysheld = Math.Truncate(json.lasttime.ToOADate - buydate.ToOADate) + 1
                                         buyprice = node("price").InnerText
                                         sellprice = json.lastopen
                                         diff = Math.Round(((sellprice - buyprice) / buyprice) * 100, 1)
                                         namelist.Add(node("name").InnerText)
-                                        datearr.Add(qty)
-                                        qtyarr.Add(qty)
-                                        diffarr.Add(diff)
-                                        numdatelist.Add(diff)
+                                        dayslist.Add(daysheld)
+                                        sorteddays.Add(daysheld)
+                                        gainlist.Add(diff)
+                                        sortedgains.Add(diff)
                                         sdatelist.Add(sellprice)
                                         Timer2.Enabled = True
                                     Catch ex As Exception
@@ -158,23 +158,23 @@ Partial Public Class Form13
                                 End If
                             Else
 
-                                Dim check As Object
-                                check = ichart.YahooPartner(sym, "5d", "1d")
-                                If check = 200 Then
+                                Dim quotestatus As Object
+                                quotestatus = ichart.YahooPartner(sym, "5d", "1d")
+                                If quotestatus = 200 Then
                                     ' The last row of the returned series gives the sell date and
                                     ' the closing price.
                                     Dim lastindex As Object = ichart.countlist(0) - 1
                                     Dim selldate2 As Date = ichart.datelst(lastindex)
                                     buyprice = node("price").InnerText
                                     Try
-                                        qty = selldate2.ToOADate - buydate.ToOADate + 1
+                                        daysheld = selldate2.ToOADate - buydate.ToOADate + 1
                                         sellprice = ichart.closelst(lastindex)
                                         diff = Math.Round(((sellprice - buyprice) / buyprice) * 100, 1)
                                         namelist.Add(node("name").InnerText)
-                                        datearr.Add(qty)
-                                        qtyarr.Add(qty)
-                                        diffarr.Add(diff)
-                                        numdatelist.Add(diff)
+                                        dayslist.Add(daysheld)
+                                        sorteddays.Add(daysheld)
+                                        gainlist.Add(diff)
+                                        sortedgains.Add(diff)
                                         sdatelist.Add(sellprice)
                                         Timer2.Enabled = True
                                     Catch ex As Exception
@@ -201,9 +201,9 @@ Partial Public Class Form13
                     ToolStripProgressBar2.Value = 20
                     If filename = "portfolio.xml" Or filename = "watchlist.xml" Or filename = "buylist.xml" Then
                         Dim buydatelst As New ArrayList
-                        Dim buydateperiodlst As New ArrayList
-                        Dim buyquantitylst As New ArrayList
-                        Dim buypricelst As New ArrayList
+                        Dim lastdatelst As New ArrayList
+                        Dim paidpricelst As New ArrayList
+                        Dim lastpricelst As New ArrayList
                         Dim buysymlst As New ArrayList
                         If filename = "portfolio.xml" Then
                             fname = "Portfolio Status"
@@ -226,12 +226,12 @@ Partial Public Class Form13
                             buydatelst.Add(buydate2.ToOADate)
                             buysymlst.Add(node("symbol").InnerText)
                             namelist.Add(node("name").InnerText)
-                            buyquantitylst.Add(node("price").InnerText)
+                            paidpricelst.Add(node("price").InnerText)
 
                         Next
                         Dim p As Integer = 0
-                        ' Every path in this loop must add exactly one item to buydateperiodlst
-                        ' and one to buypricelst. Item(p) and the loop at 325 pair them with
+                        ' Every path in this loop must add exactly one item to lastdatelst
+                        ' and one to lastpricelst. Item(p) and the loop at 325 pair them with
                         ' buydatelst by position, so a skipped or doubled add shifts every later
                         ' holding onto the wrong price.
                         For Each buysym In buysymlst
@@ -255,22 +255,22 @@ Partial Public Class Form13
                                             index_eod.Substring(6, 2)}
                                         Dim date2_eod = Join(myDate_eod, "-")
                                         Dim date_eod As Date = date2_eod
-                                        buydateperiodlst.Add(date_eod.ToOADate)
-                                        Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
+                                        lastdatelst.Add(date_eod.ToOADate)
+                                        Dim daydiff = lastdatelst.Item(p) - buydatelst.Item(p) + 1
                                         ' A difference of 1 means the last record falls on the buy
                                         ' date itself, so that record's open is used as the
                                         ' current price instead of its close.
                                         If daydiff = 1 Then
-                                            buypricelst.Add(r_eod.Open)
+                                            lastpricelst.Add(r_eod.Open)
                                         Else
-                                            buypricelst.Add(r_eod.Close)
+                                            lastpricelst.Add(r_eod.Close)
                                         End If
                                     Else
                                         ' If the symbol is in neither directory, the buy date and
                                         ' buy price stand in for the current ones. That holding
                                         ' then shows 1 day and 0.0%.
-                                        buydateperiodlst.Add(buydatelst.Item(p))
-                                        buypricelst.Add(buyquantitylst.Item(p))
+                                        lastdatelst.Add(buydatelst.Item(p))
+                                        lastpricelst.Add(paidpricelst.Item(p))
                                     End If
                                     m_eod.CloseDirectory()
                                 Else
@@ -302,31 +302,31 @@ Partial Public Class Form13
                                         ' The newer of the two last records wins. On the same
                                         ' date, the record from realdir is kept.
                                         If date_eod.ToOADate > date_60min.ToOADate Then
-                                            buydateperiodlst.Add(date_eod.ToOADate)
-                                            Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
+                                            lastdatelst.Add(date_eod.ToOADate)
+                                            Dim daydiff = lastdatelst.Item(p) - buydatelst.Item(p) + 1
                                             If daydiff = 1 Then
-                                                buypricelst.Add(r_eod.Open)
+                                                lastpricelst.Add(r_eod.Open)
                                             Else
-                                                buypricelst.Add(price_eod)
+                                                lastpricelst.Add(price_eod)
                                             End If
                                         Else
-                                            buydateperiodlst.Add(date_60min.ToOADate)
-                                            Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
+                                            lastdatelst.Add(date_60min.ToOADate)
+                                            Dim daydiff = lastdatelst.Item(p) - buydatelst.Item(p) + 1
                                             If daydiff = 1 Then
-                                                buypricelst.Add(r.Open)
+                                                lastpricelst.Add(r.Open)
                                             Else
-                                                buypricelst.Add(price_60min)
+                                                lastpricelst.Add(price_60min)
                                             End If
                                             Timer2.Enabled = True
                                         End If
                                     Else
                                         _metaLib.CloseDirectory()
-                                        buydateperiodlst.Add(date_60min.ToOADate)
-                                        Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
+                                        lastdatelst.Add(date_60min.ToOADate)
+                                        Dim daydiff = lastdatelst.Item(p) - buydatelst.Item(p) + 1
                                         If daydiff = 1 Then
-                                            buypricelst.Add(r.Open)
+                                            lastpricelst.Add(r.Open)
                                         Else
-                                            buypricelst.Add(price_60min)
+                                            lastpricelst.Add(price_60min)
                                         End If
                                         Timer2.Enabled = True
                                     End If
@@ -345,17 +345,17 @@ Partial Public Class Form13
                                         index_eod.Substring(6, 2)}
                                     Dim date2_eod = Join(myDate_eod, "-")
                                     Dim date_eod As Date = date2_eod
-                                    buydateperiodlst.Add(date_eod.ToOADate)
-                                    Dim daydiff = buydateperiodlst.Item(p) - buydatelst.Item(p) + 1
+                                    lastdatelst.Add(date_eod.ToOADate)
+                                    Dim daydiff = lastdatelst.Item(p) - buydatelst.Item(p) + 1
 
                                     If daydiff = 1 Then
-                                        buypricelst.Add(r_eod.Open)
+                                        lastpricelst.Add(r_eod.Open)
                                     Else
-                                        buypricelst.Add(r_eod.Close)
+                                        lastpricelst.Add(r_eod.Close)
                                     End If
                                 Else
-                                    buydateperiodlst.Add(buydatelst.Item(p))
-                                    buypricelst.Add(buyquantitylst.Item(p))
+                                    lastdatelst.Add(buydatelst.Item(p))
+                                    lastpricelst.Add(paidpricelst.Item(p))
                                 End If
                                 m_eod.CloseDirectory()
                             End If
@@ -364,15 +364,15 @@ Partial Public Class Form13
                         Next
                         ToolStripProgressBar2.Value = 70
                         Dim n As Integer = 0
-                        Do Until n >= buydateperiodlst.Count
-                            Dim qtyval = buydateperiodlst(n) - buydatelst(n) + 1
+                        Do Until n >= lastdatelst.Count
+                            Dim daysval = lastdatelst(n) - buydatelst(n) + 1
                             ' For example, a buy at 20 with a current price of 23 gives 15.0.
-                            Dim diffval = Math.Round(((buypricelst(n) - buyquantitylst(n)) / buyquantitylst(n)) * 100, 1)
-                            datearr.Add(qtyval)
-                            qtyarr.Add(qtyval)
-                            diffarr.Add(diffval)
-                            numdatelist.Add(diffval)
-                            sdatelist.Add(buypricelst(n))
+                            Dim diffval = Math.Round(((lastpricelst(n) - paidpricelst(n)) / paidpricelst(n)) * 100, 1)
+                            dayslist.Add(daysval)
+                            sorteddays.Add(daysval)
+                            gainlist.Add(diffval)
+                            sortedgains.Add(diffval)
+                            sdatelist.Add(lastpricelst(n))
                             n = n + 1
                         Loop
                     End If
@@ -385,13 +385,13 @@ Partial Public Class Form13
                 Do Until i2 >= namelist.Count
                     ' Each chartdata entry has the form "name,days,gain%", in the same order as
                     ' namelist.
-                    chartdata.Add(namelist.Item(i2) & "," & datearr.Item(i2) & "," & diffarr.Item(i2) & "%")
+                    chartdata.Add(namelist.Item(i2) & "," & dayslist.Item(i2) & "," & gainlist.Item(i2) & "%")
                     i2 = i2 + 1
                 Loop
 
                 ' With no holdings, a blank chart with fixed axes is returned. Returning here also
-                ' avoids reading numdatelist(0) on an empty list.
-                If qtyarr.Count = 0 Then
+                ' avoids reading sortedgains(0) on an empty list.
+                If sorteddays.Count = 0 Then
                     numrecords = 0
                     statusdata = "
                 var chart = {
@@ -406,44 +406,44 @@ Partial Public Class Form13
                     Return statusdata
 
                 End If
-                qtyarr.Sort()
-                numdatelist.Sort()
-                Dim minx
+                sorteddays.Sort()
+                sortedgains.Sort()
+                Dim ymin
                 ' Worked values for the lowest gain: 5 gives -2, 1.5 gives -3, 0 gives 0, -1 gives
                 ' -2 and -5 gives -8.
-                If numdatelist(0) > 0 Then
-                    minx = -2
-                    If numdatelist(0) <= 2 Then
-                        minx = -numdatelist(0) * 2
+                If sortedgains(0) > 0 Then
+                    ymin = -2
+                    If sortedgains(0) <= 2 Then
+                        ymin = -sortedgains(0) * 2
                     End If
                 Else
-                    minx = numdatelist(0) - 3
-                    If numdatelist(0) >= -2 Then
-                        minx = numdatelist(0) * 2
+                    ymin = sortedgains(0) - 3
+                    If sortedgains(0) >= -2 Then
+                        ymin = sortedgains(0) * 2
                     End If
                 End If
 
-                Dim maxx
+                Dim ymax
                 ' Worked values for the highest gain: 5 gives 8, 1.5 gives 3, 0 gives 0, -1 gives
                 ' 0.2 and -4 gives 2.
-                maxx = numdatelist.Item(numdatelist.Count - 1) + 3
-                If numdatelist.Item(numdatelist.Count - 1) <= 2 Then
-                    maxx = numdatelist.Item(numdatelist.Count - 1) + numdatelist.Item(numdatelist.Count - 1)
+                ymax = sortedgains.Item(sortedgains.Count - 1) + 3
+                If sortedgains.Item(sortedgains.Count - 1) <= 2 Then
+                    ymax = sortedgains.Item(sortedgains.Count - 1) + sortedgains.Item(sortedgains.Count - 1)
                 End If
-                If maxx < 0 And numdatelist.Item(numdatelist.Count - 1) <= -2 Then
-                    maxx = 2
+                If ymax < 0 And sortedgains.Item(sortedgains.Count - 1) <= -2 Then
+                    ymax = 2
                 End If
-                If maxx < 0 And numdatelist.Item(numdatelist.Count - 1) > -2 Then
-                    maxx = 0.2
+                If ymax < 0 And sortedgains.Item(sortedgains.Count - 1) > -2 Then
+                    ymax = 0.2
                 End If
 
-                Dim wk
+                Dim xmax
                 ' The x axis runs 20% past the longest holding, so 30 days gives 36. A longest
                 ' holding of 0 days is widened to 2.
-                wk = qtyarr.Item(qtyarr.Count - 1) + (qtyarr.Item(qtyarr.Count - 1) * 0.2)
+                xmax = sorteddays.Item(sorteddays.Count - 1) + (sorteddays.Item(sorteddays.Count - 1) * 0.2)
 
-                If wk = 0 Then
-                    wk = 2
+                If xmax = 0 Then
+                    xmax = 2
                 End If
                 Dim str As String = "
     var chart = {
@@ -451,8 +451,8 @@ Partial Public Class Form13
      };  
 
     var axes = {
-    xscale: {min: 0, max: " & wk & "},
-    yscale: {min: " & minx & ", max: " & maxx & "}
+    xscale: {min: 0, max: " & xmax & "},
+    yscale: {min: " & ymin & ", max: " & ymax & "}
      };   
     "
 
@@ -475,7 +475,7 @@ Partial Public Class Form13
                     str1 = "
     var line" & i3 & " = {
     start: {x: 0, y: 0, color: '" & randpick & "', name: '" & sname.ToString.Replace("'", "") & "'},
-    finish: {x: " & datearr.Item(i3) & ", y: " & diffarr.Item(i3) & ", color: '" & randpick & "', name: '" & sname.ToString.Replace("'", "") & "'}
+    finish: {x: " & dayslist.Item(i3) & ", y: " & gainlist.Item(i3) & ", color: '" & randpick & "', name: '" & sname.ToString.Replace("'", "") & "'}
      }; 
     "
                     str = str & str1

@@ -130,17 +130,17 @@ Partial Public Class Form13
 
                         watchprice = symbolvalue.Item("price").InnerText
 
-                        Dim adate
+                        Dim quotestatus
                         If ichart.yahooresponse = True Then
-                            adate = ichart.Onemonth(symbol)
+                            quotestatus = ichart.Onemonth(symbol)
                         Else
 
-                            adate = ichart.YahooPartner(symbol, "5d", "1d")
+                            quotestatus = ichart.YahooPartner(symbol, "5d", "1d")
                         End If
 
                         ' Only 200 counts as success. Any other result still adds a row for the
                         ' symbol, filled with N/A and 0%.
-                        If adate = 200 Then
+                        If quotestatus = 200 Then
 
                             ' The last element of the price lists holds the most recent bar.
                             Dim index = ichart.countlist(0) - 1
@@ -199,13 +199,13 @@ Partial Public Class Form13
                     End If
                 Else
                     Dim lastvalue
-                    Dim youtime, youdate, highvalue, lowvalue, changevalue, pricechange
+                    Dim lasttradetime, watchdatetext, highvalue, lowvalue, changevalue, pricechange
                     Dim companyname, watchprice
                     Dim watchdate As Date
 
                     Dim latesttrade As Date
-                    Dim nooftradingdays As Object, upd As Integer
-                    upd = 0
+                    Dim nooftradingdays As Object, loadstatus As Integer
+                    loadstatus = 0
 
 
                     _xmlDocument.Load("watchlist.xml")
@@ -216,7 +216,7 @@ Partial Public Class Form13
                         For Each symbolvalue As XmlNode In symbolnode
                             If Equals(watchlistsymbol, symbolvalue.Item("symbol").InnerText) Then
                                 companyname = symbolvalue.Item("name").InnerText
-                                youdate = symbolvalue.Item("date").InnerText
+                                watchdatetext = symbolvalue.Item("date").InnerText
 
                                 Dim parts() As String = (symbolvalue.Item("date").InnerText).Split("/")
 
@@ -243,7 +243,7 @@ Partial Public Class Form13
                                 ' Every path closes the MetaLib directory before calling the
                                 ' intraday getters or opening the other folder.
                                 _metaLib.CloseDirectory()
-                                upd = intraday.getEOD(watchlistsymbol, eoddir)
+                                loadstatus = intraday.getEOD(watchlistsymbol, eoddir)
                             Else
                                 _metaLib.SeekForLastRecord()
                                 Dim price As PriceRecord = _metaLib.ReadPriceRecord()
@@ -252,46 +252,46 @@ Partial Public Class Form13
                                 ' as YYYY-MM-DD so CDate parses it without depending on the
                                 ' culture.
                                 Dim arrstring As String() = {option1.Substring(0, 4), option1.Substring(4, 2), option1.Substring(6, 2)}
-                                Dim FormatDatedaily As Date = CDate(String.Join("-", arrstring))
+                                Dim intradaydate As Date = CDate(String.Join("-", arrstring))
                                 _metaLib.CloseDirectory()
 
                                 _metaLib.OpenDirectory(eoddir, FileAccess.Read)
                                 If _metaLib.OpenSecuritySymbol(watchlistsymbol) = False Then
                                     _metaLib.CloseDirectory()
-                                    upd = intraday.getdata(watchlistsymbol, realdir)
+                                    loadstatus = intraday.getdata(watchlistsymbol, realdir)
                                     Timer3.Enabled = True
                                 Else
                                     _metaLib.SeekForLastRecord()
                                     Dim dayprice As PriceRecord = _metaLib.ReadPriceRecord()
                                     Dim day1COL As String = dayprice.Date.MLDate
                                     Dim arrstring1 As String() = {day1COL.Substring(0, 4), day1COL.Substring(4, 2), day1COL.Substring(6, 2)}
-                                    Dim FormatDatedaily1 As Date = CDate(String.Join("-", arrstring1))
+                                    Dim eoddate As Date = CDate(String.Join("-", arrstring1))
                                     _metaLib.CloseDirectory()
-                                    If FormatDatedaily.ToOADate >= FormatDatedaily1.ToOADate Then
+                                    If intradaydate.ToOADate >= eoddate.ToOADate Then
 
-                                        upd = intraday.getdata(watchlistsymbol, realdir)
+                                        loadstatus = intraday.getdata(watchlistsymbol, realdir)
                                         Timer3.Enabled = True
                                     Else
 
-                                        upd = intraday.getEOD(watchlistsymbol, eoddir)
+                                        loadstatus = intraday.getEOD(watchlistsymbol, eoddir)
                                     End If
                                 End If
                             End If
                         Else
 
-                            upd = intraday.getEOD(watchlistsymbol, eoddir)
+                            loadstatus = intraday.getEOD(watchlistsymbol, eoddir)
                         End If
 
 
 
-                        If upd = 200 Then
+                        If loadstatus = 200 Then
                             latesttrade = CDate(intraday.lastdate())
                             Dim latesttime = intraday.lasttime()
                             nooftradingdays = latesttrade.ToOADate - watchdate.ToOADate + 1
 
                             ' Joins the date and time strings into one value for the last-trade
                             ' column.
-                            youtime = CDate(latesttrade & latesttime).ToUniversalTime.ToLocalTime()
+                            lasttradetime = CDate(latesttrade & latesttime).ToUniversalTime.ToLocalTime()
 
 
                             lastvalue = intraday.lasttrade()
@@ -304,7 +304,7 @@ Partial Public Class Form13
                         Else
                             ' Without fresh data, the row repeats the purchase date and price and
                             ' shows zero movement.
-                            youtime = youdate
+                            lasttradetime = watchdatetext
                             nooftradingdays = "1"
                             lastvalue = watchprice
                             lowvalue = "0.0"
@@ -313,7 +313,7 @@ Partial Public Class Form13
                             pricechange = "0.0"
                         End If
                         i += 1
-                        stringdatalist.Add(New Stringvalue6(watchlistsymbol, companyname, youdate, watchprice, nooftradingdays, youtime, lastvalue, highvalue, lowvalue, changevalue, pricechange & "%"))
+                        stringdatalist.Add(New Stringvalue6(watchlistsymbol, companyname, watchdatetext, watchprice, nooftradingdays, lasttradetime, lastvalue, highvalue, lowvalue, changevalue, pricechange & "%"))
                         ' In this branch the bar moves only once, to 50, after half the symbols
                         ' are loaded.
                         If i > watchsymbol.Count / 2 Then ToolStripProgressBar2.Value = 50

@@ -48,12 +48,12 @@ Partial Public Class Form13
                     Case MsgBoxResult.Yes
 
                         _xmlDocument.Load("buylist.xml")
-                        Dim DBOX As XmlNodeList
-                        DBOX = _xmlDocument.GetElementsByTagName(database(numbase))
+                        Dim deletenodes As XmlNodeList
+                        deletenodes = _xmlDocument.GetElementsByTagName(database(numbase))
                         Dim n As Integer
-                        n = DBOX.Count
+                        n = deletenodes.Count
                         Do While n > 0
-                            Dim node As XmlNode = DBOX.Item(n - 1)
+                            Dim node As XmlNode = deletenodes.Item(n - 1)
                             node.ParentNode.RemoveChild(node)
                             _xmlDocument.Save("buylist.xml")
                             n -= 1
@@ -69,13 +69,13 @@ Partial Public Class Form13
                             ' databases share one file and only this database's entries are
                             ' replaced. buylist, buyname, buydate and buyprice must stay
                             ' index-aligned.
-                            Dim mxb = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & buylist(i) & "</symbol>" & vbCrLf & vbTab & "<name>" & buyname(i) & "</name>" & vbCrLf & vbTab & "<date>" & buydate(i) & "</date>" & vbCrLf & vbTab & "<price>" & buyprice(i) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
+                            Dim entryxml = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & buylist(i) & "</symbol>" & vbCrLf & vbTab & "<name>" & buyname(i) & "</name>" & vbCrLf & vbTab & "<date>" & buydate(i) & "</date>" & vbCrLf & vbTab & "<price>" & buyprice(i) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
                             _xmlDocument.Load("buylist.xml")
-                            Dim xRoot As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
-                            xRoot.InnerXml = mxb
-                            Dim xEnd As XmlNode = _xmlDocument.DocumentElement
+                            Dim fragment As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
+                            fragment.InnerXml = entryxml
+                            Dim root As XmlNode = _xmlDocument.DocumentElement
                             'Add the node to Document
-                            xEnd.AppendChild(xRoot)
+                            root.AppendChild(fragment)
                             _xmlDocument.Save("buylist.xml")
                         Next
 
@@ -83,15 +83,15 @@ Partial Public Class Form13
 
                         ' Reload and count the saved entries; a count that differs from buylist
                         ' means the save fell short, and buystat = 1 flags it.
-                        Dim buycount As New ArrayList
+                        Dim savedsymbols As New ArrayList
                         _xmlDocument.Load("buylist.xml")
-                        Dim HALFBOX As XmlNodeList
-                        HALFBOX = _xmlDocument.GetElementsByTagName(database(numbase))
-                        For Each sym As XmlNode In HALFBOX
-                            buycount.Add(sym("symbol").InnerText)
+                        Dim buynodes As XmlNodeList
+                        buynodes = _xmlDocument.GetElementsByTagName(database(numbase))
+                        For Each sym As XmlNode In buynodes
+                            savedsymbols.Add(sym("symbol").InnerText)
                         Next
 
-                        If buycount.Count <> buylist.Count Then
+                        If savedsymbols.Count <> buylist.Count Then
                             buystat = 1
                             MsgBox("Error. Unable to save data to buylist. It will again attempt to save it when you close the application.", MsgBoxStyle.Critical, Nothing)
                         Else
@@ -104,15 +104,15 @@ Partial Public Class Form13
                 ' With an empty buy list or during autoscan, this database's entries are cleared
                 ' from the file and none are written.
                 _xmlDocument.Load("buylist.xml")
-                Dim DBOX As XmlNodeList
-                DBOX = _xmlDocument.GetElementsByTagName(database(numbase))
+                Dim deletenodes As XmlNodeList
+                deletenodes = _xmlDocument.GetElementsByTagName(database(numbase))
                 Dim n As Integer
-                n = DBOX.Count
+                n = deletenodes.Count
                 ' Walk from the last match down because the list from GetElementsByTagName is
                 ' live: each removal shifts later items, so the highest index is always the one
                 ' still valid. The file is saved after every removal.
                 Do While n > 0
-                    Dim node As XmlNode = DBOX.Item(n - 1)
+                    Dim node As XmlNode = deletenodes.Item(n - 1)
                     node.ParentNode.RemoveChild(node)
                     _xmlDocument.Save("buylist.xml")
                     n -= 1
@@ -274,9 +274,9 @@ Partial Public Class Form13
             ' Starts at 1, so any match pushes it above 1 and counts as a duplicate.
             Dim nodecount As Integer = 1
             _xmlDocument.Load("buylist.xml")
-            Dim HALFBOX As XmlNodeList
-            HALFBOX = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each sym As XmlNode In HALFBOX
+            Dim buynodes As XmlNodeList
+            buynodes = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each sym As XmlNode In buynodes
                 If String.Equals(currentsymbol, sym("symbol").InnerText) Then
                     nodecount += 1
                 Else
@@ -302,16 +302,16 @@ Partial Public Class Form13
     End Sub
 
     Private Sub ToolStripButton42_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton42.Click
-        Dim intx As Integer = 0
+        Dim found As Integer = 0
         Try
             WebBrowser1.Stop()
 
             _xmlDocument.Load("buylist.xml")
-            Dim HALFBOX As XmlNodeList
-            HALFBOX = _xmlDocument.GetElementsByTagName(database(numbase))
-            For Each sym As XmlNode In HALFBOX
+            Dim buynodes As XmlNodeList
+            buynodes = _xmlDocument.GetElementsByTagName(database(numbase))
+            For Each sym As XmlNode In buynodes
                 If String.Equals(currentsymbol, sym("symbol").InnerText) Then
-                    intx = 1
+                    found = 1
                     Exit For
                 Else
                 End If
@@ -324,9 +324,9 @@ Partial Public Class Form13
                 Exit Sub
             End If
 
-            ' intx is 1 only when the current symbol is in the file; then just that stock is
+            ' found is 1 only when the current symbol is in the file; then just that stock is
             ' removed, otherwise the user is offered deletion of every entry for this database.
-            If intx = 1 Then
+            If found = 1 Then
 
                 Select Case MsgBox("Do you wish to delete " & currentname & " from your buylist?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, Nothing)
                     Case vbNo
@@ -335,11 +335,11 @@ Partial Public Class Form13
                         Exit Sub
                 End Select
                 _xmlDocument.Load("buylist.xml")
-                Dim DBOX As XmlNodeList
-                DBOX = _xmlDocument.GetElementsByTagName(database(numbase))
+                Dim deletenodes As XmlNodeList
+                deletenodes = _xmlDocument.GetElementsByTagName(database(numbase))
                 ' Removing from the live list ends this enumeration, so Exit For must follow right
                 ' after; only the first entry matching the symbol is removed.
-                For Each stk As XmlNode In DBOX
+                For Each stk As XmlNode In deletenodes
                     If String.Equals(currentsymbol, stk("symbol").InnerText) = True Then
                         stk.ParentNode.RemoveChild(stk)
                         _xmlDocument.Save("buylist.xml")
@@ -351,7 +351,7 @@ Partial Public Class Form13
                 If autoscan = False Then refreshlist()
                 MsgBox("The stock " & currentname & " removed from your buylist")
 
-            ElseIf intx = 0 Then
+            ElseIf found = 0 Then
                 Select Case MsgBox("Do you wish to delete all stocks in buylist?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, Nothing)
                     Case vbNo
                         Exit Sub
@@ -359,12 +359,12 @@ Partial Public Class Form13
                         Exit Sub
                 End Select
                 _xmlDocument.Load("buylist.xml")
-                Dim DBOX As XmlNodeList
-                DBOX = _xmlDocument.GetElementsByTagName(database(numbase))
+                Dim deletenodes As XmlNodeList
+                deletenodes = _xmlDocument.GetElementsByTagName(database(numbase))
                 Dim n As Integer
-                n = DBOX.Count
+                n = deletenodes.Count
                 Do While n > 0
-                    Dim node As XmlNode = DBOX.Item(n - 1)
+                    Dim node As XmlNode = deletenodes.Item(n - 1)
                     node.ParentNode.RemoveChild(node)
                     _xmlDocument.Save("buylist.xml")
                     n -= 1

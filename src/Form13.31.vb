@@ -21,7 +21,7 @@ Partial Public Class Form13
     ''' symbol, name, date or price child, ends in the catch below with a single message.
     ''' </summary>
     Private Sub ToolStripButton43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton43.Click
-        Dim label As New List(Of Stringvalue6)
+        Dim gridrows As New List(Of Stringvalue6)
         Dim symLst As New ArrayList()
         Dim namLst As New ArrayList()
         Dim buyDateLst As New ArrayList()
@@ -70,9 +70,9 @@ Partial Public Class Form13
                 DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 ' With height 1080, Int(49.09) is 49, so the loop adds 50 blank rows.
                 For i = 0 To Int(Screen.PrimaryScreen.Bounds.Height / 22) Step +1
-                    label.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
+                    gridrows.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
                 Next
-                DataGridView1.DataSource = label
+                DataGridView1.DataSource = gridrows
                 filename = "buylist.xml"
                 DataGridView1.CurrentCell.Selected = False
                 Call clearselect()
@@ -112,15 +112,15 @@ Partial Public Class Form13
                         ndate = CDate(Date.Today.Year & "-" & Date.Today.Month & "-" & Date.Today.Day)
                     End Try
                     Dim pprice = t("price").InnerText
-                    Dim g
+                    Dim quotestatus
                     ' Onemonth is used only while yahooresponse is set and there are fewer than 6
                     ' holdings.
                     If ichart.yahooresponse = True And symLst.Count < 6 Then
-                        g = ichart.Onemonth(Symbol)
+                        quotestatus = ichart.Onemonth(Symbol)
                     Else
-                        g = ichart.YahooPartner(Symbol, "5d", "1d")
+                        quotestatus = ichart.YahooPartner(Symbol, "5d", "1d")
                     End If
-                    If g = 200 Then
+                    If quotestatus = 200 Then
                         Dim ii = ichart.countlist(0) - 1
                         Dim date2 As Date = ichart.datelst(ii)
                         Dim time1 As Date
@@ -150,19 +150,19 @@ Partial Public Class Form13
                             open = "N/A"
                             percent = "N/A"
                         End If
-                        Dim chage1
+                        Dim pricechange
                         Try
                             ' Rounded to three places before scaling, so the gain keeps one
                             ' decimal: last 55, price 50 gives 0.1, shown as 10%. A price that is
                             ' not a number gives "0".
-                            chage1 = Math.Round((last - pprice) / pprice, 3) * 100
+                            pricechange = Math.Round((last - pprice) / pprice, 3) * 100
                         Catch ex As Exception
-                            chage1 = "0"
+                            pricechange = "0"
                         End Try
-                        label.Add(New Stringvalue6(Symbol, Name, t("date").InnerText, pprice, days, time1, last, high, low, percent, chage1 & "%"))
+                        gridrows.Add(New Stringvalue6(Symbol, Name, t("date").InnerText, pprice, days, time1, last, high, low, percent, pricechange & "%"))
                     Else
                         ' A failed quote still gets a row. Its 0% gain colours it as unchanged.
-                        label.Add(New Stringvalue6(Symbol, Name, t("date").InnerText, pprice, "N/A", "N/A", "N/A", "N/A", "N/A", "0%", "0%"))
+                        gridrows.Add(New Stringvalue6(Symbol, Name, t("date").InnerText, pprice, "N/A", "N/A", "N/A", "N/A", "N/A", "0%", "0%"))
                     End If
                     n += 1
                 Next
@@ -171,7 +171,7 @@ Partial Public Class Form13
                     Timer3.Enabled = True
                 End If
             Else
-                Dim m As Integer = 0
+                Dim loadstatus As Integer = 0
                 Dim days
                 Dim time1
                 Dim last
@@ -211,7 +211,7 @@ Partial Public Class Form13
                         _metaLib.OpenDirectory(realdir, FileAccess.Read)
                         If _metaLib.OpenSecuritySymbol(a) = False Then
                             _metaLib.CloseDirectory()
-                            m = intraday.getEOD(a, eoddir)
+                            loadstatus = intraday.getEOD(a, eoddir)
                         Else
                             Dim mlastdate As Date
                             Try
@@ -230,27 +230,27 @@ Partial Public Class Form13
                             _metaLib.OpenDirectory(eoddir, FileAccess.Read)
                             If _metaLib.OpenSecuritySymbol(a) = False Then
                                 _metaLib.CloseDirectory()
-                                m = intraday.getdata(a, realdir)
+                                loadstatus = intraday.getdata(a, realdir)
                                 Timer3.Enabled = True
                             Else
                                 _metaLib.SeekForLastRecord()
                                 Dim rec = _metaLib.ReadPriceRecord()
-                                Dim da = rec.Date.MLDate
-                                Dim ea() = {da.Substring(0, 4), da.Substring(4, 2), da.Substring(6, 2)}
-                                Dim eoddate As Date = Join(ea, "-")
+                                Dim eodmldate = rec.Date.MLDate
+                                Dim eodparts() = {eodmldate.Substring(0, 4), eodmldate.Substring(4, 2), eodmldate.Substring(6, 2)}
+                                Dim eoddate As Date = Join(eodparts, "-")
                                 _metaLib.CloseDirectory()
                                 If mlastdate.ToOADate >= eoddate.ToOADate Then
-                                    m = intraday.getdata(a, realdir)
+                                    loadstatus = intraday.getdata(a, realdir)
                                     Timer3.Enabled = True
                                 Else
-                                    m = intraday.getEOD(a, eoddir)
+                                    loadstatus = intraday.getEOD(a, eoddir)
                                 End If
                             End If
                         End If
                     Else
-                        m = intraday.getEOD(a, eoddir)
+                        loadstatus = intraday.getEOD(a, eoddir)
                     End If
-                    If m = 200 Then
+                    If loadstatus = 200 Then
                         Dim ldate As Date = intraday.lastdate()
                         Dim ltime = intraday.lasttime
                         days = ldate.ToOADate - buyingdate.ToOADate + 1
@@ -274,7 +274,7 @@ Partial Public Class Form13
                         percent = "0.0"
                     End If
                     n += 1
-                    label.Add(New Stringvalue6(a, name, date0, price, days, time1, last, high, low, change, percent & "%"))
+                    gridrows.Add(New Stringvalue6(a, name, date0, price, days, time1, last, high, low, change, percent & "%"))
                     ' The bar only moves to 50 once past half the list, then to 100 at the end.
                     If n > symLst.Count / 2 Then
                         ToolStripProgressBar2.Value = 50
@@ -293,9 +293,9 @@ Partial Public Class Form13
                 nn = 15
             End If
             For i = 0 To nn Step +1
-                label.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
+                gridrows.Add(New Stringvalue6(" ", " ", " ", " ", " ", " ", " ", " ", " ", " ", ""))
             Next
-            DataGridView1.DataSource = label
+            DataGridView1.DataSource = gridrows
             DataGridView1.Columns(0).ReadOnly = True
             DataGridView1.Columns(1).ReadOnly = True
             DataGridView1.Columns(2).ReadOnly = True
@@ -329,12 +329,12 @@ Partial Public Class Form13
             Next
             ' A day's change of zero counts as up and shows light blue.
             For m = 0 To n - 1 Step +1
-                Dim gg = CStr(DataGridView1.Rows(m).Cells(9).Value)
+                Dim daypct = CStr(DataGridView1.Rows(m).Cells(9).Value)
                 Try
-                    Dim s1 As Boolean = CDbl(gg.Replace("%", "")) >= 0
+                    Dim s1 As Boolean = CDbl(daypct.Replace("%", "")) >= 0
                     If s1 = True Then
                         DataGridView1.Rows(m).Cells(9).Style.BackColor = Color.LightBlue
-                    ElseIf CDbl(gg.Replace("%", "")) < 0 Then
+                    ElseIf CDbl(daypct.Replace("%", "")) < 0 Then
                         DataGridView1.Rows(m).Cells(9).Style.BackColor = Color.FromArgb(255, 215, 215)
                     End If
                 Catch ex As Exception

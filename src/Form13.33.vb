@@ -19,9 +19,9 @@ Partial Public Class Form13
         Try
             Dim h As Integer = 0
             Dim J As String
-            Dim dsdsds() As [String] = {",", ";", "."}
-            Dim dwfwefwe As New ArrayList
-            Dim sdfasdas As New ArrayList
+            Dim separators() As [String] = {",", ";", "."}
+            Dim settingslines As New ArrayList
+            Dim sourcelines As New ArrayList
             Dim df As New ArrayList
             ' Any positive customindicator reads custom.dat. The parsing branch is chosen later by
             ' a test for exactly 0, so a negative value reads import.dat but still uses the second
@@ -36,9 +36,9 @@ Partial Public Class Form13
             Using fs As New FileStream(J, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using sr As New StreamReader(fs)
                     While sr.Peek() >= 0
-                        dwfwefwe.Add(sr.ReadLine())
+                        settingslines.Add(sr.ReadLine())
                         ' Only the first line of J is read. It holds the settings and is written
-                        ' back unchanged as line one below. An empty J makes dwfwefwe(0) throw.
+                        ' back unchanged as line one below. An empty J makes settingslines(0) throw.
                         Exit While
                     End While
                 End Using
@@ -46,18 +46,18 @@ Partial Public Class Form13
             ' The settings line is itself split on commas, so the file path in field 1 cannot
             ' contain one. Fields 4 to 6 must convert to Integer, or the outer Catch ends the
             ' call.
-            Dim dsfwe() As String = dwfwefwe(0).split(",")
-            Dim fwrtwe As String = dsfwe(1)
-            ' Field 3 is a position in dsdsds: 0 is a comma, 1 a semicolon, 2 a full stop. Any
+            Dim settingfields() As String = settingslines(0).split(",")
+            Dim sourcepath As String = settingfields(1)
+            ' Field 3 is a position in separators: 0 is a comma, 1 a semicolon, 2 a full stop. Any
             ' other value throws, and the outer Catch ends the call with nothing written.
-            Dim wr As String = dsdsds(dsfwe(3))
-            Dim ii As Integer = dsfwe(4)
-            Dim jj As Integer = dsfwe(5)
-            Dim jk As Integer = dsfwe(6)
-            Using fs As New FileStream(fwrtwe, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            Dim separator As String = separators(settingfields(3))
+            Dim ii As Integer = settingfields(4)
+            Dim jj As Integer = settingfields(5)
+            Dim jk As Integer = settingfields(6)
+            Using fs As New FileStream(sourcepath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using sr As New StreamReader(fs)
                     While sr.Peek() >= 0
-                        sdfasdas.Add(sr.ReadLine())
+                        sourcelines.Add(sr.ReadLine())
                     End While
                 End Using
             End Using
@@ -68,27 +68,27 @@ Partial Public Class Form13
                 If ii = 1 Then
                     h = 2
                 End If
-                For Each line As Object In sdfasdas
+                For Each line As Object In sourcelines
                     Try
                         ' Each row is split on the one-character separator chosen by the settings
                         ' line. A header line, or any row that fails in the cases below, is
                         ' skipped silently by the Catch.
-                        Dim rf() As String = line.split(wr)
+                        Dim rf() As String = line.split(separator)
                         Select Case jj
                             Case 0
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("/")
-                                Dim d As String = splitdfd(0)
-                                Dim M As String = splitdfd(1)
-                                Dim Y As String = splitdfd(2)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("/")
+                                Dim d As String = dateparts(0)
+                                Dim M As String = dateparts(1)
+                                Dim Y As String = dateparts(2)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -100,7 +100,7 @@ Partial Public Class Form13
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
                                 ' CDate throws when the pieces do not form a valid date and time.
                                 ' That sends the row to the Catch below, so it is left out of df.
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 ' The output date is the year followed by the first two date parts
                                 ' in file order. Example: "5/3/2021" with time "9:30" gives
                                 ' "20210503" and "093000".
@@ -113,19 +113,19 @@ Partial Public Class Form13
                             ' Same as case 0, except the first two date parts swap places in the
                             ' output: "5/3/2021" gives "20210305".
                             Case 1
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("/")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(2)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("/")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(2)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -133,7 +133,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6))
@@ -141,19 +141,19 @@ Partial Public Class Form13
                             ' of the first piece are kept, so a shorter piece throws and drops the
                             ' row. "2021-05-03" gives "20210503".
                             Case 2
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("-")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(2)
-                                Dim Y As String = splitdfd(0).Substring(0, 4)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("-")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(2)
+                                Dim Y As String = dateparts(0).Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -161,7 +161,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6))
@@ -170,19 +170,19 @@ Partial Public Class Form13
                             ' output is year, second piece, first piece: "03-05-2021" gives
                             ' "20210503".
                             Case 3
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("-")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(2).Substring(0, 4)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("-")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(2).Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -190,7 +190,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6))
@@ -201,13 +201,13 @@ Partial Public Class Form13
                                 Dim d As String = rf(h)
                                 Dim M As String = d.Substring(4, 2)
                                 Dim Y As String = d.Substring(6, 2)
-                                Dim measd As String = d.Substring(0, 4)
-                                Dim splitefdfef As String = rf(h + 1)
-                                Dim hh As String = splitefdfef.Substring(0, 2)
-                                Dim mm As String = splitefdfef.Substring(2, 2)
-                                Dim ss As String = splitefdfef.Substring(4, 2)
-                                Dim dfs As Date = CDate(measd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
-                                Dim ds As String = measd & M & Y
+                                Dim yearpart As String = d.Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim hh As String = timefield.Substring(0, 2)
+                                Dim mm As String = timefield.Substring(2, 2)
+                                Dim ss As String = timefield.Substring(4, 2)
+                                Dim parseddate As Date = CDate(yearpart & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
+                                Dim ds As String = yearpart & M & Y
                                 Dim ff As String = Hh & mm & ss
                                 df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6))
                             ' Date, time and AM/PM share one field split on spaces, so the value
@@ -215,41 +215,41 @@ Partial Public Class Form13
                             ' and second date piece: "5/3/2021 9:30 PM" gives "20210503" and
                             ' "213000".
                             Case 5
-                                Dim dfd As String = rf(h)
-                                Dim ampmmm As String = dfd.Substring(13, 2)
-                                Dim splitdf() As String = dfd.Split(" ")
-                                Dim d As String = splitdf(0)
-                                Dim splitdfd() As String = d.Split("/")
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(1)
-                                Dim dd As String = splitdfd(2)
+                                Dim datefield As String = rf(h)
+                                Dim ampmmm As String = datefield.Substring(13, 2)
+                                Dim fieldparts() As String = datefield.Split(" ")
+                                Dim d As String = fieldparts(0)
+                                Dim dateparts() As String = d.Split("/")
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(1)
+                                Dim dd As String = dateparts(2)
                                 If M.Length = 1 Then M = M.Insert(0, "0")
                                 If Y.Length = 1 Then Y = Y.Insert(0, "0")
-                                Dim efdfef As String = splitdf(1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim timefield As String = fieldparts(1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
                                 ' A third space-separated piece must exist. Without an AM/PM
-                                ' marker, splitdf(2) throws and the row is dropped. "12" with PM
+                                ' marker, fieldparts(2) throws and the row is dropped. "12" with PM
                                 ' is left unchanged.
-                                If (splitdf(2) = "PM" Or splitdf(2) = "pm") And hh <> 12 Then
+                                If (fieldparts(2) = "PM" Or fieldparts(2) = "pm") And hh <> 12 Then
                                     ' hh is a String here, and adding 12 converts it to a number
                                     ' and back, so "09" becomes "21". Padding has already run, and
                                     ' 1 to 11 plus 12 always gives two digits.
                                     hh += 12
-                                ElseIf (splitdf(2) = "AM" Or splitdf(2) = "am") And hh = 12 Then
+                                ElseIf (fieldparts(2) = "AM" Or fieldparts(2) = "am") And hh = 12 Then
                                     hh = "00"
                                 End If
-                                Dim dfs As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = dd & M & Y
                                 Dim ff As String = (hh & mm & ss)
                                 df.Add(ds & "," & ff & "," & rf(h + 1) & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5))
@@ -260,24 +260,24 @@ Partial Public Class Form13
             Else
                 ' h is 0 here whatever ii is, so the date always comes from the first field. Each
                 ' date format is parsed the same way as in the branch above.
-                For Each line As Object In sdfasdas
+                For Each line As Object In sourcelines
                     Try
-                        Dim rf() As String = line.split(wr)
+                        Dim rf() As String = line.split(separator)
                         Select Case jj
                             Case 0
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("/")
-                                Dim d As String = splitdfd(0)
-                                Dim M As String = splitdfd(1)
-                                Dim Y As String = splitdfd(2)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("/")
+                                Dim d As String = dateparts(0)
+                                Dim M As String = dateparts(1)
+                                Dim Y As String = dateparts(2)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -285,7 +285,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 ' Custom rows carry more value fields: six after the time when ii
@@ -296,19 +296,19 @@ Partial Public Class Form13
                                     df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6) & "," & rf(h + 7) & "," & rf(h + 8))
                                 End If
                             Case 1
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("/")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(2)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("/")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(2)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -316,7 +316,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 If ii = 0 Or ii = 2 Then
@@ -325,19 +325,19 @@ Partial Public Class Form13
                                     df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6) & "," & rf(h + 7) & "," & rf(h + 8))
                                 End If
                             Case 2
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("-")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(2)
-                                Dim Y As String = splitdfd(0).Substring(0, 4)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("-")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(2)
+                                Dim Y As String = dateparts(0).Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -345,7 +345,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 If ii = 0 Or ii = 2 Then
@@ -354,19 +354,19 @@ Partial Public Class Form13
                                     df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6) & "," & rf(h + 7) & "," & rf(h + 8))
                                 End If
                             Case 3
-                                Dim dfd As String = rf(h)
-                                Dim splitdfd() As String = dfd.Split("-")
-                                Dim d As String = splitdfd(1)
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(2).Substring(0, 4)
-                                Dim efdfef As String = rf(h + 1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim datefield As String = rf(h)
+                                Dim dateparts() As String = datefield.Split("-")
+                                Dim d As String = dateparts(1)
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(2).Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If d.Length = 1 Then d = d.Insert(0, "0")
@@ -374,7 +374,7 @@ Partial Public Class Form13
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                Dim dfs As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(Y & "-" & d & "-" & M & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = Y & d & M
                                 Dim ff As String = (hh & mm & ss)
                                 If ii = 0 Or ii = 2 Then
@@ -386,13 +386,13 @@ Partial Public Class Form13
                                 Dim d As String = rf(h)
                                 Dim M As String = d.Substring(4, 2)
                                 Dim Y As String = d.Substring(6, 2)
-                                Dim measd As String = d.Substring(0, 4)
-                                Dim splitefdfef As String = rf(h + 1)
-                                Dim hh As String = splitefdfef.Substring(0, 2)
-                                Dim mm As String = splitefdfef.Substring(2, 2)
-                                Dim ss As String = splitefdfef.Substring(4, 2)
-                                Dim dfs As Date = CDate(measd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
-                                Dim ds As String = measd & M & Y
+                                Dim yearpart As String = d.Substring(0, 4)
+                                Dim timefield As String = rf(h + 1)
+                                Dim hh As String = timefield.Substring(0, 2)
+                                Dim mm As String = timefield.Substring(2, 2)
+                                Dim ss As String = timefield.Substring(4, 2)
+                                Dim parseddate As Date = CDate(yearpart & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
+                                Dim ds As String = yearpart & M & Y
                                 Dim ff As String = hh & mm & ss
                                 If ii = 0 Or ii = 2 Then
                                     df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6) & "," & rf(h + 7))
@@ -400,35 +400,35 @@ Partial Public Class Form13
                                     df.Add(ds & "," & ff & "," & rf(h + 2) & "," & rf(h + 3) & "," & rf(h + 4) & "," & rf(h + 5) & "," & rf(h + 6) & "," & rf(h + 7) & "," & rf(h + 8))
                                 End If
                             Case 5
-                                Dim dfd As String = rf(h)
-                                Dim ampmmm As String = dfd.Substring(13, 2)
-                                Dim splitdf() As String = dfd.Split(" ")
-                                Dim d As String = splitdf(0)
-                                Dim splitdfd() As String = d.Split("/")
-                                Dim M As String = splitdfd(0)
-                                Dim Y As String = splitdfd(1)
-                                Dim dd As String = splitdfd(2)
+                                Dim datefield As String = rf(h)
+                                Dim ampmmm As String = datefield.Substring(13, 2)
+                                Dim fieldparts() As String = datefield.Split(" ")
+                                Dim d As String = fieldparts(0)
+                                Dim dateparts() As String = d.Split("/")
+                                Dim M As String = dateparts(0)
+                                Dim Y As String = dateparts(1)
+                                Dim dd As String = dateparts(2)
                                 If M.Length = 1 Then M = M.Insert(0, "0")
                                 If Y.Length = 1 Then Y = Y.Insert(0, "0")
-                                Dim efdfef As String = splitdf(1)
-                                Dim splitefdfef() As String = efdfef.Split(":")
-                                Dim hh As String = splitefdfef(0)
-                                Dim mm As String = splitefdfef(1)
+                                Dim timefield As String = fieldparts(1)
+                                Dim timeparts() As String = timefield.Split(":")
+                                Dim hh As String = timeparts(0)
+                                Dim mm As String = timeparts(1)
                                 Dim ss
-                                If splitefdfef.Length = 3 Then
-                                    ss = splitefdfef(2)
-                                ElseIf splitefdfef.Length = 2 Then
+                                If timeparts.Length = 3 Then
+                                    ss = timeparts(2)
+                                ElseIf timeparts.Length = 2 Then
                                     ss = "00"
                                 End If
                                 If hh.Length = 1 Then hh = hh.Insert(0, "0")
                                 If mm.Length = 1 Then mm = mm.Insert(0, "0")
                                 If ss.Length = 1 Then ss = ss.Insert(0, "0")
-                                If (splitdf(2) = "PM" Or splitdf(2) = "pm") And hh <> 12 Then
+                                If (fieldparts(2) = "PM" Or fieldparts(2) = "pm") And hh <> 12 Then
                                     hh += 12
-                                ElseIf (splitdf(2) = "AM" Or splitdf(2) = "am") And hh = 12 Then
+                                ElseIf (fieldparts(2) = "AM" Or fieldparts(2) = "am") And hh = 12 Then
                                     hh = "00"
                                 End If
-                                Dim dfs As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
+                                Dim parseddate As Date = CDate(dd & "-" & M & "-" & Y & " " & hh & ":" & mm & ":" & ss)
                                 Dim ds As String = dd & M & Y
                                 Dim ff As String = (hh & mm & ss)
                                 ' Date and time share one field here too, so the value fields
@@ -444,19 +444,19 @@ Partial Public Class Form13
                 Next line
             End If
             If df.Count > 0 Then
-                Dim yy As Boolean = False
-                Dim gg As String() = df(0).Split(",")
+                Dim newestfirst As Boolean = False
+                Dim firstrow As String() = df(0).Split(",")
                 ' The first row is compared with the last. With exactly one row both are the
                 ' same, so no reversal happens.
-                Dim kk As String() = df(df.Count - 1).Split(",")
-                Dim dt1 As String = gg(0) & gg(1)
-                Dim dt2 As String = kk(0) & kk(1)
+                Dim lastrow As String() = df(df.Count - 1).Split(",")
+                Dim dt1 As String = firstrow(0) & firstrow(1)
+                Dim dt2 As String = lastrow(0) & lastrow(1)
                 ' The date and time fields of the first and last rows decide the order. An
                 ' eight-digit date followed by a zero-padded six-digit time compares as text in
                 ' clock order, so a greater first value means the list runs latest first and is
                 ' reversed.
-                If dt1 > dt2 Then yy = True
-                If yy = True Then
+                If dt1 > dt2 Then newestfirst = True
+                If newestfirst = True Then
                     df.Reverse()
                 End If
                 ' Keeps only the last jk rows, which are the latest ones once the list is
@@ -469,7 +469,7 @@ Partial Public Class Form13
                 ' next call still finds it. This writer must be closed before AppendText reopens
                 ' the file, which the Using block ensures.
                 Using sw As New StreamWriter(J)
-                    sw.WriteLine(dwfwefwe(0))
+                    sw.WriteLine(settingslines(0))
                 End Using
 
                 Using lw As StreamWriter = File.AppendText(J)

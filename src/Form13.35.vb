@@ -102,7 +102,7 @@ Partial Public Class Form13
                 Exit Sub
             End If
             Dim flowline As ArrayList = New ArrayList
-            Dim peaklist As ArrayList = New ArrayList
+            Dim highlist As ArrayList = New ArrayList
             Dim lowlist As ArrayList = New ArrayList
             Dim y = ichart.countlist(stepback) - 80
             smalllist.Clear()
@@ -117,11 +117,11 @@ Partial Public Class Form13
             target_frank = 0
             simrun = 0
             overclocking = 0
-            Dim tickerstring2 As String()
-            Dim tickerstring As String()
+            Dim prevpeak As String()
+            Dim lastpeak As String()
             flowline.AddRange(TradingSimulator.franklinlists(80, y))
             lowlist.AddRange(ichart.lowlists(80, y))
-            peaklist.AddRange(ichart.highlists(80, y))
+            highlist.AddRange(ichart.highlists(80, y))
             ' simrun is zeroed just above, so findsupres always runs and rebuilds both lists.
             If simrun = 0 Then
                 findsupres()
@@ -129,15 +129,15 @@ Partial Public Class Form13
             Dim dateindex As Object = flowline.Item(flowline.Count - 1)
             ' The newest turning point sets the direction: lcall 3 means the last swing was a
             ' trough, 5 a peak. Fewer than two entries throws and cancels the worker.
-            tickerstring = peakarray.Item(peakarray.Count - 1).ToString.Split(",")
-            tickerstring2 = peakarray.Item(peakarray.Count - 2).ToString.Split(",")
-            Dim dateindex2 As Object = tickerstring2(1)
+            lastpeak = peakarray.Item(peakarray.Count - 1).ToString.Split(",")
+            prevpeak = peakarray.Item(peakarray.Count - 2).ToString.Split(",")
+            Dim dateindex2 As Object = prevpeak(1)
 
-            lcall = tickerstring(2)
+            lcall = lastpeak(2)
             ' For a trough below zero, or a peak above zero, walk back to the nearest earlier
             ' turning point on the other side of zero.
             For i = 2 To peakarray.Count - 3
-                If lcall = 3 And tickerstring(1) < 0 Then
+                If lcall = 3 And lastpeak(1) < 0 Then
                     Dim px = peakarray.Item(peakarray.Count - i).ToString.Split(",")
                     Dim peakval = px(1)
                     If peakval > 0 Then
@@ -146,7 +146,7 @@ Partial Public Class Form13
                     Else
                         Continue For
                     End If
-                ElseIf lcall = 5 And tickerstring(1) > 0 Then
+                ElseIf lcall = 5 And lastpeak(1) > 0 Then
                     Dim px = peakarray.Item(peakarray.Count - i).ToString.Split(",")
                     Dim peakval = px(1)
                     If peakval < 0 Then
@@ -165,7 +165,7 @@ Partial Public Class Form13
                         Dim splits As String() = supresarray.Item(supresarray.Count - i).ToString.Split(",")
                         Dim s3 As String = splits(2)
                         If CDbl(s3) = 2 Then
-                            findpeaklist.Add(CDec(peaklist.Item(splits(0))))
+                            findpeaklist.Add(CDec(highlist.Item(splits(0))))
                         End If
                     ElseIf lcall = 5 Then
                         Dim splits As String() = supresarray.Item(supresarray.Count - i).ToString.Split(",")
@@ -179,7 +179,7 @@ Partial Public Class Form13
                 Dim sortarray As ArrayList = New ArrayList
                 sortarray.AddRange(findpeaklist)
                 sortarray.Sort()
-                Dim closewater = ichart.closelst(ichart.countlist(stepback) - 1)
+                Dim latestclose = ichart.closelst(ichart.countlist(stepback) - 1)
                 If lcall = 3 Then
                     ' An empty list throws here. The inner catch requests cancellation and
                     ' leaves the worker before stoploss runs.
@@ -193,11 +193,11 @@ Partial Public Class Form13
                 ' extreme from the sorted list.
                 While counter < findpeaklist.Count
                     If lcall = 3 Then
-                        If CDec(findpeaklist.Item(counter)) < CDec(pclose) And CDec(findpeaklist.Item(counter)) > CDec(closewater) Then
+                        If CDec(findpeaklist.Item(counter)) < CDec(pclose) And CDec(findpeaklist.Item(counter)) > CDec(latestclose) Then
                             pclose = findpeaklist.Item(counter)
                         End If
                     ElseIf lcall = 5 Then
-                        If CDec(findpeaklist.Item(counter)) > CDec(pclose) And CDec(findpeaklist.Item(counter)) < CDec(closewater) Then
+                        If CDec(findpeaklist.Item(counter)) > CDec(pclose) And CDec(findpeaklist.Item(counter)) < CDec(latestclose) Then
                             pclose = findpeaklist.Item(counter)
                         End If
                     End If
@@ -208,9 +208,9 @@ Partial Public Class Form13
                 ' lclose is the extreme of the last turning point itself: the low of the trough,
                 ' or the high of the peak.
                 If lcall = 3 Then
-                    lclose = lowlist.Item(tickerstring(0))
+                    lclose = lowlist.Item(lastpeak(0))
                 ElseIf lcall = 5 Then
-                    lclose = peaklist.Item(tickerstring(0))
+                    lclose = highlist.Item(lastpeak(0))
                 End If
 
             Catch ex As Exception
@@ -224,7 +224,7 @@ Partial Public Class Form13
 
             ' The window ends 81 bars past the turning point and spans at most 150 bars. Index 100
             ' gives y 181, so x 31 and y 154. Index 50 gives x 0 and y 131.
-            y = tickerstring(0) + 81
+            y = lastpeak(0) + 81
             Dim x As Integer
             If y > 150 Then
                 x = y - 150
@@ -233,7 +233,7 @@ Partial Public Class Form13
                 x = 0
             End If
             smalllist.AddRange(ichart.closelists(x, y))
-            findtarget(target_frank, lcall, tickerstring(1))
+            findtarget(target_frank, lcall, lastpeak(1))
         Catch ex As Exception
             ' Any failure resets stepback to 0 before cancelling.
             stepback = 0
@@ -257,66 +257,66 @@ Partial Public Class Form13
             Dim y = ichart.countlist(stepback) - 80
             Dim flowline As ArrayList = New ArrayList
             Dim peaklist As ArrayList = New ArrayList
-            Dim lowlist As ArrayList = New ArrayList
+            Dim sortedflow As ArrayList = New ArrayList
             Dim thres As Object
             Dim min As Object
             Dim max As Object
-            Dim square As Object
-            Dim thres2 As Object
+            Dim lowerband As Object
+            Dim upperband As Object
             Dim shape As Integer = -1
             flowline.AddRange(TradingSimulator.franklinlists(80, y))
-            lowlist.AddRange(TradingSimulator.franklinlists(80, y))
+            sortedflow.AddRange(TradingSimulator.franklinlists(80, y))
             peaklist.AddRange(ichart.closelists(80, y))
-            lowlist.Sort()
-            min = lowlist(0)
+            sortedflow.Sort()
+            min = sortedflow(0)
             ' The sorted list must hold at least y items, or this throws and the catch hides the
             ' panels.
-            max = lowlist(y - 1)
+            max = sortedflow(y - 1)
             ' Example: min -4 and max 6 give a starting band of 0.5. Inside the loop a positive
             ' bar uses 5% of max (0.3) and a negative bar 5% of -min (0.2).
             thres = (max - min) * 0.05
-            square = flowline.Item(0) - thres
-            thres2 = flowline.Item(0) + thres
+            lowerband = flowline.Item(0) - thres
+            upperband = flowline.Item(0) + thres
             While take < y
-                Dim next_day = flowline.Item(take)
-                If next_day > 0 Then
+                Dim flowvalue = flowline.Item(take)
+                If flowvalue > 0 Then
                     thres = max * 0.05
                 Else
                     thres = (0 - min) * 0.05
                 End If
-                If next_day > thres2 Then
+                If flowvalue > upperband Then
                     If shape = 1 Then
                         ' Entry format is "index,price,3,take": the trough's bar, its value and
                         ' the bar that confirmed the reversal. shape starts at -1, so nothing is
                         ' recorded before the first breakout.
-                        Dim jam As String = lowid & "," & lowprice & "," & "3" & "," & take
-                        peakarray.Add(jam)
+                        Dim peakentry As String = lowid & "," & lowprice & "," & "3" & "," & take
+                        peakarray.Add(peakentry)
                     End If
-                    square = next_day - thres
-                    thres2 = next_day + thres
+                    lowerband = flowvalue - thres
+                    upperband = flowvalue + thres
                     shape = 0
-                    highprice = next_day
+                    highprice = flowvalue
                     highid = take
                 End If
-                If highprice <= next_day Then
-                    highprice = next_day
+                If highprice <= flowvalue Then
+                    highprice = flowvalue
                     highid = take
                 End If
 
-                If next_day < square Then
+                If flowvalue < lowerband Then
                     If shape = 0 Then
                         ' Peaks use kind 5 in the same format.
-                        Dim jam As String = highid & "," & highprice & "," & "5" & "," & take
-                        peakarray.Add(jam)
+                        Dim peakentry As String = highid & "," & highprice & "," & "5" & "," & take
+                        peakarray.Add(peakentry)
                     End If
-                    thres2 = next_day + thres
-                    square = next_day - thres
+                    upperband = flowvalue + thres
+                    lowerband = flowvalue - thres
                     shape = 1
-                    lowprice = next_day
+                    lowprice = flowvalue
                     lowid = take
                 End If
-                If lowprice >= next_day Then
-                    lowprice = next_day
+                If lowprice >= flowvalue Then
+                    lowprice = flowvalue
                     lowid = take
                 End If
                 take = take + 1
@@ -327,47 +327,47 @@ Partial Public Class Form13
             take = 0
             Dim pclose1 As Object = ichart.closelst(ichart.countlist(stepback) - 1)
             thres = (max - min) * 0.01
-            square = flowline.Item(0) - thres
-            thres2 = flowline.Item(0) + thres
+            lowerband = flowline.Item(0) - thres
+            upperband = flowline.Item(0) + thres
 
             While take < y
-                Dim next_day = flowline.Item(take)
-                If next_day > 0 Then
+                Dim flowvalue = flowline.Item(take)
+                If flowvalue > 0 Then
                     thres = max * 0.01
                 Else
                     thres = (0 - min) * 0.01
                 End If
-                If next_day > thres2 Then
+                If flowvalue > upperband Then
                     If shape = 1 Then
                         ' Entries are "index,price,kind", with kind 1 for a low and 2 for a high.
                         ' BackgroundWorker9 reads only index and kind.
-                        Dim jam As String = lowid & "," & lowprice & "," & "1"
-                        supresarray.Add(jam)
+                        Dim peakentry As String = lowid & "," & lowprice & "," & "1"
+                        supresarray.Add(peakentry)
                     End If
-                    square = next_day - thres
-                    thres2 = next_day + thres
+                    lowerband = flowvalue - thres
+                    upperband = flowvalue + thres
                     shape = 0
-                    highprice = next_day
+                    highprice = flowvalue
                     highid = take
                 End If
-                If highprice <= next_day Then
-                    highprice = next_day
+                If highprice <= flowvalue Then
+                    highprice = flowvalue
                     highid = take
                 End If
 
-                If next_day < square Then
+                If flowvalue < lowerband Then
                     If shape = 0 Then
-                        Dim jam As String = highid & "," & highprice & "," & "2"
-                        supresarray.Add(jam)
+                        Dim peakentry As String = highid & "," & highprice & "," & "2"
+                        supresarray.Add(peakentry)
                     End If
-                    thres2 = next_day + thres
-                    square = next_day - thres
+                    upperband = flowvalue + thres
+                    lowerband = flowvalue - thres
                     shape = 1
-                    lowprice = next_day
+                    lowprice = flowvalue
                     lowid = take
                 End If
-                If lowprice >= next_day Then
-                    lowprice = next_day
+                If lowprice >= flowvalue Then
+                    lowprice = flowvalue
                     lowid = take
                 End If
                 take = take + 1

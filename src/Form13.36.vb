@@ -17,7 +17,7 @@ Partial Public Class Form13
             Dim sc_counter As Integer = 0
             Dim franklinlist As New ArrayList
             Dim frank_closelist As New ArrayList
-            Dim closelist As New ArrayList
+            Dim sortedfranklin As New ArrayList
             Dim targetlist As New ArrayList
             Dim rnd As New Random()
             Dim szvar As Integer = 3
@@ -38,7 +38,7 @@ Partial Public Class Form13
             smalllist.Clear()
             peakarray.Clear()
             franklinlist.AddRange(TradingSimulator.franklinlists(80, ichart.countlist(stepback) - 80))
-            closelist.AddRange(TradingSimulator.franklinlists(80, ichart.countlist(stepback) - 80))
+            sortedfranklin.AddRange(TradingSimulator.franklinlists(80, ichart.countlist(stepback) - 80))
             Dim count2 As Double
 
 
@@ -46,19 +46,19 @@ Partial Public Class Form13
             frank_closelist.AddRange(smalllist)
 
             count2 = smalllist.Count
-            closelist.Sort()
-            Dim low As Object = closelist(0)
-            ' count2 comes from smalllist. This assumes closelist has the same length, so that
+            sortedfranklin.Sort()
+            Dim low As Object = sortedfranklin(0)
+            ' count2 comes from smalllist. This assumes sortedfranklin has the same length, so that
             ' this index is its largest value.
-            Dim high As Object = closelist(count2 - 1)
+            Dim high As Object = sortedfranklin(count2 - 1)
             Dim diff_hilo As Object = (high - low) * 0.05
 
 
-            Dim prev As Object = franklinlist(0) - diff_hilo
-            Dim nextl As Object = franklinlist(0) + diff_hilo
+            Dim lowerband As Object = franklinlist(0) - diff_hilo
+            Dim upperband As Object = franklinlist(0) + diff_hilo
             Dim ini_Price As Double
-            Dim ips As Double
-            Dim minmaxh, minmaxl, largehight, largelow As Object
+            Dim signalprice As Double
+            Dim highvalue, highindex, lowvalue, lowindex As Object
 
 
             While sc_counter < 150
@@ -124,35 +124,35 @@ Partial Public Class Form13
                     ' Zigzag detection: a rise above the upper band closes a trough phase and
                     ' records it as type 3. A fall below the lower band further down closes a peak
                     ' phase and records it as type 5. Each record reads "index,value,type,price".
-                    If (data > nextl) Then
+                    If (data > upperband) Then
                         If peaktype = 1 Then
-                            Dim dmy As String = largelow & "," & largehight & "," & "3" & "," & ini_Price
-                            peakarray.Add(dmy)
+                            Dim peakentry As String = lowindex & "," & lowvalue & "," & "3" & "," & ini_Price
+                            peakarray.Add(peakentry)
                         End If
-                        prev = data - diff_hilo
-                        nextl = data + diff_hilo
+                        lowerband = data - diff_hilo
+                        upperband = data + diff_hilo
                         peaktype = 0
-                        minmaxh = data
-                        minmaxl = counter
+                        highvalue = data
+                        highindex = counter
                     End If
-                    If (minmaxh <= data) Then
-                        minmaxh = data
-                        minmaxl = counter
+                    If (highvalue <= data) Then
+                        highvalue = data
+                        highindex = counter
                     End If
-                    If (data < prev) Then
+                    If (data < lowerband) Then
                         If peaktype = 0 Then
-                            Dim dmy As String = minmaxl & "," & minmaxh & "," & "5" & "," & ini_Price
-                            peakarray.Add(dmy)
+                            Dim peakentry As String = highindex & "," & highvalue & "," & "5" & "," & ini_Price
+                            peakarray.Add(peakentry)
                         End If
-                        nextl = data + diff_hilo
-                        prev = data - diff_hilo
+                        upperband = data + diff_hilo
+                        lowerband = data - diff_hilo
                         peaktype = 1
-                        largehight = data
-                        largelow = counter
+                        lowvalue = data
+                        lowindex = counter
                     End If
-                    If (largehight >= data) Then
-                        largehight = data
-                        largelow = counter
+                    If (lowvalue >= data) Then
+                        lowvalue = data
+                        lowindex = counter
                     End If
                     counter = counter + 1
                 Loop
@@ -160,25 +160,24 @@ Partial Public Class Form13
                 ' empty, this throws, and the Catch returns "" without updating nextsignal or
                 ' stop_loss.
                 Dim nexts = peakarray(peakarray.Count - 1).ToString.Split(",")
-                Dim nextsignal As Object
-                nextsignal = nexts(2)
+                Dim signaltype As Object
+                signaltype = nexts(2)
                 ' The record's first field is an index. It is valid in both lists only because
                 ' franklinlist and frank_closelist each gain exactly one entry per pass.
                 target_frank = franklinlist(nexts(0))
-                ips = frank_closelist(nexts(0))
+                signalprice = frank_closelist(nexts(0))
 
                 sc_counter = sc_counter + 1
                 ' The string "3" or "5" is compared numerically with lcall. The simulation stops
                 ' at the first pass whose latest turning point has the other type, or after 150
                 ' passes.
-                If nextsignal <> lcall Then
+                If signaltype <> lcall Then
                     Exit While
                 End If
             End While
             Dim stop_loss As Double = Math.Round(ini_Price, 2)
-            ' The nextsignal field gets the close at the last turning point, not the signal type
-            ' held by the local of the same name.
-            Me.nextsignal = ips
+            ' The nextsignal field gets the close at the last turning point, not signaltype.
+            Me.nextsignal = signalprice
             Me.stop_loss = stop_loss
 
         Catch ex As Exception
@@ -204,8 +203,8 @@ Partial Public Class Form13
             Dim intraday_actual_percentage() As String = {"-0.0003", "-0.0002", "-0.0002", "0.0002"}
             Dim intraday_actual_percentage1() As String = {"0.0003", "0.0002", "0.0002", "-0.0002"}
 
-            Dim daily_furhter() As String = {"-0.007", "-0.006", "-0.004", "0.003"}
-            Dim daily_furhter1() As String = {"0.008", "0.007", "0.006", "-0.003"}
+            Dim daily_further() As String = {"-0.007", "-0.006", "-0.004", "0.003"}
+            Dim daily_further1() As String = {"0.008", "0.007", "0.006", "-0.003"}
 
             Dim intraday_further() As String = {"-0.0008", "-0.0006", "-0.0003", "0.0003"}
             Dim intraday_further1() As String = {"0.0008", "0.0006", "0.0003", "-0.0003"}
@@ -246,9 +245,9 @@ Partial Public Class Form13
                     If lcall = 3 Then
                         ' Overclocked daily steps add interval / 1000 directly. With interval 5
                         ' and a pick of 0.008, the step is 0.013.
-                        percentage = daily_furhter1(rnd.Next(0, 4)) + timeinterval / 1000
+                        percentage = daily_further1(rnd.Next(0, 4)) + timeinterval / 1000
                     ElseIf lcall = 5 Then
-                        percentage = daily_furhter(rnd.Next(0, 4)) - timeinterval / 1000
+                        percentage = daily_further(rnd.Next(0, 4)) - timeinterval / 1000
                     End If
                 ElseIf pdata = "Intraday" Then
                     If lcall = 3 Then

@@ -265,28 +265,28 @@ Partial Public Class Form13
             Dim sline As String
             Dim tline As String
             Dim ploss As String
-            Dim slinecol As String
-            Dim tlinecol As String
-            Dim plosscol As String
+            Dim signalcolor As String
+            Dim stoplosscolor As String
+            Dim targetcolor As String
 
-            ' tlinecol feeds the stop-loss sentence and plosscol the target sentence, so each must
-            ' match the colour named in ploss and tline: Brown or Red for stop loss, Violet or
-            ' Green for target.
+            ' stoplosscolor feeds the stop-loss sentence and targetcolor the target sentence, so
+            ' each must match the colour named in ploss and tline: Brown or Red for stop loss,
+            ' Violet or Green for target.
             If chartcolor = 1 Then
                 sline = "White color line is signal line."
                 tline = "Violet line is target line."
                 ploss = "Brown line is stop loss line."
-                slinecol = "White"
-                tlinecol = "Brown"
-                plosscol = "Violet"
+                signalcolor = "White"
+                stoplosscolor = "Brown"
+                targetcolor = "Violet"
 
             Else
                 sline = "Blue color line is signal line."
                 tline = "Green line is target line."
                 ploss = "Red line is stop loss line."
-                slinecol = "Blue"
-                tlinecol = "Red"
-                plosscol = "Green"
+                signalcolor = "Blue"
+                stoplosscolor = "Red"
+                targetcolor = "Green"
             End If
 
             ' Keep the order and the blank entries: the timer walks this array by index, one entry
@@ -311,19 +311,19 @@ Partial Public Class Form13
                     "Only a few price-leading indicators exits.",
                     "Flat Line Indicator is a price-leading indicator.", "",
                     "It is called Flat Line Indicator because,",
-                    "the " + slinecol + " signal line forms a horizontal straight line,",
+                    "the " + signalcolor + " signal line forms a horizontal straight line,",
                     "when it detects a turn in trend.", "",
-                    slinecol + " signal line starts to form the flat-line,",
+                    signalcolor + " signal line starts to form the flat-line,",
                     "several price bars before the arrow signals", "from the Franklin Oscillator appear.", "",
                     "The target line and stop loss line will crossover",
                     "when a new buy or sell arrow signal appears.", "",
-                    "Please take a few moments to check these.", "", "", tlinecol + " stop-loss line gives trailing stoploss levels.",
+                    "Please take a few moments to check these.", "", "", stoplosscolor + " stop-loss line gives trailing stoploss levels.",
                     "Stoploss has to come very close to the price bars",
                     "before the flat line signal become active.", "",
                     "When price bar closes comfortably above the stop loss line,",
                     "you could EXIT or use it to enter the next cycle.", "",
                     "Please take a few moments to check these.", "", "",
-                    plosscol + " target level formed immediately after the", "crossover will be the first target.", "",
+                    targetcolor + " target level formed immediately after the", "crossover will be the first target.", "",
                     "Once that target is acheived, look for the next max target that is created.", "",
                     "If price is between target and signal line, then it is HOLD.", "",
                     "If price is between signal and stoploss, then it is WATCH.", "",

@@ -41,7 +41,7 @@ Partial Public Class Form13
         End Try
     End Function
 
-    Public Function tabControl(ByVal tab As Integer, Optional ByVal dummy As Integer = 0, Optional ByVal chart As Integer = 0)
+    Public Function tabControl(ByVal tab As Integer, Optional ByVal tabsonly As Integer = 0, Optional ByVal chart As Integer = 0)
         Try
             ' CancelAsync only sets a request. BackgroundWorker9 stops only where its DoWork
             ' checks CancellationPending.
@@ -85,7 +85,7 @@ Partial Public Class Form13
 
             End If
 
-            If dummy = 1 Then
+            If tabsonly = 1 Then
                 Exit Function
             Else
                 ' Document can be Nothing or lack the script. This inner Try keeps such a failure
@@ -205,7 +205,7 @@ Partial Public Class Form13
                                 TextBox1.Text = "Type stock name"
                                 TextBox1.ForeColor = Color.Gray
 
-                                ' Passing 1 as dummy only rebuilds the tab markup with COMPARE
+                                ' Passing 1 as tabsonly only rebuilds the tab markup with COMPARE
                                 ' selected and returns. Without it the call would see compare = 1,
                                 ' run shownormalchart and take the leave-compare branch, undoing
                                 ' the mode just entered.
@@ -263,8 +263,8 @@ Partial Public Class Form13
     ''' </summary>
     Private Sub BackgroundWorker10_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker10.DoWork
         Try
-            Dim send As Integer = 0
-            Dim send1 As Integer = 0
+            Dim statementstatus As Integer = 0
+            Dim quotestatus As Integer = 0
             Dim send2 As Integer = 0
             ' Checked once, before any flag is reset, so a cancel requested before start leaves
             ' every flag untouched.
@@ -295,11 +295,11 @@ Partial Public Class Form13
 
             BackgroundWorker10.ReportProgress(10)
 
-            send = funda.statementSummary(currentsymbol)
+            statementstatus = funda.statementSummary(currentsymbol)
             BackgroundWorker10.ReportProgress(40)
 
-            If send = 200 Then
-                send1 = funda.quoteSummary(currentsymbol)
+            If statementstatus = 200 Then
+                quotestatus = funda.quoteSummary(currentsymbol)
             Else
                 Timer4.Enabled = False
                 Timer5.Enabled = False
@@ -310,7 +310,7 @@ Partial Public Class Form13
             BackgroundWorker10.ReportProgress(70)
 
             ' A non-200 from quoteSummary skips stockReports but still reaches 100 percent.
-            If send1 = 200 Then
+            If quotestatus = 200 Then
                 send2 = funda.stockReports(currentsymbol)
             End If
             BackgroundWorker10.ReportProgress(100)

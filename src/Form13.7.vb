@@ -69,37 +69,37 @@ Partial Public Class Form13
 
             BackgroundWorker3.ReportProgress(10)
             'load the data for the intended symbol
-            Dim type As Object
+            Dim loadstatus As Object
 
             'data source
             If database(numbase) = "YAHOO" Then
 
                 If pdata = "Daily" Then
                     If ichart.yahooresponse Then
-                        type = ichart.YahooAPI(symbol, emax, timeinterval)
+                        loadstatus = ichart.YahooAPI(symbol, emax, timeinterval)
                     Else
-                        type = ichart.YahooPartner(symbol, "2y", "1d")
+                        loadstatus = ichart.YahooPartner(symbol, "2y", "1d")
                     End If
                 ElseIf pdata = "Intraday" Then
-                    type = ichart.intraday(symbol, timeinterval)
+                    loadstatus = ichart.intraday(symbol, timeinterval)
                 End If
 
 
             ElseIf importcsv = 1 Then
-                type = ichart.ImportCSV(customindicator)
+                loadstatus = ichart.ImportCSV(customindicator)
             Else
                 'RTS
                 If pdata = "Daily" Then
-                    type = ichart.getarray(symbol, eoddir)
+                    loadstatus = ichart.getarray(symbol, eoddir)
                 ElseIf pdata = "Intraday" Then
-                    type = ichart.getfullarray(symbol, realdir)
+                    loadstatus = ichart.getfullarray(symbol, realdir)
                 End If
 
             End If
             'end data fetching
 
 
-            If type = 200 Then
+            If loadstatus = 200 Then
                 If pdata = "Intraday" Then
 
 
