@@ -206,12 +206,11 @@ Partial Public Class Form13
     ''' </summary>
     Function tabletab(width As String, height As String)
         Try
-            Dim modex As String = "zoomcode"
             Dim labelcolor As String = "#000"
             If chartcolor = 1 Then labelcolor = "#fff"
             ' The order of shapeData must match the cases in selectTable, since a radio button's
             ' value is its index.
-            Dim wholecode As String = styles.header & styles.mystyle(modex) & "<body> " & scripts.import &
+            Dim wholecode As String = styles.header & styles.mystyle("zoomcode") & "<body> " & scripts.import &
                "
     <script src='https://d3js.org/d3-selection-multi.v1.min.js'></script>
     <script>

@@ -166,13 +166,11 @@ Partial Public Class Form13
                 Dim wpath As String = "export.txt"
                 If Not File.Exists(wpath) Then
                     Using sw As StreamWriter = File.CreateText(wpath)
-                        Dim line As String = "Name,Traded days,Total change"
-                        sw.WriteLine(line)
+                        sw.WriteLine("Name,Traded days,Total change")
                     End Using
                 Else
                     Using sw As New StreamWriter(wpath)
-                        Dim line As String = "Name,Traded days,Total change"
-                        sw.WriteLine(line)
+                        sw.WriteLine("Name,Traded days,Total change")
                     End Using
                 End If
                 Using sw As StreamWriter = File.AppendText(wpath)

@@ -17,9 +17,6 @@ Partial Public Class Form13
     ''' </summary>
     Function DeleteFromTable()
         Dim p As Integer = 0
-        Dim q As Integer = 0
-        Dim r As Integer = 0
-        Dim n As Integer = 100
 
 
         Try
@@ -36,7 +33,6 @@ Partial Public Class Form13
                     Exit For
                 End If
             Next
-            Dim numrows As Integer = Element.Count
             If p = 1 Then
                 ' Only No and Cancel stop here and re-enable the grid. Any other result goes on to
                 ' the removal.
@@ -54,7 +50,6 @@ Partial Public Class Form13
                 If filename = "portfolio.xml" Then
                     Dim sym As String = DataGridView1.CurrentRow.Cells(0).Value
                     Dim stockname As String = DataGridView1.CurrentRow.Cells(1).Value
-                    filename = "portfolio.xml"
                     Form14.dbase = ListBox4.SelectedItem
                     Form14.currentname = stockname
                     Form14.currentsymbol = sym

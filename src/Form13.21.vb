@@ -18,7 +18,6 @@ Partial Public Class Form13
         Dim namelist As New ArrayList
         Dim dayslist As New ArrayList
         Dim gainlist As New ArrayList
-        Dim sdatelist As New ArrayList
         Dim sorteddays As New ArrayList
         Dim sortedgains As New ArrayList
         Try
@@ -85,7 +84,6 @@ Partial Public Class Form13
                         sorteddays.Add(daysheld)
                         gainlist.Add(diff)
                         sortedgains.Add(diff)
-                        sdatelist.Add(sellprice)
                     Next
                 End If
                 If database.Item(numbase) = "YAHOO" Then
@@ -150,7 +148,6 @@ Partial Public Class Form13
                                         sorteddays.Add(daysheld)
                                         gainlist.Add(diff)
                                         sortedgains.Add(diff)
-                                        sdatelist.Add(sellprice)
                                         Timer2.Enabled = True
                                     Catch ex As Exception
 
@@ -175,7 +172,6 @@ Partial Public Class Form13
                                         sorteddays.Add(daysheld)
                                         gainlist.Add(diff)
                                         sortedgains.Add(diff)
-                                        sdatelist.Add(sellprice)
                                         Timer2.Enabled = True
                                     Catch ex As Exception
 
@@ -372,7 +368,6 @@ Partial Public Class Form13
                             sorteddays.Add(daysval)
                             gainlist.Add(diffval)
                             sortedgains.Add(diffval)
-                            sdatelist.Add(lastpricelst(n))
                             n = n + 1
                         Loop
                     End If

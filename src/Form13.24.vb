@@ -110,9 +110,7 @@ Partial Public Class Form13
             xmlnode = _xmlDocument.GetElementsByTagName(database(numbase))
             Dim xNode As XmlNode
             For Each xNode In xmlnode
-                Dim element2Match = currentsymbol
-                Dim isEqual = String.Equals(element2Match, xNode.Item("symbol").InnerText)
-                If isEqual Then
+                If String.Equals(currentsymbol, xNode.Item("symbol").InnerText) Then
                     count = count + 1
                 End If
             Next
@@ -142,9 +140,7 @@ Partial Public Class Form13
             xmlnode = _xmlDocument.GetElementsByTagName(database(numbase))
             Dim xNode As XmlNode
             For Each xNode In xmlnode
-                Dim element2Match1 = currentsymbol
-                Dim isEqual1 = String.Equals(element2Match1, xNode.Item("symbol").InnerText)
-                If isEqual1 Then
+                If String.Equals(currentsymbol, xNode.Item("symbol").InnerText) Then
                     count = 1
                     Exit For
                 End If
@@ -174,9 +170,7 @@ Partial Public Class Form13
                     xmlnode2 = _xmlDocument.GetElementsByTagName(database(numbase))
                     Dim xNode2 As XmlNode
                     For Each xNode2 In xmlnode2
-                        Dim element2Match = currentsymbol
-                        Dim isEqual = String.Equals(element2Match, xNode2.Item("symbol").InnerText)
-                        If isEqual Then
+                        If String.Equals(currentsymbol, xNode2.Item("symbol").InnerText) Then
                             ' The list is live, so removing a node during For Each would disturb
                             ' the enumeration. Exit For stops right after the first match is
                             ' removed and saved.

@@ -115,7 +115,6 @@ Partial Public Class Form13
                         ToolStripProgressBar2.Value = ((i / watchsymbol.Count) * 100)
                         symbol = symbolvalue.Item("symbol").InnerText
                         companyname = symbolvalue.Item("name").InnerText
-                        Dim percentvalue = "%"
                         Dim parts() As String = (symbolvalue.Item("date").InnerText).Split("/")
 
                         Dim watchdate As Date
@@ -186,7 +185,7 @@ Partial Public Class Form13
                                 priceinc = "0"
                             End Try
 
-                            stringdatalist.Add(New Stringvalue6(symbol, companyname, symbolvalue.Item("date").InnerText, watchprice, nooftradingdays, latesttrade, latestclose, latesthigh, latestlow, daysgain, priceinc & percentvalue))
+                            stringdatalist.Add(New Stringvalue6(symbol, companyname, symbolvalue.Item("date").InnerText, watchprice, nooftradingdays, latesttrade, latestclose, latesthigh, latestlow, daysgain, priceinc & "%"))
                         Else
                             stringdatalist.Add(New Stringvalue6(symbol, companyname, symbolvalue.Item("date").InnerText, watchprice, ("N/A"), ("N/A"), ("N/A"), ("N/A"), ("N/A"), "0%", "0%"))
                         End If
@@ -431,7 +430,7 @@ Partial Public Class Form13
                 DataGridView1.Enabled = True
                 ToolStripProgressBar2.Value = 100
                 ToolStripProgressBar2.Visible = False
-                ToolStripStatusLabel2.Text = "Last update " & CDate(Now.ToLocalTime)
+                ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
 
             End If
         Catch ex As Exception
@@ -486,7 +485,7 @@ Partial Public Class Form13
                 GetTradeData(0)
 
                 WebBrowser3.DocumentText = ChartPageBuilder.statuschart(WebBrowser3.Width - 35, WebBrowser3.Height - 75, 0, 0)
-                ToolStripStatusLabel2.Text = "Last update " & CDate(Now.ToLocalTime)
+                ToolStripStatusLabel2.Text = "Last update " & Now.ToLocalTime
                 DataGridView1.SendToBack()
 
                 WebBrowser3.BringToFront()

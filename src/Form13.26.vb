@@ -125,8 +125,7 @@ Partial Public Class Form13
                             Dim listchannels1 As Xml.XmlNodeList = _xmlDocument.GetElementsByTagName("channel")
                             For Each selectchannel1 As XmlNode In listchannels1
                                 ' Exact, case-sensitive comparison of the section name.
-                                Dim b As Boolean = String.Equals("CNBC Finance News", selectchannel1.Item("section").InnerText)
-                                If b Then
+                                If String.Equals("CNBC Finance News", selectchannel1.Item("section").InnerText) Then
                                     ToolStripComboBox2.SelectedItem = "CNBC Finance News"
                                     Exit For
                                 End If

@@ -26,10 +26,6 @@ Partial Public Class Form13
         Dim namLst As New ArrayList()
         Dim buyDateLst As New ArrayList()
         Dim priceLst As New ArrayList()
-        symLst.Clear()
-        namLst.Clear()
-        buyDateLst.Clear()
-        priceLst.Clear()
         Try
             If BackgroundWorker3.IsBusy = True Then
                 Exit Sub

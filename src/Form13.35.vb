@@ -52,7 +52,7 @@ Partial Public Class Form13
                     End If
                 End If
                 If x = 200 Then
-                    Dim ticker = normalchart.GetNormalString(2)
+                    normalchart.GetNormalString(2)
                 End If
               Catch ex As Exception
               End Try

@@ -18,7 +18,6 @@ Partial Public Class Form13
             Dim franklinlist As New ArrayList
             Dim frank_closelist As New ArrayList
             Dim sortedfranklin As New ArrayList
-            Dim targetlist As New ArrayList
             Dim rnd As New Random()
             Dim szvar As Integer = 3
             ' Symbols containing "^" keep the base daily step unscaled, while all others triple
@@ -175,10 +174,9 @@ Partial Public Class Form13
                     Exit While
                 End If
             End While
-            Dim stop_loss As Double = Math.Round(ini_Price, 2)
             ' The nextsignal field gets the close at the last turning point, not signaltype.
             Me.nextsignal = signalprice
-            Me.stop_loss = stop_loss
+            Me.stop_loss = Math.Round(ini_Price, 2)
 
         Catch ex As Exception
             Return ""
@@ -367,7 +365,6 @@ Partial Public Class Form13
         Dim BufferSize As Integer = 50
         Dim sumclose As Double
         Dim factor = 25
-        Dim constValue As Integer = 5
         Dim counter As Integer = 0
         Dim tempcounter As Integer = 0
         Dim multiplier As Integer = 1
@@ -376,13 +373,10 @@ Partial Public Class Form13
         Dim constantsumclose As Double = 0
         Dim sma As Object
         Dim constantsma As Integer = 0
-        Dim constantsumemaclose As Integer = 0
 
 
         Dim constantsumema As Object
 
-        Dim emacalc As Integer = 0
-        Dim emasumclose As Integer = 0
         Dim multiplier3 As Object
         Dim currentema As Object
 
@@ -390,9 +384,7 @@ Partial Public Class Form13
 
 
         Dim frank As New ArrayList
-        Dim sma_close As New ArrayList
         Dim ema_close As New ArrayList
-        Dim diff_close As New ArrayList
 
         Try
             ' Every call appends newclose to smalllist, so the series grows by one simulated close
@@ -402,10 +394,6 @@ Partial Public Class Form13
             'Considering buffer size above 25
 
             'add to frank
-            ema_close.Clear()
-            sma_close.Clear()
-            frank.Clear()
-            diff_close.Clear()
 
             multiplier3 = 2 / (factor + 1)
 

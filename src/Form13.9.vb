@@ -114,7 +114,6 @@ Partial Public Class Form13
                 ' positive code adds no marker.
                 If peaklist(s) > 0 Then
 
-                    Dim datearr = datetimelist(s).split("-")
 
                     Select Case peaklist(s)
 
@@ -124,22 +123,22 @@ Partial Public Class Form13
                                 ' supstance is overwritten on each peak, so it ends with the
                                 ' latest support or resistance. It is rounded to 1 place, while
                                 ' the marker price uses 2.
-                                supstance = "Support: " & CType(Decimal.Round((lowlist(s)), 1), String)
+                                supstance = "Support: " & Decimal.Round((lowlist(s)), 1)
                                 supportdata += supportjson
                             Else
                                 Dim supportjson As String = "{ date: parseDate('" & d3datelist(s) & "'), type: 'buy', price: '" & Decimal.Round(closelist(s), 2) & "' },"
-                                supstance = "Support: " & CType(Decimal.Round((closelist(s)), 1), String)
+                                supstance = "Support: " & Decimal.Round((closelist(s)), 1)
                                 supportdata += supportjson
                             End If
 
                         Case 2
                             If highlist(s) <> lowlist(s) Then
                                 Dim supportjson As String = "{ date: parseDate('" & d3datelist(s) & "'), type: 'sell', price: '" & Decimal.Round(highlist(s), 2) & "' },"
-                                supstance = "Resistance: " & CType(Decimal.Round((highlist(s)), 1), String)
+                                supstance = "Resistance: " & Decimal.Round((highlist(s)), 1)
                                 supportdata += supportjson
                             Else
                                 Dim supportjson As String = "{ date: parseDate('" & d3datelist(s) & "'), type: 'sell', price: '" & Decimal.Round(closelist(s), 2) & "' },"
-                                supstance = "Resistance: " & CType(Decimal.Round((closelist(s)), 1), String)
+                                supstance = "Resistance: " & Decimal.Round((closelist(s)), 1)
                                 supportdata += supportjson
                             End If
 
