@@ -227,7 +227,7 @@ Partial Public Class Form13
                         Next
                         Dim p As Integer = 0
                         ' Every path in this loop must add exactly one item to lastdatelst
-                        ' and one to lastpricelst. Item(p) and the loop at 325 pair them with
+                        ' and one to lastpricelst. Item(p) and the loop below pair them with
                         ' buydatelst by position, so a skipped or doubled add shifts every later
                         ' holding onto the wrong price.
                         For Each buysym In buysymlst

@@ -17,7 +17,7 @@ Partial Public Class Form4
     Public scantype = 0
     Public charttype = 0
 
-    Dim nplot As Integer = 2 'number of points to plot
+    Dim nplot As Integer = 2 'indicator shown in the lower pane
     Dim prot As Integer = 0
 
     Public stockname As New ArrayList
