@@ -15,9 +15,6 @@ Imports Newtonsoft.Json
 Partial Public Class Form4
     Inherits System.Windows.Forms.Form
 
-    Private liveLabel3Font As Font
-    Private liveTickerFont As Font
-
     Private Sub ToolStripButton22_Click(sender As Object, e As EventArgs) Handles ToolStripButton22.Click
         Dim found As Integer = 0
         Dim secIndex, occurance
@@ -370,41 +367,27 @@ Partial Public Class Form4
             Dim BoxLabelFontSize As Integer = Int(14 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
             Dim BoxTextFontSize As Integer = Int(10 * (Me.Width / Screen.PrimaryScreen.Bounds.Width))
 
-            Dim font1 As New Font("Microsoft Sans Serif", BoxLabelFontSize, FontStyle.Bold)
-            Dim font2 As New Font("Microsoft Sans Serif", BoxTextFontSize, FontStyle.Bold)
-
-
             Label3.Top = XyChartNETCtl.Top + ((XyChartNETCtl.Height * 3) / 4)
             ' This note is always shown. It is replaced below when the last day has fewer than two
             ' closes.
             Label3.Text = "Not enough data to plot technical analysis charts." & vbNewLine & "Requires 100 data points of intraday or EOD data."
-            Label3.Font = font2
+            SetBoldFont(Label3, BoxTextFontSize)
             Label3.Visible = True
             Label3.BringToFront()
             If mylast1.Count < 2 Then
                 Label3.Top = XyChartNETCtl.Top + (XyChartNETCtl.Height / 2)
                 Label3.Text = "Not enough data to plot this chart"
-                Label3.Font = font1
+                SetBoldFont(Label3, BoxLabelFontSize)
                 Label3.Visible = True
                 Label3.BringToFront()
             End If
-            ' A font equal to the label's current one may not be taken, so only fonts the labels
-            ' do not hold are disposed.
-            If Label3.Font IsNot font1 Then font1.Dispose()
-            If Label3.Font IsNot font2 Then font2.Dispose()
-            If liveLabel3Font IsNot Nothing AndAlso liveLabel3Font IsNot Label3.Font Then liveLabel3Font.Dispose()
-            liveLabel3Font = Label3.Font
-            Dim tickerFont As New Font("Microsoft Sans Serif", 8, FontStyle.Bold)
             LinkLabel1.Visible = True
             LinkLabel2.Visible = True
             LinkLabel3.Visible = True
             LinkLabel3.Top = ListBox2.Top - 65
             LinkLabel4.Visible = False
 
-            LinkLabel1.Font = tickerFont
-            If LinkLabel1.Font IsNot tickerFont Then tickerFont.Dispose()
-            If liveTickerFont IsNot Nothing AndAlso liveTickerFont IsNot LinkLabel1.Font Then liveTickerFont.Dispose()
-            liveTickerFont = LinkLabel1.Font
+            SetBoldFont(LinkLabel1, 8)
             LinkLabel1.Text = "Endofday charts"
             LinkLabel1.BringToFront()
             LinkLabel2.BringToFront()
