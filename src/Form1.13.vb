@@ -148,6 +148,13 @@ Partial Public Class Form1
                             DataGridView1.Enabled = True
                             Exit Sub
                         End If
+                        If Val(values(2)) > Val(purchasequantity) Then
+                            MsgBox("The quantity cannot be larger than the held quantity of " & purchasequantity & ".")
+                            ToolStripProgressBar2.Value = 100
+                            ToolStripProgressBar2.Visible = False
+                            DataGridView1.Enabled = True
+                            Exit Sub
+                        End If
                         symbol = symbol.Replace("&", "&amp;")
                         ' An unescaped & would make the fragment's InnerXml fail to parse.
                         purchasename = purchasename.Replace("&", "&amp;")

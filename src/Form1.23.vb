@@ -336,6 +336,7 @@ Partial Public Class Form1
 
             XyChartNETCtl.Focus()
         Catch ex As Exception
+            MsgBox("Unable to load the stocklist " & exchange & ". " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 

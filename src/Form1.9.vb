@@ -181,6 +181,11 @@ Partial Public Class Form1
                             DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
                             Exit Sub
                         End If
+                        If Val(parts(2)) > Val(purchasedqty) Then
+                            MsgBox("The quantity cannot be larger than the held quantity of " & purchasedqty & ".", MsgBoxStyle.OkOnly, Nothing)
+                            DeleteFromPortfolioToolStripMenuItem_Click(Me, e)
+                            Exit Sub
+                        End If
                         If IsDate(convdate) = False Then
                             MsgBox("The entered date is not valid, the date must be in MM/dd/yyyy format.", MsgBoxStyle.OkOnly, Nothing)
                             DeleteFromPortfolioToolStripMenuItem_Click(Me, e)

@@ -24,6 +24,14 @@ Public Class Form1Tests
             Assert.Equal("TCS.NS", f.currentsymbol)
             f.StochasticToolStripMenuItem.PerformClick()
             Assert.Equal("Stochastic", f.XyChartNETCtl.YAxis(1).Scale.LabelVertical)
+            ' An exchange whose stock list is missing says so.
+            Dim us = Path.Combine("Database", "US.txt")
+            File.Move(us, us & ".bak")
+            Try
+                Assert.Equal(1, LocalDatabaseTests.AnswerOk(Sub() f.ComboBox1.SelectedIndex = 1))
+            Finally
+                File.Move(us & ".bak", us)
+            End Try
         End Using
     End Sub
 
@@ -82,6 +90,9 @@ Public Class Form1Tests
                 f.ListBox1.SelectedIndex = 1
                 ' 30 of the 100 bought at 50 sold at 55: 150 gained on 1500.
                 LocalDatabaseTests.AnswerOk(Sub() f.DeleteFromPortfolioToolStripMenuItem.PerformClick(), "3/1/2024,55,30")
+                ' Selling more than the 70 left is refused and asked again; the second box is cancelled.
+                Assert.Equal(3, LocalDatabaseTests.AnswerOk(Sub() f.DeleteFromPortfolioToolStripMenuItem.PerformClick(), "3/1/2024,55,150", ""))
+                Assert.Equal("70", XDocument.Load("portfolio.xml").Root.Element("YAHOO").Element("quantity").Value)
                 f.TableToolStripMenuItem2.PerformClick()
                 Dim rows = f.DataGridView1.Rows
                 Assert.Equal({"Total P/L", "150", "ROI", "10%"}, {rows(2).Cells(9).Value, rows(2).Cells(10).Value, rows(3).Cells(9).Value, rows(3).Cells(10).Value})

@@ -11,16 +11,20 @@ Public Class LocalDatabaseTests
     Private Shared ReadOnly Intraday As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MetaStock", "intraday")
 
     ''' <summary>
-    ''' Clicks OK in the message and input boxes that open while action runs, first typing answer into an input
-    ''' box, and returns how many it answered.
+    ''' Clicks OK in the message and input boxes that open while action runs, first typing the next of answers
+    ''' (the last again once they run out) into an input box, and returns how many it answered.
     ''' </summary>
-    Friend Shared Function AnswerOk(action As Action, Optional answer As String = Nothing) As Integer
-        Dim answered As Integer = 0
+    Friend Shared Function AnswerOk(action As Action, ParamArray answers() As String) As Integer
+        Dim answered As Integer = 0, typed As Integer = 0
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                        For Each b In f.Controls.OfType(Of Button).Where(Function(x) x.Text = "OK")
-                                           If answer IsNot Nothing Then f.Controls.OfType(Of TextBox).ToList.ForEach(Sub(x) x.Text = answer)
+                                           Dim boxes = f.Controls.OfType(Of TextBox).ToList
+                                           If answers.Length > 0 And boxes.Count > 0 Then
+                                               boxes.ForEach(Sub(x) x.Text = answers(Math.Min(typed, answers.Length - 1)))
+                                               typed += 1
+                                           End If
                                            b.PerformClick()
                                            answered += 1
                                        Next
