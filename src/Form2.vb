@@ -109,9 +109,9 @@ Public Class Form2
             Dim nodeList As System.Xml.XmlNodeList
             nodeList = xd.GetElementsByTagName("exchange")
 
-            ' Form13.exchange wins when set. Otherwise the exchange flagged default in
-            ' database.xml is used. If none is flagged, newexch keeps its value from an earlier
-            ' call, and an empty value falls back to NSE_100.
+            ' Form13.exchange wins when set, on the first call too. Otherwise the exchange flagged
+            ' default in database.xml is used. If none is flagged, newexch keeps its value from an
+            ' earlier call, and an empty value falls back to NSE_100.
             If exch = "" Then
                 For Each node As System.Xml.XmlNode In nodeList
                     If node.Item("default").InnerText = 1 Then
@@ -119,10 +119,10 @@ Public Class Form2
                     End If
                 Next
             End If
-            If newexch = "" Then
-                newexch = "Database\NSE_100.txt"
-            ElseIf exch <> "" Then
+            If exch <> "" Then
                 newexch = exch
+            ElseIf newexch = "" Then
+                newexch = "Database\NSE_100.txt"
             End If
             stocksymbol.Clear()
             stockname.Clear()
@@ -471,8 +471,8 @@ Public Class Form2
             While Not EOF(1)
                 Dim x As String() = LineInput(1).Split(",")
                 ' One row per line, blank lines included, which keeps row index equal to line
-                ' index for Button4_Click.
-                structvar.Add(New Stringvalue3(x(0), x(1)))
+                ' index for Button4_Click. A blank line has no second field and gets an empty name.
+                structvar.Add(New Stringvalue3(x(0), If(x.Length > 1, x(1), "")))
                 linecount = linecount + 1
             End While
             FileClose(1)
@@ -622,12 +622,11 @@ Public Class Form2
                     Dim length As Integer = nodeList2.Count
                     ' GetElementsByTagName returns a live list, so DEFAULT nodes are removed by
                     ' index from the end. Counting down from Count keeps each index valid as nodes
-                    ' drop out. The file is saved after every removal and reloaded before the new
-                    ' node is added.
+                    ' drop out. The file is saved once the new node is added, so a failure leaves
+                    ' the old default in the file.
                     While length > 0
                         Dim node As System.Xml.XmlNode = nodeList2.Item(length - 1)
                         node.ParentNode.RemoveChild(node)
-                        xd.Save("index.xml")
                         length = length - 1
                     End While
 
@@ -642,7 +641,6 @@ Public Class Form2
                     xmlstring2 = xmlstring2.Replace("&", "&amp;")
                     Dim s As Object = "<DEFAULT>" & vbNewLine & vbTab & "<symbol>" & xmlstring & "</symbol>" & vbNewLine & vbTab & "<name>" & xmlstring2 & "</name>" & vbNewLine & vbTab & "  </DEFAULT>"
 
-                    xd.Load("index.xml")
                     Dim xmlins As System.Xml.XmlDocumentFragment = xd.CreateDocumentFragment()
                     xmlins.InnerXml = s
                     Dim xmlroot As System.Xml.XmlNode = xd.DocumentElement

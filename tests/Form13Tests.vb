@@ -60,8 +60,19 @@ Public Class Form13Tests
                 search.TextBox1.Text = "Infosys"
                 Assert.Equal("INFY.NS", search.DataGridView1.Rows(0).Cells(0).Value)
             End Using
+            ' Form13's exchange is searched from the first list on, and a blank line keeps its row on the delete tab.
+            File.WriteAllLines("blankline.txt", {"AAPL,Apple Inc.", "", "IBM,International Business Machines"})
+            Global.LorveRio.My.MyProject.Forms.Form13.exchange = "blankline.txt"
+            Using search As New LorveRio.Form2
+                search.Show()
+                search.TextBox1.Text = "Apple"
+                Assert.Equal("AAPL", search.DataGridView1.Rows(0).Cells(0).Value)
+                Assert.Equal(0, LocalDatabaseTests.AnswerOk(Sub() search.TabControl1.SelectedTab = search.TabPage2))
+                Assert.Equal(3, search.DataGridView2.RowCount)
+            End Using
         Finally
             Global.LorveRio.My.MyProject.Forms.Form13 = Nothing
+            File.Delete("blankline.txt")
         End Try
     End Sub
 
