@@ -84,11 +84,13 @@ Partial Public Class Form1
                             ' save loop reads them by one shared index.
                             buydate.Add(MarketDataService.datelst)
                             buyprice.Add(MarketDataService.closelst)
-                            ListBox2.Items.Add(stockname(stockindex))
+                            ' The scan runs on the worker's thread, so the list boxes are filled
+                            ' on the form's thread.
+                            Invoke(New MethodInvoker(Sub() ListBox2.Items.Add(stockname(stockindex))))
                         ElseIf res = 2 Then
                             selllist.Add(stock)
                             sellname.Add(stockname(stockindex))
-                            ListBox3.Items.Add(stockname(stockindex))
+                            Invoke(New MethodInvoker(Sub() ListBox3.Items.Add(stockname(stockindex))))
                         End If
                     ElseIf respcode = 403 Or respcode = 999 Or respcode = 501 Then
                         BackgroundWorker1.CancelAsync()
@@ -281,13 +283,10 @@ Partial Public Class Form1
                     Dim delitem As Xml.XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
                     Dim delcount As Integer = delitem.Count
                     Do While delcount > 0
-                        ' Removes from the last match back to the first. The file is saved after
-                        ' each removal.
+                        ' Removes from the last match back to the first.
                         Dim delnode As Xml.XmlNode = delitem.Item(delcount - 1)
 
                         delnode.ParentNode.RemoveChild(delnode)
-
-                        _xmlDocument.Save("buylist.xml")
 
                         delcount = delcount - 1
                     Loop
@@ -300,18 +299,16 @@ Partial Public Class Form1
                         buyname(cs2) = buyname(cs2).Replace("&", "&amp;")
 
                         Dim nc As Object = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & buylist(cs2) & "</symbol>" & vbNewLine & vbTab & "<name>" & buyname(cs2) & "</name>" & vbNewLine & vbTab & "<date>" & buydate(cs2) & "</date>" & vbNewLine & vbTab & "<price>" & buyprice(cs2) & "</price>" & vbNewLine & vbTab & "  </" & database(numbase) & ">"
-                        ' Reloads and saves for each buy, so every appended element reaches the
-                        ' file before the next one is built.
-                        _xmlDocument.Load("buylist.xml")
+                        ' The file is saved once every buy is appended, so a failure leaves the
+                        ' old buy list in the file.
                         Dim fragger As System.Xml.XmlDocumentFragment
                         fragger = _xmlDocument.CreateDocumentFragment
                         fragger.InnerXml = nc
                         Dim root As Xml.XmlNode
                         root = _xmlDocument.DocumentElement
                         root.AppendChild(fragger)
-
-                        _xmlDocument.Save("buylist.xml")
                     Next
+                    _xmlDocument.Save("buylist.xml")
 
                     buystat = 0
 

@@ -206,14 +206,13 @@ Partial Public Class Form1
                     Exit Sub
                 ElseIf notice = MsgBoxResult.Yes Then
                     _xmlDocument.Load("buylist.xml")
-                    ' Every element named database(numbase) is removed, last first, and the file
-                    ' is saved after each removal, so the list is rewritten rather than merged.
+                    ' Every element named database(numbase) is removed, last first, so the list
+                    ' is rewritten rather than merged.
                     Dim root As XmlNodeList = _xmlDocument.GetElementsByTagName(database(numbase))
                     Dim nrcount As Integer = root.Count
                     While nrcount > 0
                         Dim nodeitem As XmlNode = root.Item(nrcount - 1)
                         nodeitem.ParentNode.RemoveChild(nodeitem)
-                        _xmlDocument.Save("buylist.xml")
                         nrcount = nrcount - 1
                     End While
                     ' buylist, buyname, buydate and buyprice are parallel lists: index i in each
@@ -223,16 +222,15 @@ Partial Public Class Form1
                         ' written back into buylist and buyname.
                         buylist(i) = buylist(i).Replace("&", "&amp;")
                         buyname(i) = buyname(i).Replace("&", "&amp;")
-                        ' The entry is built as raw XML text. Each entry is appended to a freshly
-                        ' loaded document and saved before the next one.
+                        ' The entry is built as raw XML text. The file is saved once every entry
+                        ' is appended, so a failure leaves the old buy list in the file.
                         Dim xml As String = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & buylist(i) & "</symbol>" & vbCrLf & vbTab & "<name>" & buyname(i) & "</name>" & vbCrLf & vbTab & "<date>" & buydate(i) & "</date>" & vbCrLf & vbTab & "<price>" & buyprice(i) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
-                        _xmlDocument.Load("buylist.xml")
                         Dim xmlDF As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
                         xmlDF.InnerXml = xml
                         Dim root1 As XmlNode = _xmlDocument.DocumentElement
                         root1.AppendChild(xmlDF)
-                        _xmlDocument.Save("buylist.xml")
                     Next
+                    _xmlDocument.Save("buylist.xml")
                     MsgBox("The buylist has been saved. You can view its status later.", MsgBoxStyle.Information)
                 End If
             End If

@@ -55,7 +55,6 @@ Partial Public Class Form13
                         Do While n > 0
                             Dim node As XmlNode = deletenodes.Item(n - 1)
                             node.ParentNode.RemoveChild(node)
-                            _xmlDocument.Save("buylist.xml")
                             n -= 1
                         Loop
 
@@ -69,15 +68,16 @@ Partial Public Class Form13
                             ' databases share one file and only this database's entries are
                             ' replaced. buylist, buyname, buydate and buyprice must stay
                             ' index-aligned.
+                            ' The file is saved once every entry is appended, so a failure
+                            ' leaves the old buy list in the file.
                             Dim entryxml = "<" & database(numbase) & ">" & vbCrLf & vbTab & "<symbol>" & buylist(i) & "</symbol>" & vbCrLf & vbTab & "<name>" & buyname(i) & "</name>" & vbCrLf & vbTab & "<date>" & buydate(i) & "</date>" & vbCrLf & vbTab & "<price>" & buyprice(i) & "</price>" & vbCrLf & vbTab & "  </" & database(numbase) & ">"
-                            _xmlDocument.Load("buylist.xml")
                             Dim fragment As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
                             fragment.InnerXml = entryxml
                             Dim root As XmlNode = _xmlDocument.DocumentElement
                             'Add the node to Document
                             root.AppendChild(fragment)
-                            _xmlDocument.Save("buylist.xml")
                         Next
+                        _xmlDocument.Save("buylist.xml")
 
                         buystat = 0
 

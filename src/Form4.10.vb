@@ -182,7 +182,7 @@ Partial Public Class Form4
             End If
 
         Catch ex As Exception
-
+            MsgBox("Stock scanner stopped: " & ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
 skip:
@@ -220,6 +220,8 @@ skip:
     Public Function scanresult(ByVal type As Integer, ByVal sym As String)
 
         Try
+            ' The scan's worker thread hands the call to the form's thread.
+            If InvokeRequired Then Return Invoke(New Func(Of Integer, String, Object)(AddressOf scanresult), type, sym)
             ' Type 1 lists a buy in ListBox2, type 2 a sell in ListBox3; other values add nothing.
             If type = 1 Then
                 ListBox2.Items.Add(sym)

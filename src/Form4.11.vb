@@ -52,7 +52,6 @@ Partial Public Class Form4
                             With mynode.Item(intc - 1)
                                 .ParentNode.RemoveChild(mynode.Item(intc - 1))
                             End With
-                            _xmlDocument.Save("buylist.xml")
                             intc -= 1
                         End While
                         For inc = 0 To buylist.Count - 1
@@ -62,15 +61,14 @@ Partial Public Class Form4
                             buylist(inc) = buylist(inc).Replace("&", "&amp;")
                             buyname(inc) = buyname(inc).Replace("&", "&amp;")
                             Dim toappend As Object = "<" & database(numbase) & ">" & vbNewLine & Chr(9) & "<symbol>" & buylist(inc) & "</symbol>" & vbNewLine & Chr(9) & "<name>" & buyname(inc) & "</name>" & vbNewLine & Chr(9) & "<date>" & buydate(inc) & "</date>" & vbNewLine & Chr(9) & "<price>" & buyprice(inc) & "</price>" & vbNewLine & Chr(9) & "  </" & database(numbase) & ">"
-                            ' The file is reloaded on every pass, so each append starts from the
-                            ' document saved in the previous pass.
-                            _xmlDocument.Load("buylist.xml")
+                            ' The file is saved once every entry is appended, so a failure
+                            ' leaves the old buy list in the file.
                             Dim tempdoc As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment
                             tempdoc.InnerXml = toappend
                             Dim curNode As XmlNode = _xmlDocument.DocumentElement
                             curNode.AppendChild(tempdoc)
-                            _xmlDocument.Save("buylist.xml")
                         Next
+                        _xmlDocument.Save("buylist.xml")
                         buystat = 0
                         Dim buylist2 As New ArrayList
                         _xmlDocument.Load("buylist.xml")

@@ -49,7 +49,6 @@ Partial Public Class Form4
                     While count > 0
                         Dim node As XmlNode = ss.Item(count - 1)
                         node.ParentNode.RemoveChild(node)
-                        _xmlDocument.Save("buylist.xml")
                         count = count - 1
                     End While
                     ' buyname, buydate and buyprice are read with buylist's index, so each needs
@@ -60,15 +59,14 @@ Partial Public Class Form4
                         ' database(numbase) is used as the element name and must be a valid XML
                         ' name.
                         Dim xmldata As Object = "<" & database(numbase) & ">" & vbNewLine & vbTab & "<symbol>" & buylist(i) & "</symbol>" & vbNewLine & vbTab & "<name>" & buyname(i) & "</name>" & vbNewLine & vbTab & "<date>" & buydate(i) & "</date>" & vbNewLine & vbTab & "<price>" & buyprice(i) & "</price>" & vbNewLine & vbTab & "  </" & database(numbase) & ">"
-                        ' The file is reloaded and saved for each record, so the file keeps every
-                        ' record written before a failure.
-                        _xmlDocument.Load("buylist.xml")
+                        ' The file is saved once, after every record is in place, so a failure
+                        ' leaves the old buy list in the file.
                         Dim docFragment As XmlDocumentFragment = _xmlDocument.CreateDocumentFragment()
                         docFragment.InnerXml = xmldata
                         Dim root As XmlNode = _xmlDocument.DocumentElement
                         root.AppendChild(docFragment)
-                        _xmlDocument.Save("buylist.xml")
                     Next i
+                    _xmlDocument.Save("buylist.xml")
                     MsgBox("The buylist has been saved. You can view its status later.", MsgBoxStyle.Information)
                 End If
             End If
