@@ -69,9 +69,8 @@ Module stochastic
                     fasto143.Add(result)
                     k = k + 1
                 End While
-                ' This padding of 15 equals m + n - 2 only when n is 3. Any other n shifts
-                ' slosto143 against fasto143.
-                While select1 < 15
+                ' As below, the first slow value sits at index m + n - 2.
+                While select1 < m + n - 2
                     slosto143.Add(1.79E+308)
                     select1 = select1 + 1
                 End While

@@ -114,10 +114,13 @@ Public Class IndicatorTests
     <Fact>
     Public Sub StochasticPlacesTheCloseInItsRange()
         Load()
+        Dim fast = Function(i As Integer, m As Integer) 100 * (c(i) - c.Skip(i - m + 1).Take(m).Min()) / (c.Skip(i - m + 1).Take(m).Max() - c.Skip(i - m + 1).Take(m).Min())
         stochastic.create(30, 16)
-        Dim fast = Enumerable.Range(N - 16, 16).Select(Function(i) 100 * (c(i) - c.Skip(i - 29).Take(30).Min()) / (c.Skip(i - 29).Take(30).Max() - c.Skip(i - 29).Take(30).Min()))
-        Near(fast.Last(), stochastic.fastdata(N - 1))
-        Near(fast.Average(), stochastic.slowdata(N - 1))
+        Near(fast(N - 1, 30), stochastic.fastdata(N - 1))
+        Near(Enumerable.Range(N - 16, 16).Average(Function(i) fast(i, 30)), stochastic.slowdata(N - 1))
+        ' The 14-bar lists, with a slow length other than 3.
+        stochastic.create(14, 5)
+        Near(Enumerable.Range(N - 5, 5).Average(Function(i) fast(i, 14)), stochastic.slowdata143(N - 1))
     End Sub
 
     <Fact>
