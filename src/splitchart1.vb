@@ -120,9 +120,9 @@ Module splitchart1
                         closeList.Add(nodex.InnerText)
                         endList.Add(nodex.InnerText)
                     Else
-                        ' A gap takes the previous close. A gap at the very first close has no
-                        ' previous close, and it ends in the outer Catch.
-                        closeList.Add(closeList(closeList.Count - 1))
+                        ' A gap takes the previous close. A gap at the very first close takes the
+                        ' first close that follows.
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closel.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -465,9 +465,9 @@ Module splitchart1
                     dateList.RemoveRange(0, lastdate)
                     timeList.RemoveRange(0, lastdate)
                     closeList.RemoveRange(0, lastdate)
-                    ' endList is sorted in place only to read the minimum and maximum for the Y
-                    ' scale. After this it is no longer in date order.
-                    endList.Sort()
+                    ' endList is sorted in place by value, price text too, only to read the minimum
+                    ' and maximum for the Y scale. After this it is no longer in date order.
+                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                     .ScaleManualMax = endList(endList.Count - 1)
                     .ScaleManualMin = endList(0)
 
@@ -745,7 +745,7 @@ Module splitchart1
                         closeList.Add(nodex.InnerText)
                         endList.Add(nodex.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closel.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -914,7 +914,7 @@ Module splitchart1
                         closeList.Add(nodex.InnerText)
                         endList.Add(nodex.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closel.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -1023,12 +1023,11 @@ Module splitchart1
                             groupdate = dateList(lastos - backsteps)
                         Loop
                         ' When intra = 1 and a group's last bar falls on a later date than the
-                        ' previous output bar, the group is moved back so it ends on the first bar
+                        ' previous output bar, the group is cut short so it ends on the first bar
                         ' of the new date. Example: with period 5 and a new date starting at index
                         ' 7, the group at counter 5 has lastos 9 and backsteps 3, so it becomes bars
-                        ' 3..7. It then reuses bars 3 and 4 from the previous group.
-                        counter = counter - (backsteps - 1)
-                        lastos = counter + period - 1
+                        ' 5..7 and the next group starts at 8.
+                        lastos = lastos - (backsteps - 1)
                     End If
                 End If
                 Dim newList1a As New ArrayList
@@ -1036,19 +1035,18 @@ Module splitchart1
                 newList.Add(dateList(lastos))
                 Dim dst1 = CStr(dateList(lastos))
                 Dim date1a As String() = dst1.Split("-")
-                ' The yyyy-MM-dd text is turned round to dd-MM-yyyy and parsed by CDate under the
-                ' current culture. After resampling, d3dateList therefore holds DateTime values
-                ' rather than text.
-                Dim date1b As DateTime = CDate(date1a(2) & "-" & date1a(1) & "-" & date1a(0))
+                ' The date is built from the yyyy-MM-dd parts, whatever the culture. After
+                ' resampling, d3dateList therefore holds DateTime values rather than text.
+                Dim date1b As DateTime = New DateTime(date1a(0), date1a(1), date1a(2))
                 newList2.Add(date1b)
                 newList3.Add(timeList(lastos))
                 newList4.Add(openList(counter))
-                For Each stkend In highlists(counter, period)
+                For Each stkend In highlists(counter, lastos - counter + 1)
                     newList1a.Add(stkend)
                 Next
-                newList1a.Sort()
+                newList1a.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 newList5.Add(newList1a(newList1a.Count - 1))
-                For Each stkend In lowlists(counter, period)
+                For Each stkend In lowlists(counter, lastos - counter + 1)
                     Try
                         If stkend <> 0 Then
                             newList1b.Add(stkend)
@@ -1061,11 +1059,11 @@ Module splitchart1
                         newList1b.Add(closeList(lastos))
                     End Try
                 Next
-                newList1b.Sort()
+                newList1b.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 newList6.Add(newList1b(0))
                 newList7.Add(closeList(lastos))
                 newList9.Add(endList(lastos))
-                For Each stkend In vollists(counter, period)
+                For Each stkend In vollists(counter, lastos - counter + 1)
                     Try
                         ' Any addition that throws, such as a non-numeric volume or a total past
                         ' Integer.MaxValue, is skipped, so that bar adds nothing to the sum.
@@ -1077,7 +1075,7 @@ Module splitchart1
                 vol1 = 0
                 newList1a.Clear()
                 newList1b.Clear()
-                counter += period
+                counter = lastos + 1
                 ' The final partial group is kept by shrinking period to the remainder. Example:
                 ' with 23 bars and period 5, the groups start at 0, 5, 10 and 15, then period
                 ' becomes 3 for bars 20..22. The loop then stops because 23 > 23 - 3.

@@ -126,7 +126,7 @@ Module splitchart2
                         closeList.Add(close.InnerText)
                         endList.Add(close.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closenodes.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -464,7 +464,7 @@ Module splitchart2
 
                 ' Sorting reorders endList in place, so from here on it no longer lines up with
                 ' dateList; its two ends give the y-axis minimum and maximum.
-                endList.Sort()
+                endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 .YAxis(0).Scale.ScaleManualMax = CDbl(endList(endList.Count - 1))
                 .YAxis(0).Scale.ScaleManualMin = CDbl(endList(0))
                 .NumProfiles = 1
@@ -723,7 +723,7 @@ Module splitchart2
                         closeList.Add(close.InnerText)
                         endList.Add(close.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closenodes.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -906,7 +906,7 @@ Module splitchart2
                         closeList.Add(close.InnerText)
                         endList.Add(close.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closenodes.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -1010,9 +1010,9 @@ Module splitchart2
             While x <= (countlist() - period)
                 Dim j As Integer = x + (period - 1)
                 ' With intra = 1, a group whose last bar falls on a later date than the previous
-                ' group is shifted back. Example with period 3: the previous group ends on bar 5
-                ' of day A, bar 6 is on A and bars 7–8 are on day B. zz ends at 2, x moves to 5
-                ' and the group becomes bars 5–7.
+                ' group is cut short. Example with period 3: the previous group ends on bar 5 of
+                ' day A, bar 6 is on A and bars 7–8 are on day B. zz ends at 2, j moves to 7 and
+                ' the group becomes bars 6–7.
                 If datematch.Count > 0 And intra = 1 Then
                     Dim tempdate1 As Date = datematch(datematch.Count - 1)
                     Dim tempdate2 As Date = dateList(j)
@@ -1022,8 +1022,7 @@ Module splitchart2
                             zz = zz + 1
                             tempdate2 = dateList(j - zz)
                         Loop
-                        x = x - (zz - 1)
-                        j = x + (period - 1)
+                        j = j - (zz - 1)
                     End If
                 End If
                 Dim tempclose As New ArrayList
@@ -1031,22 +1030,22 @@ Module splitchart2
                 datematch.Add(dateList.Item(j))
                 Dim thedate As String = dateList(j)
                 Dim splitdate() As String = thedate.Split("-")
-                ' After resampling, d3dateList entries are Date values converted from "dd-MM-yyyy"
-                ' text under the current culture, while the loaders store them as strings.
-                Dim tempdate As Date = splitdate(2) + "-" + splitdate(1) + "-" + splitdate(0)
+                ' After resampling, d3dateList entries are Date values built from the yyyy-MM-dd
+                ' parts, while the loaders store them as strings.
+                Dim tempdate As Date = New Date(splitdate(0), splitdate(1), splitdate(2))
                 d3datematch.Add(tempdate)
                 time.Add(timeList.Item(j))
                 open.Add(openList.Item(x))
-                For Each temphigh In highlists(x, period)
+                For Each temphigh In highlists(x, j - x + 1)
                     tempclose.Add(temphigh)
                 Next
-                tempclose.Sort()
+                tempclose.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
 
                 high.Add(tempclose(tempclose.Count - 1))
 
                 ' Lows of 0, or lows that cannot be compared, are replaced by the group's closing
                 ' price before the minimum is taken.
-                For Each templow In lowlists(x, period)
+                For Each templow In lowlists(x, j - x + 1)
                     Try
                         If templow <> 0 Then
                             legacyclose.Add(templow)
@@ -1057,13 +1056,13 @@ Module splitchart2
                         legacyclose.Add(closeList(j))
                     End Try
                 Next
-                legacyclose.Sort()
+                legacyclose.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 low.Add(legacyclose(0))
                 close.Add(closeList(j))
                 finalclose.Add(endList(j))
                 ' Volumes that cannot be added are skipped. AvgV is an Integer and is reset for
                 ' each group.
-                For Each volitem In vollists(x, period)
+                For Each volitem In vollists(x, j - x + 1)
                     Try
                         AvgV += volitem
                     Catch ex As Exception
@@ -1074,7 +1073,7 @@ Module splitchart2
                 AvgV = 0
                 tempclose.Clear()
                 legacyclose.Clear()
-                x = x + period
+                x = j + 1
                 If x > countlist() - period Then
                     If (countlist() - x) > 0 Then
                         period = countlist() - x

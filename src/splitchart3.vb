@@ -132,13 +132,13 @@ Module splitchart3
 
                     Dim closelistX As XmlNodeList = doc.GetElementsByTagName("close")
                     For Each node As XmlNode In closelistX
-                        ' An empty close repeats the previous one; an empty first close throws and
-                        ' ends the load.
+                        ' An empty close repeats the previous one; an empty first close takes the
+                        ' first close that follows.
                         If Not node.InnerText Is "" Then
                             closeList.Add(node.InnerText)
                             endList.Add(node.InnerText)
                         Else
-                            closeList.Add(closeList.Item(closeList.Count - 1))
+                            closeList.Add(If(closeList.Count > 0, closeList.Item(closeList.Count - 1), closelistX.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                             endList.Add(closeList.Item(closeList.Count - 1))
                         End If
                     Next
@@ -504,7 +504,7 @@ Module splitchart3
                     dateList.RemoveRange(0, lastdayposition)
                     timeList.RemoveRange(0, lastdayposition)
                     closeList.RemoveRange(0, lastdayposition)
-                    endList.Sort()
+                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
 
                     .ScaleManualMax = endList.Item(endList.Count - 1)
                     .ScaleManualMin = endList.Item(0)
@@ -786,7 +786,7 @@ Module splitchart3
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList.Item(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList.Item(closeList.Count - 1), closelistX.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList.Item(closeList.Count - 1))
                     End If
                 Next
@@ -978,7 +978,7 @@ Module splitchart3
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList.Item(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList.Item(closeList.Count - 1), closelistX.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList.Item(closeList.Count - 1))
                     End If
                 Next
@@ -1093,7 +1093,7 @@ Module splitchart3
                 Dim headindex As Integer = d + (period - 1)
 
                 ' Walks back from the chunk's last bar until one is dated no later than the
-                ' previous merged bar. The chunk then restarts z - 1 bars earlier.
+                ' previous merged bar. The chunk then ends z - 1 bars earlier.
                 If datelistB.Count > 0 And intra = 1 Then
                     Dim headdate As Date = datelistB(datelistB.Count - 1)
                     Dim testdate As Date = dateList(headindex)
@@ -1106,8 +1106,7 @@ Module splitchart3
                             z = z + 1
                             testdate = dateList(headindex - z)
                         End While
-                        d = d - (z - 1)
-                        headindex = d + (period - 1)
+                        headindex = headindex - (z - 1)
                     End If
                 End If
 
@@ -1117,23 +1116,24 @@ Module splitchart3
                 datelistB.Add(dateList(headindex))
                 Dim datefinal As String = dateList(headindex)
                 Dim datefinale() As String = datefinal.Split("-")
-                Dim newdate As Date = datefinale(2) & "-" & datefinale(1) & "-" & datefinale(0)
+                ' The date is built from the yyyy-MM-dd parts, whatever the culture.
+                Dim newdate As Date = New Date(datefinale(0), datefinale(1), datefinale(2))
                 d3datelistB.Add(newdate)
 
                 timelistB.Add(timeList(headindex))
 
                 openlistB.Add(openList(d))
 
-                For Each vbList In highlists(d, period)
+                For Each vbList In highlists(d, headindex - d + 1)
                     highlistC.Add(vbList)
                 Next
 
                 ' highlistC is sorted only so its last element is the maximum. ArrayList.Sort
                 ' throws if the elements cannot be compared with each other.
-                highlistC.Sort()
+                highlistC.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 highlistB.Add(highlistC(highlistC.Count - 1))
 
-                For Each vblist In lowlists(d, period)
+                For Each vblist In lowlists(d, headindex - d + 1)
                     Try
                         ' Zero lows, and lows that fail to compare, are replaced by the chunk's
                         ' close so they cannot become the minimum.
@@ -1147,7 +1147,7 @@ Module splitchart3
                     End Try
                 Next
 
-                lowlistC.Sort()
+                lowlistC.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                 lowlistB.Add(lowlistC.Item(0))
 
                 closelistB.Add(closeList(headindex))
@@ -1155,7 +1155,7 @@ Module splitchart3
 
                 ' Volumes that fail to add are skipped, and volume restarts at 0 for each merged
                 ' bar.
-                For Each vblist In vollists(d, period)
+                For Each vblist In vollists(d, headindex - d + 1)
                     Try
                         volume = volume + vblist
                     Catch ex As Exception
@@ -1168,7 +1168,7 @@ Module splitchart3
                 highlistC.Clear()
                 lowlistC.Clear()
 
-                d = d + period
+                d = headindex + 1
 
                 If d > countlist() - period Then
 

@@ -108,13 +108,12 @@ Module splitchart4
                 Dim closing = hi.GetElementsByTagName("close")
                 For Each node As XmlNode In closing
                     ' An empty close repeats the previous close so every list keeps one entry per
-                    ' timestamp. An empty first close has nothing to repeat and ends the load with
-                    ' Nothing.
+                    ' timestamp. An empty first close takes the first close that follows.
                     If Not node.InnerText Is "" Then
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closing.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -422,7 +421,7 @@ Module splitchart4
                     closeList.RemoveRange(0, dayminute)
                     ' endList is sorted in place to read the min and max, so its order no longer
                     ' follows dateList. PlotYahoo takes its prices from closeList.
-                    endList.Sort()
+                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
                     .ScaleManualMax = endList(endList.Count - 1)
                     .ScaleManualMin = endList(0)
                 End With
@@ -648,7 +647,7 @@ Module splitchart4
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closing.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -798,7 +797,7 @@ Module splitchart4
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), closing.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -887,9 +886,9 @@ Module splitchart4
             While count <= (countlist() - period)
                 Dim periodcount As Integer = count + (period - 1)
                 ' With intra = 1, a window whose last row has a later date than the previous bar
-                ' is moved back to end on the first row of that date. Suppose the previous bar
-                ' ends at row 4, period is 5, rows 5-6 are on the old date and rows 7-9 on the new
-                ' one: adjust reaches 3, count becomes 3, and the window is rows 3-7.
+                ' is cut short to end on the first row of that date. Suppose the previous bar ends
+                ' at row 4, period is 5, rows 5-6 are on the old date and rows 7-9 on the new one:
+                ' adjust reaches 3, periodcount becomes 7, and the window is rows 5-7.
                 If datelist3.Count > 0 And intra = 1 Then
                     Dim oldtime As Date = datelist3(datelist3.Count - 1)
                     Dim newtime As Date = dateList(periodcount)
@@ -899,8 +898,7 @@ Module splitchart4
                             adjust += 1
                             newtime = dateList(periodcount - adjust)
                         End While
-                        count = count - (adjust - 1)
-                        periodcount = count + (period - 1)
+                        periodcount = periodcount - (adjust - 1)
                     End If
                 End If
                 Dim highlist2 As New ArrayList
@@ -908,18 +906,18 @@ Module splitchart4
                 datelist3.Add(dateList(periodcount))
                 Dim stringlist As String = dateList(periodcount)
                 Dim stringsplit As String() = stringlist.Split(New Char() {"-"c})
-                ' The "dd-MM-yyyy" text is rebuilt from "yyyy-MM-dd" and stored as a Date, unlike
-                ' the loaders, which store strings.
-                Dim dateorganized As Date = CDate(stringsplit(2) & "-" & stringsplit(1) & "-" & stringsplit(0))
+                ' The date is built from the "yyyy-MM-dd" parts and stored as a Date, unlike the
+                ' loaders, which store strings.
+                Dim dateorganized As Date = New Date(stringsplit(0), stringsplit(1), stringsplit(2))
                 datelist4.Add(dateorganized)
                 timelist3.Add(timeList(periodcount))
                 openlist3.Add(openList(count)) 'adds the first open of the first day
-                For Each value In highlists(count, period)
+                For Each value In highlists(count, periodcount - count + 1)
                     highlist2.Add(value) 'setup for the easy list
                 Next
-                highlist2.Sort() 'sort the high and low lists
+                highlist2.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))) 'sort the high and low lists
                 highlist3.Add(highlist2(highlist2.Count - 1)) 'add the high for the period
-                For Each value In lowlists(count, period)
+                For Each value In lowlists(count, periodcount - count + 1)
                     Try
                         ' A zero or unconvertible low is replaced by the window's last close, so
                         ' it cannot become the period low.
@@ -932,12 +930,12 @@ Module splitchart4
                         lowlist2.Add(closeList(periodcount))
                     End Try
                 Next
-                lowlist2.Sort() 'sort the high and low lists
+                lowlist2.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))) 'sort the high and low lists
                 lowlist3.Add(lowlist2(0))
                 closelist3.Add(closeList(periodcount)) 'adds last close of the period
                 endlist3.Add(endList(periodcount))
                 ' Volumes that cannot be added are skipped.
-                For Each value In vollists(count, period) 'adds all the volumes from the period must be adjusted 
+                For Each value In vollists(count, periodcount - count + 1) 'adds all the volumes from the period must be adjusted 
                     Try
                         volCount += value
                     Catch ex As Exception
@@ -947,7 +945,7 @@ Module splitchart4
                 volCount = 0
                 highlist2.Clear()
                 lowlist2.Clear()
-                count = count + period
+                count = periodcount + 1
                 ' When fewer than period rows remain, period shrinks to the remainder so the tail
                 ' becomes one shorter bar. 103 rows at period 5 give 20 full bars plus one of rows
                 ' 100-102; an exact multiple ends with no short bar.
