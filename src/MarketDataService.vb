@@ -248,11 +248,11 @@ Module MarketDataService
             Loop
             closeList.Clear()
             endList.Clear()
-            ' closeList and endList are both rebuilt from the grouped closes, so countlist reports
-            ' the grouped count while dates, opens, highs, lows and volumes keep one entry per
-            ' bar.
+            ' closeList and endList are rebuilt from the grouped closes and end values, so
+            ' countlist reports the grouped count while dates, opens, highs, lows and volumes keep
+            ' one entry per bar.
             closeList.AddRange(clist)
-            endList.AddRange(clist)
+            endList.AddRange(elist)
         Catch ex As Exception
 
         End Try
@@ -691,10 +691,9 @@ Module MarketDataService
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        ' A gap repeats the previous close. A gap in the very first close has no
-                        ' previous entry, throws, and ends in the catch that increments
-                        ' badresults.
-                        closeList.Add(closeList(closeList.Count - 1))
+                        ' A gap repeats the previous close. A gap in the very first close takes
+                        ' the first close that follows.
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodelist1.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText)).InnerText))
                         endList.Add(closeList(closeList.Count - 1))
 
                     End If
@@ -873,7 +872,7 @@ Module MarketDataService
                         closeList.Add(node.InnerText)
                         endList.Add(node.InnerText)
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodeList.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText)).InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next

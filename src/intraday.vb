@@ -219,7 +219,7 @@ Module intraday
                         closeList.Add(Val(node.InnerText))
                         endList.Add(Val(node.InnerText))
                     Else
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), Val(closeNodes.Cast(Of Xml.XmlNode).First(Function(n) n.InnerText <> "").InnerText)))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next

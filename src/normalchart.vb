@@ -125,8 +125,7 @@ Module normalchart
                     Dim doc As XmlDocument = JsonConvert.DeserializeXmlNode(strJson, "result") '' get the json and convert
 
                 ' Closes must be read first, because the open, high and low loops fill gaps from
-                ' closeList. A blank first close indexes closeList(-1), which throws and makes the
-                ' call return 0.
+                ' closeList. A blank first close takes the first close that follows.
                 Dim nodes As XmlNodeList = doc.GetElementsByTagName("close")
                     For Each node As XmlNode In nodes
                         If node.InnerText IsNot "" Then
@@ -135,7 +134,7 @@ Module normalchart
                     Else
                         ' Carrying the previous close forward keeps closeList and endList the same
                         ' length as the timestamp list.
-                        closeList.Add(closeList(closeList.Count - 1))
+                        closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodes.Cast(Of XmlNode).First(Function(n) n.InnerText <> "").InnerText))
                         endList.Add(closeList(closeList.Count - 1))
                     End If
                 Next
@@ -904,16 +903,16 @@ Module normalchart
                             Dim nodes As XmlNodeList = doc.GetElementsByTagName("close")
                             For Each node As XmlNode In nodes
                                         ' Zero, negative and non-numeric closes repeat the
-                                        ' previous close. If the first close is one of these,
-                                        ' indexing fails and the Catch below skips that symbol.
+                                        ' previous close. If the first close is one of these, it
+                                        ' takes the first positive close that follows.
                                         If IsNumeric(node.InnerText) = True Then
                                             If CDbl(node.InnerText) > 0 Then
                                                 closeList.Add(node.InnerText)
                                             Else
-                                                closeList.Add(closeList(closeList.Count - 1))
+                                                closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodes.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText) AndAlso CDbl(n.InnerText) > 0).InnerText))
                                             End If
                                         Else
-                                            closeList.Add(closeList(closeList.Count - 1))
+                                            closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodes.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText) AndAlso CDbl(n.InnerText) > 0).InnerText))
 
                                         End If
                                     Next
@@ -1034,10 +1033,10 @@ Module normalchart
                             If CDbl(node.InnerText) > 0 Then
                                 closeList.Add(node.InnerText)
                             Else
-                                closeList.Add(closeList(closeList.Count - 1))
+                                closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodes.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText) AndAlso CDbl(n.InnerText) > 0).InnerText))
                             End If
                         Else
-                            closeList.Add(closeList(closeList.Count - 1))
+                            closeList.Add(If(closeList.Count > 0, closeList(closeList.Count - 1), nodes.Cast(Of XmlNode).First(Function(n) IsNumeric(n.InnerText) AndAlso CDbl(n.InnerText) > 0).InnerText))
                         End If
                     Next
 
