@@ -5,6 +5,8 @@ Imports System.Xml
 Imports Newtonsoft.Json
 
 Module splitchart1
+    ' Web prices arrive as text, so the price sorts compare them by value.
+    Dim byValue As IComparer = Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))
     ''' <summary>
     ''' The price lists dateList through endList are parallel: index i in each refers to the same
     ''' bar. Every loader clears all of them before filling them.
@@ -467,7 +469,7 @@ Module splitchart1
                     closeList.RemoveRange(0, lastdate)
                     ' endList is sorted in place by value, price text too, only to read the minimum
                     ' and maximum for the Y scale. After this it is no longer in date order.
-                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                    endList.Sort(byValue)
                     .ScaleManualMax = endList(endList.Count - 1)
                     .ScaleManualMin = endList(0)
 
@@ -1044,7 +1046,7 @@ Module splitchart1
                 For Each stkend In highlists(counter, lastos - counter + 1)
                     newList1a.Add(stkend)
                 Next
-                newList1a.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                newList1a.Sort(byValue)
                 newList5.Add(newList1a(newList1a.Count - 1))
                 For Each stkend In lowlists(counter, lastos - counter + 1)
                     Try
@@ -1059,7 +1061,7 @@ Module splitchart1
                         newList1b.Add(closeList(lastos))
                     End Try
                 Next
-                newList1b.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                newList1b.Sort(byValue)
                 newList6.Add(newList1b(0))
                 newList7.Add(closeList(lastos))
                 newList9.Add(endList(lastos))

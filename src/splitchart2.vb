@@ -12,6 +12,8 @@ Imports System.Globalization
 ''' in place by the plot setup routines.
 ''' </summary>
 Module splitchart2
+    ' Web prices arrive as text, so the price sorts compare them by value.
+    Dim byValue As IComparer = Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))
     Public currentsymbol As String
     Public currentname As String
     Public finaldate As String
@@ -464,7 +466,7 @@ Module splitchart2
 
                 ' Sorting reorders endList in place, so from here on it no longer lines up with
                 ' dateList; its two ends give the y-axis minimum and maximum.
-                endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                endList.Sort(byValue)
                 .YAxis(0).Scale.ScaleManualMax = CDbl(endList(endList.Count - 1))
                 .YAxis(0).Scale.ScaleManualMin = CDbl(endList(0))
                 .NumProfiles = 1
@@ -1039,7 +1041,7 @@ Module splitchart2
                 For Each temphigh In highlists(x, j - x + 1)
                     tempclose.Add(temphigh)
                 Next
-                tempclose.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                tempclose.Sort(byValue)
 
                 high.Add(tempclose(tempclose.Count - 1))
 
@@ -1056,7 +1058,7 @@ Module splitchart2
                         legacyclose.Add(closeList(j))
                     End Try
                 Next
-                legacyclose.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                legacyclose.Sort(byValue)
                 low.Add(legacyclose(0))
                 close.Add(closeList(j))
                 finalclose.Add(endList(j))

@@ -11,6 +11,8 @@ Imports TradingTools
 ''' Functions without a return type return Object, and an empty Catch makes them return Nothing.
 ''' </summary>
 Module splitchart3
+    ' Web prices arrive as text, so the price sorts compare them by value.
+    Dim byValue As IComparer = Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))
 
     Dim data As String
     Public currentsymbol, currentname As String
@@ -504,7 +506,7 @@ Module splitchart3
                     dateList.RemoveRange(0, lastdayposition)
                     timeList.RemoveRange(0, lastdayposition)
                     closeList.RemoveRange(0, lastdayposition)
-                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                    endList.Sort(byValue)
 
                     .ScaleManualMax = endList.Item(endList.Count - 1)
                     .ScaleManualMin = endList.Item(0)
@@ -1130,7 +1132,7 @@ Module splitchart3
 
                 ' highlistC is sorted only so its last element is the maximum. ArrayList.Sort
                 ' throws if the elements cannot be compared with each other.
-                highlistC.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                highlistC.Sort(byValue)
                 highlistB.Add(highlistC(highlistC.Count - 1))
 
                 For Each vblist In lowlists(d, headindex - d + 1)
@@ -1147,7 +1149,7 @@ Module splitchart3
                     End Try
                 Next
 
-                lowlistC.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                lowlistC.Sort(byValue)
                 lowlistB.Add(lowlistC.Item(0))
 
                 closelistB.Add(closeList(headindex))

@@ -9,6 +9,8 @@ Imports System.Globalization
 ''' filling them. endList starts as a copy of the closes.
 ''' </summary>
 Module splitchart4
+    ' Web prices arrive as text, so the price sorts compare them by value.
+    Dim byValue As IComparer = Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))
     Dim data As String
     Public currentsymbol As String
     Public currentname As String
@@ -421,7 +423,7 @@ Module splitchart4
                     closeList.RemoveRange(0, dayminute)
                     ' endList is sorted in place to read the min and max, so its order no longer
                     ' follows dateList. PlotYahoo takes its prices from closeList.
-                    endList.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b))))
+                    endList.Sort(byValue)
                     .ScaleManualMax = endList(endList.Count - 1)
                     .ScaleManualMin = endList(0)
                 End With
@@ -915,7 +917,7 @@ Module splitchart4
                 For Each value In highlists(count, periodcount - count + 1)
                     highlist2.Add(value) 'setup for the easy list
                 Next
-                highlist2.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))) 'sort the high and low lists
+                highlist2.Sort(byValue) 'sort the high and low lists
                 highlist3.Add(highlist2(highlist2.Count - 1)) 'add the high for the period
                 For Each value In lowlists(count, periodcount - count + 1)
                     Try
@@ -930,7 +932,7 @@ Module splitchart4
                         lowlist2.Add(closeList(periodcount))
                     End Try
                 Next
-                lowlist2.Sort(Comparer(Of Object).Create(Function(a, b) CDbl(a).CompareTo(CDbl(b)))) 'sort the high and low lists
+                lowlist2.Sort(byValue) 'sort the high and low lists
                 lowlist3.Add(lowlist2(0))
                 closelist3.Add(closeList(periodcount)) 'adds last close of the period
                 endlist3.Add(endList(periodcount))

@@ -9,11 +9,15 @@ Public Class SplitchartTests
     Private Shared Function Fill(i As Integer, ParamArray lists() As Object) As Type
         Dim m = GetType(ichart).Assembly.GetType("LorveRio.splitchart" & i)
         For k = 0 To lists.Length - 1 Step 2
-            Dim list As ArrayList = m.GetField(lists(k), BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            Dim list As ArrayList = ListOf(m, lists(k))
             list.Clear()
             list.AddRange(lists(k + 1))
         Next
         Return m
+    End Function
+
+    Private Shared Function ListOf(m As Type, name As String) As ArrayList
+        Return m.GetField(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
     End Function
 
     <Theory, InlineData(1), InlineData(2), InlineData(3), InlineData(4)>
@@ -59,7 +63,7 @@ Public Class SplitchartTests
                          "openList", prices, "highList", prices, "lowList", {"9.1", "10.1", "9.2", "9.3", "9.3", "9.5", "9.9", "9.0"},
                          "closeList", prices, "volList", {1, 1, 1, 1, 1, 1, 1, 1}, "endList", prices)
             m.GetMethod("timeperiod").Invoke(Nothing, {3, 1})
-            Dim list = Function(name As String) CType(m.GetField(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), ArrayList).Cast(Of Object).ToArray()
+            Dim list = Function(name As String) ListOf(m, name).Cast(Of Object)
             Assert.Equal({3, 2, 3}, list("volList").Select(Function(x) CInt(x)))
             Assert.Equal({10.5, 9.7, 10.2}, list("highList").Select(Function(x) CDbl(x)))
             Assert.Equal({9.1, 9.3, 9.0}, list("lowList").Select(Function(x) CDbl(x)))
